@@ -1,0 +1,6 @@
+''' <summary>
+''' Layout lives in the designer part; Label4 and Label1 load their texts from resources.
+''' </summary>
+Public Class P_IH_C_IS_L_H_P_CP_TD_120_EXP
+
+End Class

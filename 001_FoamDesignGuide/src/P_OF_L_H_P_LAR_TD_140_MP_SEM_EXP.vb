@@ -1,0 +1,6 @@
+''' <summary>
+''' Page text loads from resources keyed to this type; renaming it breaks that lookup.
+''' </summary>
+Public Class P_OF_L_H_P_LAR_TD_140_MP_SEM_EXP
+
+End Class

@@ -1,0 +1,114 @@
+using AutomaticBeamRule.ObstructionObjects;
+
+using Autodesk.AutoCAD.DatabaseServices;
+using Autodesk.AutoCAD.Runtime;
+using Autodesk.AutoCAD.ApplicationServices;
+using Autodesk.AutoCAD.ApplicationServices.Core;
+using Autodesk.AutoCAD.EditorInput;
+using Autodesk.AutoCAD.Geometry;
+
+using PelnoFen.Enums;
+using NSVLibUtils;
+using NSVLibUtils.Welmebex;
+
+using System;
+using System.Collections.Generic;
+using System.Linq;
+
+using AcadApp = Autodesk.AutoCAD.ApplicationServices.Core.Application;
+using ObjectType = PelnoFen.Enums.NSVObjects.ObjectType;
+
+namespace AutomaticBeamRule.ObstructionObjects;
+
+/// <summary>
+/// Lazily built singleton. It is populated once from the active drawing and is not refreshed when
+/// the drawing changes later.
+/// </summary>
+internal class ObstructionObjectCollection
+{
+    private static ObstructionObjectCollection Instance;
+
+    public List<ObstructionObject> AllObjects { get; protected set; }
+
+    internal static IEnumerable<ObstructionObject> GetObjectsInWindows(Polyline wallPolyline, Point3d position)
+    {
+        GetInstance();
+
+        // The predicate tests the given position, not each item, so the result is either every
+        // object or none.
+        return GetInstance().AllObjects.Where(item => Check.IsPointInside(wallPolyline, position));
+
+
+    }
+
+    public static ObstructionObjectCollection GetInstance()
+    {
+        if (Instance == null)
+        {
+            Instance = new ObstructionObjectCollection();
+            Instance.Populate();
+        }
+        return Instance;
+    }
+
+    public void Populate()
+    {
+        AllObjects = new List<ObstructionObject>();
+        Document doc = AcadApp.DocumentManager.MdiActiveDocument;
+        Editor ed = doc.Editor;
+        Database db = doc.Database;
+
+        // Only lightweight polylines and circles on the obstruction layer are collected.
+        var filter = new SelectionFilter(new TypedValue[] { new TypedValue((int)DxfCode.Start, "LWPOLYLINE,CIRCLE"), new TypedValue((int)DxfCode.LayerName, NSVLayers.NSVObstructionLayer.ToString()) });
+
+        PromptSelectionResult selObjs = ed.SelectAll(filter);
+
+        // If the selection fails or finds nothing, AllObjects stays as an empty list rather than
+        // null.
+        if (selObjs.Status != PromptStatus.OK)
+        {
+            return;
+        }
+
+
+        using (Transaction tr = db.TransactionManager.StartTransaction())
+        {
+            foreach (ObjectId item in selObjs.Value.GetObjectIds())
+            {
+                Entity myEntity = tr.GetObject(item, OpenMode.ForWrite) as Entity;
+                // Entities with no type entry, or one that is not a known ObjectType name, are
+                // skipped. The name match ignores case.
+                if (Enum.TryParse(XDataUtil.ReadXData(tr, item, NSVRegAppNames.NSVEPLGExchangeData.ToString(), "type"), true, out ObjectType Type))
+                {
+
+                    // These listed types are not treated as obstructions; every other parsed type
+                    // is added.
+                    switch (Type)
+                    {
+                        case ObjectType.T_ACOUSTIC:
+                            break;
+                        case ObjectType.T_WINDOW:
+                            break;
+                        case ObjectType.T_SECONDLAW:
+                            break;
+                        case ObjectType.T_SKYLIGHTE:
+
+                            break;
+                        case ObjectType.T_RELATEDOBJECTS:
+
+                            break;
+
+                        default:
+                            {
+                                var obj = new ObstructionObject (tr, Type, myEntity);
+                                AllObjects.Add(obj);
+                            }
+                            break;
+                    }
+                    
+                }
+            }
+            tr.Commit();
+        }
+    }
+}

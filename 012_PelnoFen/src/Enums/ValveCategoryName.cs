@@ -1,0 +1,12 @@
+namespace PelnoFen.Enums
+{
+    /// <summary>
+    /// Groups the valve block library into categories.
+    /// </summary>
+    public enum ValveCategoryName
+    {
+        WaterBased,
+        ValveAndEquipments,
+        PortableFireExtinguishers
+    }
+}

@@ -1,0 +1,165 @@
+using System.Collections.Generic;
+using Autodesk.AutoCAD.DatabaseServices;
+using BRAVOTRALibUtils;
+
+namespace PlanPrep
+{
+	public class ChangeBlkProperties
+	{
+		public ChangeBlkProperties(Autodesk.AutoCAD.ApplicationServices.Document doc, RetrieveColorLayerForm form)
+		{
+			ChangeBlk(doc, form);
+			doc.Editor.Regen();
+		}
+
+		void ChangeBlk(Autodesk.AutoCAD.ApplicationServices.Document doc, RetrieveColorLayerForm form)
+		{
+			try
+			{
+				string layer = form.EntityLayer;
+				int colorIndex = form.EntityColorIndex;
+
+				using (Transaction transaction = doc.Database.TransactionManager.StartTransaction())
+				{
+					BlockTableRecord btr = transaction.GetObject(doc.Database.CurrentSpaceId, OpenMode.ForRead) as BlockTableRecord;
+					// Only block references in the current space are matched by name; others are
+					// searched inside their definitions.
+					foreach (ObjectId objId in btr)
+					{
+						BlockReference blkReference = transaction.GetObject(objId, OpenMode.ForWrite) as BlockReference;
+						if (blkReference != null)
+						{
+							// Matching uses TrueName, so a block reference is compared by its own
+							// name and not by an anonymous definition name.
+							if (form.BlockNames.Contains(blkReference.TrueName()))
+							{
+								if (form.UseXdataColor)
+								{
+									// If the prevColor xdata is missing or not a number, TryParse
+									// sets colorIndex to 0 rather than keeping the form's value.
+									int.TryParse(BRAVOTRALibUtils.XDataUtil.ReadXData(transaction, objId, "BRAVOTRARetrieveEntity", "prevColor"), out colorIndex);
+									// colorIndex and layer are reused across the loop, so a value
+									// read from one block's xdata carries over to later blocks
+									// that lack their own.
+									if (form.UseXdataLayer) layer = BRAVOTRALibUtils.XDataUtil.ReadXData(transaction, objId, "BRAVOTRARetrieveEntity", "prevLayer");
+									blkReference.ColorIndex = colorIndex;
+									blkReference.Layer = layer;
+									ChangeSpecialEntity.Change(blkReference, colorIndex, transaction, layer);
+								}
+								else
+								{
+									if (form.UseXdataLayer) layer = BRAVOTRALibUtils.XDataUtil.ReadXData(transaction, objId, "BRAVOTRARetrieveEntity", "prevLayer");
+									blkReference.ColorIndex = colorIndex;
+									blkReference.Layer = layer;
+								}
+								// The definition's contents are recolored too, so every reference
+								// that shares this definition changes as well.
+								ChangeBlockDefProperties(blkReference, layer, colorIndex, doc, form.UseXdataColor, form.UseXdataLayer);
+							}
+							else
+							{
+								// A non-matching reference is searched for matching nested blocks
+								// at any depth.
+								FindBlockInNest(blkReference, doc, form.BlockNames, layer, colorIndex, form.UseXdataColor, form.UseXdataLayer);
+							}
+						}
+					}
+
+					transaction.Commit();
+				}
+			}
+			catch (System.Exception)
+			{
+				throw;
+			}
+		}
+
+		/// <summary>
+		/// Runs in its own transaction nested inside the caller's, and commits before returning to
+		/// the caller's loop.
+		/// </summary>
+		void FindBlockInNest(BlockReference blkReference, Autodesk.AutoCAD.ApplicationServices.Document doc, List<string> blkNames, string layerName, int colorIndex, bool useXdataColor, bool useXdataLayer)
+		{
+			using (Transaction transaction = doc.Database.TransactionManager.StartTransaction())
+			{
+				foreach (ObjectId obj in (BlockTableRecord)transaction.GetObject(blkReference.BlockTableRecord, OpenMode.ForWrite))
+				{
+					BlockReference bkr = transaction.GetObject(obj, OpenMode.ForWrite) as BlockReference;
+					if (bkr != null)
+					{
+						if (blkNames.Contains(bkr.TrueName()))
+						{
+							if (useXdataColor)
+							{
+								// As at the top level, the xdata values replace the passed-in
+								// color and layer for all later siblings in this loop.
+								int.TryParse(BRAVOTRALibUtils.XDataUtil.ReadXData(transaction, obj, "BRAVOTRARetrieveEntity", "prevColor"), out colorIndex);
+								if (useXdataLayer) layerName = BRAVOTRALibUtils.XDataUtil.ReadXData(transaction, obj, "BRAVOTRARetrieveEntity", "prevLayer");
+								bkr.ColorIndex = colorIndex;
+								bkr.Layer = layerName;
+								ChangeSpecialEntity.Change(bkr, colorIndex, transaction, layerName);
+							}
+							else
+							{
+								if (useXdataLayer) layerName = BRAVOTRALibUtils.XDataUtil.ReadXData(transaction, obj, "BRAVOTRARetrieveEntity", "prevLayer");
+								bkr.ColorIndex = colorIndex;
+								bkr.Layer = layerName;
+							}
+							ChangeBlockDefProperties(bkr, layerName, colorIndex, doc, useXdataColor, useXdataLayer);
+							ChangeSpecialEntity.Change(bkr, colorIndex, transaction, layerName);
+						}
+						else
+						{
+							FindBlockInNest(bkr, doc, blkNames, layerName, colorIndex, useXdataColor, useXdataLayer);
+						}
+					}
+				}
+				transaction.Commit();
+			}
+		}
+
+		/// <summary>
+		/// Recolors every entity in the definition and recurses into nested references, so the
+		/// whole hierarchy under this block is changed.
+		/// </summary>
+		void ChangeBlockDefProperties(BlockReference blockReference, string layerName, int colorIndex, Autodesk.AutoCAD.ApplicationServices.Document doc, bool useXdataColor, bool useXdataLayer)
+		{
+			using (Transaction transaction = doc.Database.TransactionManager.StartTransaction())
+			{
+				foreach (ObjectId obj in (BlockTableRecord)transaction.GetObject(blockReference.BlockTableRecord, OpenMode.ForWrite))
+				{
+					Entity ent = (Entity)transaction.GetObject(obj, OpenMode.ForWrite);
+					if (ent != null)
+					{
+						if (ent is BlockReference nestedBlockReference)
+						{
+							// A nested reference keeps its own color and layer here; only its
+							// attributes are recolored before its definition is walked.
+							ChangeSpecialEntity.Change(nestedBlockReference, colorIndex, transaction, layerName);
+							ChangeBlockDefProperties(nestedBlockReference, layerName, colorIndex, doc, useXdataColor, useXdataLayer);
+						}
+						else
+						{
+							if (useXdataColor)
+							{
+								// With xdata enabled, each entity's own stored values are used,
+								// and an unparsable color gives 0.
+								int.TryParse(BRAVOTRALibUtils.XDataUtil.ReadXData(transaction, obj, "BRAVOTRARetrieveEntity", "prevColor"), out colorIndex);
+								if (useXdataLayer) layerName = BRAVOTRALibUtils.XDataUtil.ReadXData(transaction, obj, "BRAVOTRARetrieveEntity", "prevLayer");
+							}
+							else if (useXdataLayer) layerName = BRAVOTRALibUtils.XDataUtil.ReadXData(transaction, obj, "BRAVOTRARetrieveEntity", "prevLayer");
+
+							if (ent != null)
+							{
+								ent.ColorIndex = colorIndex;
+								ent.Layer = layerName;
+								ChangeSpecialEntity.Change(ent, colorIndex, transaction, layerName);
+							}
+						}
+					}
+				}
+				transaction.Commit();
+			}
+		}
+	}
+}

@@ -1,0 +1,59 @@
+using System.Windows.Forms;
+
+using Autodesk.AutoCAD.EditorInput;
+using Autodesk.AutoCAD.Geometry;
+
+using NS02_BRAVOTRA_Layout_Definition;
+
+namespace Design_Assistant{
+
+    #region Interface
+
+    public interface IPromptSprinkler{
+        MessageKeyword NoDim1();
+        MessageKeyword Fixing();
+        MessageKeyword NoDim2();
+    }
+
+    public interface IResultForm{
+        bool OK{ get; set; }
+        DialogResult ShowDialog();
+    }
+
+    /// <summary>
+    /// Undefined is first, so a MeshType field that is never assigned reads as Undefined.
+    /// </summary>
+    public enum MeshType{
+        Undefined,
+        True,
+        DependentTrue,
+        False,
+        CorneredWall,
+        CorneredSoffit,
+        BaseMesh,
+        Isolate,
+        OrthogonalNeighbourDependent,
+    }
+
+    /// <summary>
+    /// Horizontal is the zero value, so an unset Orientaiton reads as Horizontal.
+    /// </summary>
+    public enum Orientaiton{
+        Horizontal,
+        NotOrthogonal,
+        Vertical,
+    }
+}
+namespace Design_Assistant.Enums{
+    /// <summary>
+    /// NA is the default value for an unassigned MeshComponent.
+    /// </summary>
+    public enum MeshComponent{
+        NA,
+        Wall,
+        Soffit,
+        HasSideOnBoth,
+    }
+}
+
+#endregion

@@ -1,0 +1,6 @@
+using Autodesk.AutoCAD.DatabaseServices;
+using Autodesk.AutoCAD.Geometry;
+
+namespace PipeApp
+{
+}
