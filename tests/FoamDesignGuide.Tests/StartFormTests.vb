@@ -20,6 +20,7 @@ Public Class StartFormTests
                 Dim resources As New System.ComponentModel.ComponentResourceManager(shown.GetType())
                 Assert.Equal(resources.GetString("Label4.Text"), shown.Controls("Label4").Text)
                 Assert.Equal(resources.GetString("Label1.Text"), shown.Controls("Label1").Text)
+                Assert.NotEmpty(shown.Controls("Label1").Text)
                 shown.Close()
             Next
         End Using
