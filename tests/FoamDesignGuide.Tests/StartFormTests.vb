@@ -2,24 +2,29 @@ Imports System.Windows.Forms
 Imports Xunit
 
 Public Class StartFormTests
+    'Every case in the start form's tree opens its form, showing that case's problem and solution texts.
     <Fact>
-    Public Sub OpensTheChosenCaseWithItsResourceTexts()
+    Public Sub OpensEachChosenCaseWithItsResourceTexts()
         Using start As New FoamDesignGuide.StartForm()
             start.Show()
             Dim tree = CType(start.Controls("CaseTree"), TreeView)
-            For Each path In {"P/OF/L_H/P_FB/TD_120/MP_SUR", "P/HP/P_LB/M_HH/HC_H2"}
-                Dim node As TreeNode = Nothing
-                For Each token In path.Split("/"c)
-                    node = If(node Is Nothing, tree.Nodes, node.Nodes)(token)
-                Next
+            Dim leaves = New List(Of TreeNode)
+            Dim collect As Action(Of TreeNodeCollection) = Sub(nodes)
+                                                              For Each n As TreeNode In nodes
+                                                                  If n.Nodes.Count = 0 Then leaves.Add(n) Else collect(n.Nodes)
+                                                              Next
+                                                          End Sub
+            collect(tree.Nodes)
+            Assert.Equal(156, leaves.Count)
+            For Each node In leaves
                 tree.SelectedNode = node
                 CType(start.Controls("OpenButton"), Button).PerformClick()
                 Dim shown = start.OwnedForms.Last()
-                Dim caseName = "P_" & path.Substring(2).Replace("/", "_") & "_EXP"
-                Assert.Equal(caseName, shown.GetType().Name)
+                Assert.Equal(node.FullPath.Replace("\", "_").Replace(" ", "_") & "_EXP", shown.GetType().Name)
                 Dim resources As New System.ComponentModel.ComponentResourceManager(shown.GetType())
                 Assert.Equal(resources.GetString("Label4.Text"), shown.Controls("Label4").Text)
                 Assert.Equal(resources.GetString("Label1.Text"), shown.Controls("Label1").Text)
+                Assert.NotEmpty(shown.Controls("Label4").Text)
                 Assert.NotEmpty(shown.Controls("Label1").Text)
                 shown.Close()
             Next
