@@ -30,7 +30,7 @@ internal static class Dialogs
     private static void Step()
     {
         var form = TopModal();
-        if (form == null || stepping) return;
+        if (form == null || stepping || form.DialogResult != DialogResult.None) return;
         stepping = true;
         try
         {
@@ -73,8 +73,8 @@ internal static class Dialogs
         else if (line != null) Session.PushBack(line);
         chosen ??= box.AcceptButton as Button ?? buttons.FirstOrDefault();
         Session.Out.WriteLine($"[MessageBox] {chosen?.Text.Replace("&", "")}");
-        if (chosen != null) { box.DialogResult = chosen.DialogResult == DialogResult.None ? DialogResult.OK : chosen.DialogResult; Invoke(chosen, "OnClick"); }
-        if (box.Visible) box.Close();
+        if (chosen != null) Invoke(chosen, "OnClick", EventArgs.Empty);
+        if (box.DialogResult == DialogResult.None) box.DialogResult = chosen?.DialogResult is DialogResult r and not DialogResult.None ? r : DialogResult.OK;
     }
 
     private static IEnumerable<Control> All(Control c)
