@@ -1,7 +1,7 @@
 using StandardUtils;
 using System;
 using System.ComponentModel.Design.Serialization;
-using static PelnoFen.Enums;
+using PelnoFen.Enums;
 
 namespace CeilingApps {
 	public class NFPA13 {

@@ -5,7 +5,7 @@ using Autodesk.AutoCAD.Runtime; // Namespace where we find all methods to do wit
 using acApp = Autodesk.AutoCAD.ApplicationServices.Core.Application; // Shorthand to make the code cleaner
 using NorbeDor;
 using PelnoFen;
-using static PelnoFen.Enums;
+using PelnoFen.Enums;
 using Autodesk.AutoCAD.DatabaseServices;
 using System.Windows.Forms;
 using NSVLibUtils;

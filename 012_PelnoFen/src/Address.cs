@@ -99,8 +99,6 @@ public static class SprinklerData
         {
             case Enums.SprinklerType.Standard:
 
-                // Extended and Residential spacings are listed above but throw below, so picking
-                // one fails at the coverage step.
                 if (unit == Enums.Unit.imperial)
                 {
                     if (sidewallSpacing == "10 x 10") return new() { "80" ,"100"};
@@ -115,6 +113,11 @@ public static class SprinklerData
                     else if (sidewallSpacing == "4.3 x 4.3") return new() { "18.2" };
                     else throw new Exception("srpnkler data not supported");
                 }
+
+            // Extended and Residential spacings are whole "a x b" areas: no coverage to pick.
+            case Enums.SprinklerType.Extended:
+            case Enums.SprinklerType.Residential:
+                return new();
 
             default: throw new NotImplementedException("sprinkler not implemented yet");
         }
@@ -212,8 +215,10 @@ public static class SprinklerData
                     else throw new ArgumentException("CMSA sprinkler spacing is not valid!");
                 }
 
-            // Residential and Extended pendent heads reach this throw despite having spacing
-            // lists.
+            case Enums.SprinklerType.Extended:
+            case Enums.SprinklerType.Residential:
+                return new List<string>();
+
             default: throw new ArgumentException(splrType.ToString() + " dose not have a coverage property");
         }
     }

@@ -1,7 +1,7 @@
 using Autodesk.AutoCAD.Runtime;
 using PelnoFen.Enums;
 using System.Collections.Generic;
-using sprinklerArrange.Enums;
+using SprinklerOrientation = PelnoFen.Enums.SprinklerOrientation;
 
 namespace sprinklerArrange
 {

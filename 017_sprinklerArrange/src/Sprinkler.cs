@@ -2,7 +2,7 @@ using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
 using PelnoFen.Enums;
 using sprinklerArrange;
-using sprinklerArrange.Enums;
+using SprinklerOrientation = PelnoFen.Enums.SprinklerOrientation;
 using System.Collections.Generic;
 
 namespace sprinklerArrange

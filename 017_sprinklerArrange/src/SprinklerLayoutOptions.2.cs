@@ -1,7 +1,7 @@
 using System.Collections.Immutable;
 using Autodesk.AutoCAD.Geometry;
 using BRAVOTRALibUtils;
-using static PelnoFen.Enums;
+using PelnoFen.Enums;
 using Unit = PelnoFen.Enums.Unit;
 
 namespace sprinklerArrange

@@ -5,7 +5,7 @@ using System.Linq;
 using System.Text.RegularExpressions;
 using Autodesk.AutoCAD.Geometry;
 using BRAVOTRALibUtils;
-using static PelnoFen.Enums;
+using PelnoFen.Enums;
 using Unit = PelnoFen.Enums.Unit;
 
 

@@ -6,10 +6,9 @@ using Autodesk.AutoCAD.ApplicationServices;  // For Document, Editor, Applicatio
 using Autodesk.AutoCAD.Runtime;               // For accessing command context
 using Autodesk.AutoCAD.Geometry;
 using PelnoFen.Enums;
-using PelnoFen.Check;
+using NSVLibUtils;
 using PotentialCoverageArea;
 using Point3d = Autodesk.AutoCAD.Geometry.Point3d;
-using static PelnoFen.EntitiesLayerLinetypeAssignment;
 
 namespace Design_Assistant
 {

@@ -150,7 +150,7 @@ public class CommandClass
                 // LWDISPLAY is turned on for the wall line weight. finally brings back the earlier
                 // display state.
                 Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("LWDISPLAY", 1);
-                LayerUtils.ChangeLineWeight("NSVWall", InputData.LineWeight);
+                LayerUtils.ChangeLineWeight("BRAVOTRAWall", InputData.LineWeight);
             }
 
             SetDimension.SetDefaultDimension(InputData.DimStyle);
@@ -256,7 +256,7 @@ public class CommandClass
                 if (InputData.UseLineWeight)
                 {
                     Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("LWDISPLAY", 1);
-                    LayerUtils.ChangeLineWeight("NSVWall", InputData.LineWeight);
+                    LayerUtils.ChangeLineWeight("BRAVOTRAWall", InputData.LineWeight);
                 }
 
                 SetDimension.SetDefaultDimension(InputData.DimStyle);

@@ -148,7 +148,7 @@ namespace Design_Assistant
             TypedValue[] filterList = new TypedValue[]
             {
                   new TypedValue((int)DxfCode.Start, "INSERT,CIRCLE,TEXT"),
-                  new TypedValue((int)DxfCode.LayerName, "NSVLayout")
+                  new TypedValue((int)DxfCode.LayerName, "BRAVOTRALayout")
             };
 
             PromptSelectionResult selectionResult = ed.SelectAll(new SelectionFilter(filterList));
@@ -238,7 +238,7 @@ namespace Design_Assistant
                 new TypedValue[]
                 {
                     new TypedValue((int)DxfCode.Start, "HATCH"),
-                    new TypedValue((int)DxfCode.LayerName, "NSVLayout")
+                    new TypedValue((int)DxfCode.LayerName, "BRAVOTRALayout")
                 }
             );
 

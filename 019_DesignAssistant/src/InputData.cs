@@ -3,7 +3,7 @@ using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
 using Gile.AutoCAD.R20.Geometry;
 using Design_Assistant;
-using static PelnoFen.Enums;
+using PelnoFen.Enums;
 
 namespace Design_Assistant 
 {

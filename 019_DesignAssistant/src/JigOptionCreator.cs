@@ -5,7 +5,7 @@ using PotentialCoverageArea;
 using System;
 using System.Text.RegularExpressions;
 using Design_Assistant.Sprinkler;
-using static PelnoFen.Enums;
+using PelnoFen.Enums;
 
 namespace Design_Assistant
 {

@@ -70,7 +70,7 @@ public class JigSidewallSprinkler:DrawJig
 		object systemVariable = Application.GetSystemVariable("CLAYER");
 		try
 		{
-			Application.SetSystemVariable("CLAYER", "NSVLayout");
+			Application.SetSystemVariable("CLAYER", "BRAVOTRALayout");
 			Sprinkler.SetMovementBoundaries(_wallsAndSoffit);
 			if (_wallsAndSoffit.BaseSoffitPendentRule.IsRequired)
 			{

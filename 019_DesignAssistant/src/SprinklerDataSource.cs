@@ -1,7 +1,7 @@
 using SprinklerLayout.Sprinklers;
 using System;
 using System.Collections.Generic;
-using static PelnoFen.Enums;
+using PelnoFen.Enums;
 
 namespace Design_Assistant
 {

@@ -8,7 +8,7 @@ using System.Linq;
 namespace Design_Assistant
 {
     /// <summary>
-    /// Finds the closed NSVWall polyline that encloses a picked point. It wraps that wall, and
+    /// Finds the closed BRAVOTRAWall polyline that encloses a picked point. It wraps that wall, and
     /// optionally its soffits, in a WallsAndSoffits model.
     /// </summary>
     public class WallsAndSoffitFinder
@@ -30,7 +30,7 @@ namespace Design_Assistant
                 {
                     TypedValue[] filterList = new TypedValue[]
                     {
-                    new TypedValue((int)DxfCode.LayerName, NSVLayers.NSVWall.ToString()),
+                    new TypedValue((int)DxfCode.LayerName, BRAVOTRALayers.BRAVOTRAWall.ToString()),
                     new TypedValue((int)DxfCode.Start, "LWPOLYLINE")
                     };
                     SelectionFilter filter = new SelectionFilter(filterList);
@@ -108,7 +108,7 @@ namespace Design_Assistant
                     foreach (Entity entity in allowedEntitiesPolylines)
                     {
                         Polyline polyline = entity as Polyline;
-                        // The enclosing wall is replaced by the NSVWall polyline that
+                        // The enclosing wall is replaced by the BRAVOTRAWall polyline that
                         // TryToFindPolylineMatch returns for it.
                         traceBoundaryPolyline = TryToFindPolylineMatch(polyline, tr);
                     }
@@ -149,7 +149,7 @@ namespace Design_Assistant
         }
 
         /// <summary>
-        /// Collects NSVSoffit polylines lying inside or crossing the wall outline. Returns null,
+        /// Collects BRAVOTRASoffit polylines lying inside or crossing the wall outline. Returns null,
         /// not an empty list, when the selection finds nothing.
         /// </summary>
         private static List<Polyline> GetSoffitsWithinWallPolyline(Polyline nSVWall)
@@ -165,7 +165,7 @@ namespace Design_Assistant
             SelectionFilter filter = new SelectionFilter(new TypedValue[]
             {
                 new TypedValue((int)DxfCode.Start, "LWPOLYLINE"),
-                new TypedValue((int)DxfCode.LayerName, NSVLayers.NSVSoffit.ToString())
+                new TypedValue((int)DxfCode.LayerName, BRAVOTRALayers.BRAVOTRASoffit.ToString())
             });
 
             Document doc = Application.DocumentManager.MdiActiveDocument;
@@ -192,7 +192,7 @@ namespace Design_Assistant
         }
 
         /// <summary>
-        /// Returns the first NSVWall polyline whose area and length agree with the given one to one
+        /// Returns the first BRAVOTRAWall polyline whose area and length agree with the given one to one
         /// decimal. It must also have a vertex within 0.1 of every vertex of the given polyline.
         /// </summary>
         private static Polyline TryToFindPolylineMatch(Polyline traceBoundaryPolyline, Transaction tr)
@@ -200,7 +200,7 @@ namespace Design_Assistant
             TypedValue[] filterlist = new TypedValue[]
             {
                     new TypedValue((int)DxfCode.Start, "LWPOLYLINE"),
-                    new TypedValue((int)DxfCode.LayerName, "NSVWall")
+                    new TypedValue((int)DxfCode.LayerName, "BRAVOTRAWall")
             };
             SelectionFilter filter = new SelectionFilter(filterlist);
 

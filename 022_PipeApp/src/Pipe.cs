@@ -4,7 +4,6 @@ using Autodesk.AutoCAD.DatabaseServices;
 using PelnoFen.Enums;
 using PelnoFen;
 using NSVLibUtils;
-using PelnoFen.CommonData;
 using Autodesk.AutoCAD.Geometry;
 using PipeScheduling;
 using Pipe;

@@ -3,7 +3,6 @@ using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.Geometry;
 using NSVLibUtils;
-using PelnoFen.Extensions;
 using PelnoFen.Enums;
 using QuikGraph;
 using System.Collections.Generic;

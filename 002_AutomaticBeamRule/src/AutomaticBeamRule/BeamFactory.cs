@@ -165,7 +165,7 @@ namespace AutomaticBeamRule
                 BlockTableRecord currentSpace = tr.GetObject(db.CurrentSpaceId, OpenMode.ForWrite) as BlockTableRecord;
                 foreach (Polyline p in polylines)
                 {
-                    p.Layer = BRAVOTRALayers.A_BEAM.ToString();
+                    p.Layer = NSVLayers.Beam.ToString();
                     // Color index 256 is ByLayer, so the beam takes its color from the beam layer.
                     p.ColorIndex = 256;
                     p.Transparency = new Autodesk.AutoCAD.Colors.Transparency(70);

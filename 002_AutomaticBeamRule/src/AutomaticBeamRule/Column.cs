@@ -176,7 +176,7 @@ namespace AutomaticBeamRule
                     foreach (Polyline columnPolyline in columnPolylines)
                     {
                         // styling
-                        columnPolyline.Layer = PelnoFen.Enums.NSVLayers.BEAMRULE.ToString();
+                        columnPolyline.Layer = PelnoFen.Enums.NSVLayers.Column.ToString();
                         columnPolyline.Transparency = new Autodesk.AutoCAD.Colors.Transparency(70);
                         columnPolyline.ColorIndex = 256;
                         var column = new Column(columnPolyline);

@@ -92,7 +92,7 @@ namespace AutomaticBeamRule
                             if (InputData.UseLineweight)
                             {
                                 Application.SetSystemVariable("LWDISPLAY", 1);
-                                LayerUtils.ChangeLineWeight("NSVWall", InputData.LineWeight);
+                                LayerUtils.ChangeLineWeight("BRAVOTRAWall", InputData.LineWeight);
                             }
                             var jigPendantSprinker = new JigPendantSprinkler(doc, _form.Sprinkler);
                             if (!jigPendantSprinker.Move())

@@ -68,13 +68,13 @@ namespace AutomaticBeamRule
                     }
                 }
 
-                // Unites every existing hatch on NSVLayout with the new coverage, erases the old
+                // Unites every existing hatch on BRAVOTRALayout with the new coverage, erases the old
                 // hatches and replaces them with a single merged hatch.
                 if (InputData.MergeHatches)
                 {
                     TypedValue[] filterType = new TypedValue[2];
                     filterType.SetValue(new TypedValue((int)DxfCode.Start, "HATCH"), 0);
-                    filterType.SetValue(new TypedValue((int)DxfCode.LayerName, "NSVLayout"), 1);
+                    filterType.SetValue(new TypedValue((int)DxfCode.LayerName, "BRAVOTRALayout"), 1);
                     // To apply the filter when selecting the geometry we assign a SelectionFilter object to an SelectionSet object. 
                     SelectionFilter filterX = new SelectionFilter(filterType);
                     // When the PromptSelectionResult object is generated we will loop through the qualifying geometry.
@@ -119,7 +119,7 @@ namespace AutomaticBeamRule
                             if (h != null)
                                 h.Erase();
                         }
-                        // When no NSVLayout hatch exists, the original coverage hatch is kept.
+                        // When no BRAVOTRALayout hatch exists, the original coverage hatch is kept.
                         hatch = reg.ToHatch(150, 150) as Hatch;
                     }
                 }

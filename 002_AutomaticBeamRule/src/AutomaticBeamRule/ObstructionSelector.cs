@@ -53,7 +53,7 @@ namespace AutomaticBeamRule
         private static List<Beam> SelectBeams(Transaction tr) //Method of select beams
         {
             ObjectIdCollection objectIds;
-            var layer = NSVLayers.Beams.ToString();
+            var layer = NSVLayers.Beam.ToString();
             objectIds = SelectObjects(layer);
             if (objectIds is null)
             {
@@ -80,7 +80,7 @@ namespace AutomaticBeamRule
             TypedValue[] filter =
             [
                 new TypedValue((int)DxfCode.Start, "LWPOLYLINE"),
-                new TypedValue((int)DxfCode.LayerName, NSVLayers.Walls.ToString()),
+                new TypedValue((int)DxfCode.LayerName, BRAVOTRALayers.BRAVOTRAWall.ToString()),
 
             ];
             SelectionFilter selFilter = new SelectionFilter(filter);
@@ -102,7 +102,7 @@ namespace AutomaticBeamRule
 
         private static List<Column> SelectColumns(Transaction tr)//Method of selecting columns
         {
-            var layer = NSVLayers.Columns.ToString();
+            var layer = NSVLayers.Column.ToString();
             var objectIds = SelectObjects(layer);
 
             if (objectIds is null)

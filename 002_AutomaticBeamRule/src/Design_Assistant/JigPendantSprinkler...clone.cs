@@ -50,9 +50,9 @@ namespace Design_Assistant
         {
             EntityAppender entAppender = new EntityAppender(_doc.Database);
             object orgLayer = Autodesk.AutoCAD.ApplicationServices.Core.Application.GetSystemVariable("CLAYER");
-            // New entities go to the NSVLayout layer during the jig. The finally block restores
+            // New entities go to the BRAVOTRALayout layer during the jig. The finally block restores
             // the user's layer on every exit, including the early returns.
-            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("CLAYER", "NSVLayout");
+            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("CLAYER", "BRAVOTRALayout");
             try
             {
                 bool check = false;

@@ -4,7 +4,7 @@ using Autodesk.AutoCAD.EditorInput;
 using PelnoFen;
 using System;
 using System.Collections.Generic;
-using static PelnoFen.Enums;
+using PelnoFen.Enums;
 
 namespace InsertNodeNumbering
 {

@@ -76,7 +76,7 @@ namespace DefineLayout
 
         }
         /// <summary>
-        /// Collects LWPOLYLINEs on layer "NSVSoffit" whose first segment midpoint lies inside the
+        /// Collects LWPOLYLINEs on layer "BRAVOTRASoffit" whose first segment midpoint lies inside the
         /// room region. An empty list is returned when the selection finds nothing.
         /// </summary>
         private static List<Polyline> FindSoffitsInRoom(RoomWalls roomWall)
@@ -87,7 +87,7 @@ namespace DefineLayout
             List<Polyline> soffitList = new List<Polyline>();
             TypedValue[] tvs = new TypedValue[2]
             {
-        new TypedValue((int)DxfCode.LayerName, "NSVSoffit"),
+        new TypedValue((int)DxfCode.LayerName, "BRAVOTRASoffit"),
 
         new TypedValue((int)DxfCode.Start, "LWPOLYLINE")
             };

@@ -348,14 +348,14 @@ namespace GardaVik.Beam
                 var ed = AcadApp.DocumentManager.MdiActiveDocument.Editor;
                 using (OpenCloseTransaction trans = doc.Database.TransactionManager.StartOpenCloseTransaction())
                 {
-                    // Only lines and lightweight polylines not on the NSVWall layer can be
+                    // Only lines and lightweight polylines not on the BRAVOTRAWall layer can be
                     // selected.
                     var scrollFilter = new SelectionFilter(new TypedValue[]
                     {
                       new TypedValue((int)DxfCode.Operator, "<and"),
                       new TypedValue((int)DxfCode.Start, "LINE,LWPOLYLINE"),
                       new TypedValue((int)DxfCode.Operator, "<not"),
-                      new TypedValue((int)DxfCode.LayerName, "NSVWall"),
+                      new TypedValue((int)DxfCode.LayerName, "BRAVOTRAWall"),
                       new TypedValue((int)DxfCode.Operator, "not>"),
                       new TypedValue((int)DxfCode.Operator, "and>"),
                     });

@@ -1,7 +1,7 @@
 using Autodesk.AutoCAD.Geometry;
 using Autodesk.AutoCAD.Runtime;
 using PelnoFen.Enums;
-using PelnoFen.Enums.NSVObjects;
+using PelnoFen.Enums.BRAVOTRAObjects;
 using StandardUtils.NSVObjects;
 
 namespace GardaVik.Objects

@@ -8,13 +8,12 @@ using GeometryExtensions;
 using GardaVik.XData;
 using NSVLibUtils;
 using NSVLibUtils.Welmebex;
-using PelnoFen.Enums.NSVObjects;
+using PelnoFen.Enums.BRAVOTRAObjects;
 using StandardUtils.NSVXData;
 using System;
 using System.Collections.Generic;
 using System.Drawing;
 using System.Linq;
-using static PelnoFen.Constants.Constants;
 using static GardaVik.Initiation;
 using ObjectUtils = NSVLibUtils.ObjectsUtils;
 
@@ -229,7 +228,7 @@ namespace GardaVik.Objects
         /// Nim values are stored multiplied by 25.4. The entity must already be in the database,
         /// because it is reopened by ObjectId.
         /// </summary>
-        private static void AddXData(PelnoFen.Enums.NSVObjects.ObjectType objType, Entity entity, double thickness, double elevation, PelnoFen.Enums.Unit unit)
+        private static void AddXData(PelnoFen.Enums.BRAVOTRAObjects.ObjectType objType, Entity entity, double thickness, double elevation, PelnoFen.Enums.Unit unit)
         {
             var db = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database;
             var convOrd = 1.0;

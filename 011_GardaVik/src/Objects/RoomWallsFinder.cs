@@ -79,7 +79,7 @@ namespace GardaVik.Objects
             var selectionFilter = new Autodesk.AutoCAD.EditorInput.SelectionFilter(new TypedValue[]
             {
                 new TypedValue((int)DxfCode.Start, "LWPOLYLINE"),
-                new TypedValue((int)DxfCode.LayerName, Enums.NSVLayers.Soffit.ToString())
+                new TypedValue((int)DxfCode.LayerName, Enums.BRAVOTRALayers.BRAVOTRASoffit.ToString())
             });
             var doc = Application.DocumentManager.MdiActiveDocument;
             var selected = doc.Editor.SelectCrossingPolygon(verticeCollection, selectionFilter);

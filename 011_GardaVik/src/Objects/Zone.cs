@@ -26,7 +26,7 @@ namespace GardaVik.Objects
         public Hatch IntermediateHatch, RestrictedHatch;
 
 
-        public Zone(Enums.Unit unit, NSVObjects.ObjectType type, Entity entity, StandardEdition standardEdition, StandardName standardName)
+        public Zone(Enums.Unit unit, Enums.BRAVOTRAObjects.ObjectType type, Entity entity, StandardEdition standardEdition, StandardName standardName)
         {
             InputData.Unit = unit;
             var db = Application.DocumentManager.MdiActiveDocument.Database;
@@ -41,9 +41,9 @@ namespace GardaVik.Objects
             }
             // A control sphere only gets a restricted circle centred on the entity, with no
             // intermediate zone.
-            if (type == NSVObjects.ObjectType.ControlSphere)
+            if (type == Enums.BRAVOTRAObjects.ObjectType.ControlSphere)
                 RestrictedRegion = new Circle((entity as Circle).Center, Vector3d.ZAxis, geometrics.RestricedOffset).ToRegion();
-            else if (geometrics.OffsetShape == NSVObjects.OffsetShape.Circular)
+            else if (geometrics.OffsetShape == Enums.BRAVOTRAObjects.OffsetShape.Circular)
             {
                 IntermediateRegion = OffsetCreator.Circular(entity as Circle, geometrics.IntermediateOffset);
                 RestrictedRegion = OffsetCreator.Circular(entity as Circle, geometrics.RestricedOffset);
@@ -66,7 +66,7 @@ namespace GardaVik.Objects
         /// Wall-aware version: it sets Structures from clones of the inputs and clips both zones
         /// against the wall.
         /// </summary>
-        public Zone(Enums.Unit unit, NSVObjects.ObjectType type, Entity entity, StandardEdition standardEdition, StandardName standardName, Polyline wallPl, System.Collections.Generic.List<Polyline> soffitStructures)
+        public Zone(Enums.Unit unit, Enums.BRAVOTRAObjects.ObjectType type, Entity entity, StandardEdition standardEdition, StandardName standardName, Polyline wallPl, System.Collections.Generic.List<Polyline> soffitStructures)
         {
 
             // Clones keep Structures apart from the caller's database objects.
@@ -83,9 +83,9 @@ namespace GardaVik.Objects
             {
                 throw e;
             }
-            if (type == NSVObjects.ObjectType.ControlSphere)
+            if (type == Enums.BRAVOTRAObjects.ObjectType.ControlSphere)
                 RestrictedRegion = new Circle((entity.Clone() as Circle).Center, Vector3d.ZAxis, geometrics.RestricedOffset).ToRegion();
-            else if (geometrics.OffsetShape == NSVObjects.OffsetShape.Trapizoidal)
+            else if (geometrics.OffsetShape == Enums.BRAVOTRAObjects.OffsetShape.Trapizoidal)
             {
                 // Trapezoids need a wall; without one the zone keeps empty regions and no hatches.
                 if(wallPl==null)
@@ -95,7 +95,7 @@ namespace GardaVik.Objects
                 IntermediateRegion = TrapizoidCreator.CreateTrapezoid((entity.Clone() as Polyline), geometrics.TrapizoidIntermediate.heightLength, geometrics.TrapizoidIntermediate.baseLength, InputData.Unit);
                 RestrictedRegion = TrapizoidCreator.CreateTrapezoid((entity.Clone() as Polyline), geometrics.TrapizoidRestricted.heightLength, geometrics.TrapizoidRestricted.baseLength, InputData.Unit);
             }
-            else if (geometrics.OffsetShape == NSVObjects.OffsetShape.Circular)
+            else if (geometrics.OffsetShape == Enums.BRAVOTRAObjects.OffsetShape.Circular)
             {
                 IntermediateRegion = OffsetCreator.Circular((entity.Clone() as Circle), geometrics.IntermediateOffset);
                 RestrictedRegion = OffsetCreator.Circular((entity.Clone() as Circle), geometrics.RestricedOffset);

@@ -6,6 +6,17 @@ namespace PelnoFen.Enums
     public enum AppsNames
     {
         AlarmCabling,
-        Other
+        Other,
+        NOR,
+        GruddNivLibV2,
+        NGN,
+        BRAVOTRALuid,
+        NSVTools_Commands,
+        DefineLayout,
+        PlanPrep,
+        BRAVOTRACoverageVisualizer,
+        Design_Assistant,
+        NSV,
+        VELRIVIO
     }
 }

@@ -18,6 +18,12 @@ namespace PelnoFen.Enums
         BRAVOTRA3dPipe,
         BRAVOTRAObjects = -1,
         BRAVOTRAConnections = 10,
-        BRAVOTRADesignArea
+        BRAVOTRADesignArea,
+        BRAVOTRAResults,
+        General,
+        Pendents,
+        Obstructions,
+        WetPipe,
+        DryPipe
     }
 }

@@ -13,6 +13,6 @@ namespace PelnoFen.Enums
         BRAVOTRAPipe,
         BRAVOTRACleanBlocks,
         BRAVOTRARetrieveEntity,
-
+        BRAVOTRA
     }
 }

@@ -10,6 +10,8 @@ namespace PelnoFen.Enums
         TopToBottom,
         BottomToTop,
         LeftToRight,
-        RightToLeft
+        RightToLeft,
+        Normal,
+        None
     }
 }

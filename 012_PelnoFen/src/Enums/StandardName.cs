@@ -7,6 +7,8 @@ namespace PelnoFen.Enums
     {
         NFPA13,
         NFPA13D,
-        NFPA13R
+        NFPA13R,
+        NFPA_13 = NFPA13, NFPA_13D = NFPA13D, NFPA_13R = NFPA13R,
+        Standard082
     }
 }

@@ -14,7 +14,7 @@ namespace Design_Assistant
     public static class FindWallsAndSoffit
     {
         /// <summary>
-        /// Returns the first NSVWall lightweight polyline whose region contains the picked point.
+        /// Returns the first BRAVOTRAWall lightweight polyline whose region contains the picked point.
         /// Throws if none is found.
         /// </summary>
         public static Polyline GetWallsAndSoffitbyClick(Point3d pickedPoint)
@@ -25,7 +25,7 @@ namespace Design_Assistant
             var filter = new SelectionFilter(new TypedValue[]
             {
                         new TypedValue((int) DxfCode.Start, "LWPOLYLINE"),
-                        new TypedValue((int) DxfCode.LayerName,NSVLayers.NSVWall.ToString())
+                        new TypedValue((int) DxfCode.LayerName,BRAVOTRALayers.BRAVOTRAWall.ToString())
             });
 
             var resultFinder = ed.SelectAll(filter);

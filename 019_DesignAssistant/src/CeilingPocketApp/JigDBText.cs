@@ -2,7 +2,7 @@ using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
 using Autodesk.AutoCAD.ApplicationServices;
-using static PelnoFen.Enums;
+using PelnoFen.Enums;
 
 
 

@@ -6,7 +6,7 @@ using Autodesk.AutoCAD.Geometry;
 using Design_Assistant.Sprinkler;
 using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.ApplicationServices.Core;
-using static PelnoFen.Enums;
+using PelnoFen.Enums;
 using Autodesk.AutoCAD.EditorInput;
 using System.Xml.Linq;
 using Autodesk.AutoCAD.Internal;

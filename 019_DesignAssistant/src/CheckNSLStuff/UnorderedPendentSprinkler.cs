@@ -4,7 +4,7 @@ using Autodesk.AutoCAD.Runtime;
 using Design_Assistant.Sprinkler;
 using System;
 using System.Collections.Generic;
-using static PelnoFen.Enums;
+using PelnoFen.Enums;
 
 namespace Design_Assistant.CheckNSLStuff
 {

@@ -4,7 +4,7 @@ using Design_Assistant.Sprinkler;
 
 using System;
 using System.Collections.Generic;
-using static PelnoFen.Enums;
+using PelnoFen.Enums;
 using Autodesk.AutoCAD.ApplicationServices.Core;
 using Autodesk.AutoCAD.Runtime;
 

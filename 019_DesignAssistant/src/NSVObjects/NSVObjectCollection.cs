@@ -7,7 +7,7 @@ using Autodesk.AutoCAD.Geometry;
 using GardaVik.Objects;
 using Application = Autodesk.AutoCAD.ApplicationServices.Core.Application;
 using Zone = GardaVik.Objects.Zone;
-using ObjectType = PelnoFen.Enums.NSVObjects.ObjectType;
+using ObjectType = PelnoFen.Enums.BRAVOTRAObjects.ObjectType;
 using PelnoFen.Enums;
 using Autodesk.AutoCAD.DatabaseServices;
 using Gile.AutoCAD.R20.Geometry;
@@ -60,7 +60,7 @@ namespace Design_Assistant.NSVObjects
           {
           // Every hidden entity must carry a parseable "type" in its xdata; one bad tag aborts the
           // whole pass.
-          var objectType = Enum.TryParse(XDataUtil.ReadXData(tran,entity.ObjectId,NSVRegAppNames.NSVentity.ToString(),"type"),out ObjectType objectType1);
+          var objectType = Enum.TryParse(XDataUtil.ReadXData(tran,entity.ObjectId,NSVRegAppNames.NSV_XDATA_3.ToString(),"type"),out ObjectType objectType1);
           if (!objectType)
             {
             tran.Commit();
@@ -116,7 +116,7 @@ namespace Design_Assistant.NSVObjects
       var       ed       = Application.DocumentManager.MdiActiveDocument.Editor;
       var       doc      = Application.DocumentManager.MdiActiveDocument.Database;
       var       filter = new SelectionFilter(new TypedValue[]
-                                           { new(0, "CIRCLE,LWPOLYLINE"), new(8, NSVLayers.NSVLayout), new(1001, NSVRegAppNames.NSVentity) });
+                                           { new(0, "CIRCLE,LWPOLYLINE"), new(8, NSVLayers.Objects), new(1001, NSVRegAppNames.NSV_XDATA_3) });
       var result = ed.SelectAll(filter);
       if (result.Status != PromptStatus.OK) return enties;
       using (var tran = doc.TransactionManager.StartTransaction())

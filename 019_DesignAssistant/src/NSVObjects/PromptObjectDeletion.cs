@@ -29,7 +29,7 @@ namespace Design_Assistant.NSVObjects
         {
         foreach (var invisbleEntity in invisbleEntities)
           {
-          var type = XDataUtil.ReadXData(trans,invisbleEntity.ObjectId,NSVRegAppNames.NSVentity.ToString(), "type");
+          var type = XDataUtil.ReadXData(trans,invisbleEntity.ObjectId,NSVRegAppNames.NSV_XDATA_3.ToString(), "type");
           DBText text = new();
           text.TextString = type;
           if (invisbleEntity is Polyline polyline) text.Position = polyline.Centroid();
@@ -76,7 +76,7 @@ namespace Design_Assistant.NSVObjects
       var doc = Application.DocumentManager.MdiActiveDocument.Database;
       // Unlike the zone collection, this filter does not require the entity xdata app, so any
       // hidden circle or polyline on the layer is shown.
-      var result = ed.SelectAll(new SelectionFilter(new[] {new TypedValue(0, "LWPOLYLINE,CIRCLE"),new TypedValue(8,"NSVLayout")})) ;
+      var result = ed.SelectAll(new SelectionFilter(new[] {new TypedValue(0, "LWPOLYLINE,CIRCLE"),new TypedValue(8,"Objects")})) ;
       if (result.Status != PromptStatus.OK)return  new List<Entity>();
 
       var entities =new List<Entity>();
@@ -104,7 +104,7 @@ namespace Design_Assistant.NSVObjects
       var promptSelectionOptions = new PromptSelectionOptions();
       promptSelectionOptions.MessageForAdding = "Selecte objects you want to delete: ";
       var selectionFilter = new SelectionFilter(new[]
-                                                { new TypedValue(0, "LWPOLYLINE,CIRCLE"), new TypedValue(8,"NSVLayout") });
+                                                { new TypedValue(0, "LWPOLYLINE,CIRCLE"), new TypedValue(8,"Objects") });
       var entityOptions=new PromptEntityOptions("\nSelect a defined object's boundary"){};
       entityOptions.SetRejectMessage("\nSelect object not valid!");
       entityOptions.AddAllowedClass(typeof(Polyline),true);
@@ -139,7 +139,7 @@ namespace Design_Assistant.NSVObjects
               {
               // The most recently picked entity is the reference for the similar search.
               var currentEntity = tran.GetObject(resultEntities[^1].ObjectId, OpenMode.ForWrite) as Curve;
-              var currentEntityReadXdata= XDataUtil.ReadXData(tran,currentEntity.ObjectId,NSVRegAppNames.NSVentity.ToString(),"type");
+              var currentEntityReadXdata= XDataUtil.ReadXData(tran,currentEntity.ObjectId,NSVRegAppNames.NSV_XDATA_3.ToString(),"type");
               var predicate =ed.SelectAll(selectionFilter);
               if (predicate.Status!=PromptStatus.OK)
                 {
@@ -149,7 +149,7 @@ namespace Design_Assistant.NSVObjects
                 foreach (var oID in predicate.Value.GetObjectIds())
                   {
                   var possible = tran.GetObject(oID, OpenMode.ForRead) as Curve;
-                  var possibleReadXdata= XDataUtil.ReadXData(tran,oID,NSVRegAppNames.NSVentity.ToString(),"type");
+                  var possibleReadXdata= XDataUtil.ReadXData(tran,oID,NSVRegAppNames.NSV_XDATA_3.ToString(),"type");
                   // Similar means the same area, compared exactly, and the same type tag; entities
                   // already in the set are not added twice.
                   if (possible.Area == currentEntity.Area  && possibleReadXdata == currentEntityReadXdata && !resultEntities.Any(item=>item.ObjectId==possible.ObjectId) )

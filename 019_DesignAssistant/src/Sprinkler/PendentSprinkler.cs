@@ -12,7 +12,6 @@ using Autodesk.AutoCAD.ApplicationServices.Core;
 using Application = Autodesk.AutoCAD.ApplicationServices.Core.Application;
 using Autodesk.AutoCAD.EditorInput;
 using GardaVik.Objects;
-using PelnoFen.Utilities;
 
 namespace Design_Assistant.Sprinkler;
 
@@ -160,7 +159,7 @@ public class PendentSprinkler : AbstractSprinkler
             {
                 foreach (var nsvObj in NSVObjects)
                 {
-                    if (nsvObj.ObjectType == NSVObjects.ObjectType.Obstacle)
+                    if (nsvObj.ObjectType == PelnoFen.Enums.BRAVOTRAObjects.ObjectType.Obstacle)
                     {
                         zonesCovered.Add(nsvObj);
                         continue;

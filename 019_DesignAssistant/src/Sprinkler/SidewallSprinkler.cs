@@ -103,7 +103,7 @@ public class SidewallSprinkler : AbstractSprinkler
             {
                 foreach (var nsvObj in NSVObjects)
                 {
-                    if (nsvObj.ObjectType == NSVObjects.ObjectType.Obstacle)
+                    if (nsvObj.ObjectType == PelnoFen.Enums.BRAVOTRAObjects.ObjectType.Obstacle)
                     {
                         zonesCovered.Add(nsvObj);
                         continue;

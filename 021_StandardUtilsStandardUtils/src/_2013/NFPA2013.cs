@@ -1,4 +1,4 @@
-using static StandardUtilities.Utilities.PelnoFen;
+using PelnoFen;
 using StandardUtils.StandardUtils._2013.NFPA13;
 using StandardUtils.StandardUtils._2013.NFPA13D;
 using StandardUtils.StandardUtils._2013.NFPA13R;

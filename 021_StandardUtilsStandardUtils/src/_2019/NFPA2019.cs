@@ -1,4 +1,5 @@
 using PelnoFen;
+using PelnoFen.Enums;
 using StandardUtils.StandardUtils._2019.NFPA13;
 
 namespace StandardUtils.StandardUtils._2019;

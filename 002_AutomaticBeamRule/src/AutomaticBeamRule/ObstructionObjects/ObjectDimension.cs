@@ -58,7 +58,7 @@ internal class ObjectDimension : IObjectDimension
         {
             // Any failure to read or parse the Thickness entry gives a thickness of 0, not an
             // exception.
-            thickness = double.Parse(XDataUtil.ReadXData(tr ,objEntity.ObjectId, NSVRegAppNames.NSVEPLGExchangeData.ToString(), "Thickness"));
+            thickness = double.Parse(XDataUtil.ReadXData(tr ,objEntity.ObjectId, NSVRegAppNames.NSV_XDATA_3.ToString(), "Thickness"));
             } 
         catch
         {
@@ -89,7 +89,7 @@ internal class ObjectDimension : IObjectDimension
         {
             try
             {
-                thickness = double.Parse(XDataUtil.ReadXData(tr ,objEntity.ObjectId, NSVRegAppNames.NSVEPLGExchangeData.ToString(), "Thickness"));
+                thickness = double.Parse(XDataUtil.ReadXData(tr ,objEntity.ObjectId, NSVRegAppNames.NSV_XDATA_3.ToString(), "Thickness"));
             } 
             catch
             {

@@ -13,7 +13,7 @@ using NSVLibUtils.Welmebex;
 using System;
 
 using AcadApp = Autodesk.AutoCAD.ApplicationServices.Core.Application;
-using ObjectType = PelnoFen.Enums.NSVObjects.ObjectType;
+using ObjectType = PelnoFen.Enums.BRAVOTRAObjects.ObjectType;
 
 namespace AutomaticBeamRule.ObstructionObjects;
 
@@ -156,7 +156,7 @@ internal class ObstructionObject
         double  useless = 0 ;
         try
         {
-            useless = double.Parse(XDataUtil.ReadXData(tr ,objEntity.ObjectId, NSVRegAppNames.NSVEPLGExchangeData.ToString(), "ToCeiling").ToString());
+            useless = double.Parse(XDataUtil.ReadXData(tr ,objEntity.ObjectId, NSVRegAppNames.NSV_XDATA_3.ToString(), "ToCeiling").ToString());
         }
         catch { return 0;}
         if (InputData.Unit != Unit.CENT)
@@ -216,7 +216,7 @@ internal class ObstructionObject
         {
             try
             {
-            useless = double.Parse(XDataUtil.ReadXData(tr ,objEntity.ObjectId, NSVRegAppNames.NSVEPLGExchangeData.ToString(), "ToCeiling").ToString());
+            useless = double.Parse(XDataUtil.ReadXData(tr ,objEntity.ObjectId, NSVRegAppNames.NSV_XDATA_3.ToString(), "ToCeiling").ToString());
             }
             catch {return 0;}
             finally{

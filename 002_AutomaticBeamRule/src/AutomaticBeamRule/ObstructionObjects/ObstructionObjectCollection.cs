@@ -16,7 +16,7 @@ using System.Collections.Generic;
 using System.Linq;
 
 using AcadApp = Autodesk.AutoCAD.ApplicationServices.Core.Application;
-using ObjectType = PelnoFen.Enums.NSVObjects.ObjectType;
+using ObjectType = PelnoFen.Enums.BRAVOTRAObjects.ObjectType;
 
 namespace AutomaticBeamRule.ObstructionObjects;
 
@@ -59,7 +59,7 @@ internal class ObstructionObjectCollection
         Database db = doc.Database;
 
         // Only lightweight polylines and circles on the obstruction layer are collected.
-        var filter = new SelectionFilter(new TypedValue[] { new TypedValue((int)DxfCode.Start, "LWPOLYLINE,CIRCLE"), new TypedValue((int)DxfCode.LayerName, NSVLayers.NSVObstructionLayer.ToString()) });
+        var filter = new SelectionFilter(new TypedValue[] { new TypedValue((int)DxfCode.Start, "LWPOLYLINE,CIRCLE"), new TypedValue((int)DxfCode.LayerName, NSVLayers.Objects.ToString()) });
 
         PromptSelectionResult selObjs = ed.SelectAll(filter);
 
@@ -78,7 +78,7 @@ internal class ObstructionObjectCollection
                 Entity myEntity = tr.GetObject(item, OpenMode.ForWrite) as Entity;
                 // Entities with no type entry, or one that is not a known ObjectType name, are
                 // skipped. The name match ignores case.
-                if (Enum.TryParse(XDataUtil.ReadXData(tr, item, NSVRegAppNames.NSVEPLGExchangeData.ToString(), "type"), true, out ObjectType Type))
+                if (Enum.TryParse(XDataUtil.ReadXData(tr, item, NSVRegAppNames.NSV_XDATA_3.ToString(), "type"), true, out ObjectType Type))
                 {
 
                     // These listed types are not treated as obstructions; every other parsed type

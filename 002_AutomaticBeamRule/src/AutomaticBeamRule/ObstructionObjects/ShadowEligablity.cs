@@ -5,7 +5,7 @@ using NSVLibUtils;
 
 using System;
 
-using ObjectType = PelnoFen.Enums.NSVObjects.ObjectType;
+using ObjectType = PelnoFen.Enums.BRAVOTRAObjects.ObjectType;
 
 namespace AutomaticBeamRule.ObstructionObjects;
 

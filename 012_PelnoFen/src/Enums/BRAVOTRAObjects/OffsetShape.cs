@@ -8,8 +8,10 @@ namespace PelnoFen.Enums.BRAVOTRAObjects
         None,
         Rectangular,
         Circular,
-        Trapizoid
-
+        Trapizoid,
+        Trapezoid = Trapizoid,
+        Trapizoidal = Trapizoid,
+        CIRCLE = Circular
     }
 
 }

@@ -26,7 +26,7 @@ public abstract class AbstractSprinkler : IDisposable
     public Region CoveredArea;
     public Region UncoveredArea;
     public BlockReference BlockRef { get; protected set; }
-    public Enums.SprinklerType SprinklerType { get; protected set; }
+    public PelnoFen.Enums.SprinklerType SprinklerType { get; protected set; }
     public double DeflectorToCeiling { get; set; }
     public Region InRoomPCA { get; protected set; }
     public Region OutOfRoomPCA { get; protected set; }

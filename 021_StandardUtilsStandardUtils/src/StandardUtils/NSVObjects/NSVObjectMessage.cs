@@ -1,5 +1,5 @@
 using PelnoFen.Enums;
-using PelnoFen.Enums.NSVObjects;
+using PelnoFen.Enums.BRAVOTRAObjects;
 using System;
 using System.Collections.Generic;
 using System.Linq;

@@ -1,4 +1,4 @@
-using static StandardUtilities.Utilities.PelnoFen;
+using PelnoFen;
 
 namespace StandardUtils.StandardUtils._2016.NFPA13R
 {

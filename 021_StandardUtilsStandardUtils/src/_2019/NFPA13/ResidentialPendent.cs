@@ -3,7 +3,7 @@ using NFPACalculations.Obstructions;
 using NFPACalculations.Standard_Data;
 using StandardUtils.Spacing;
 using System;
-using static PelnoFen.Enums;
+using PelnoFen.Enums;
 
 namespace StandardUtils.StandardUtils._2019.NFPA13
 {

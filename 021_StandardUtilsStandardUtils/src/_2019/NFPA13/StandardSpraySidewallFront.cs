@@ -2,7 +2,7 @@ using NFPACalculations.Enums;
 using NFPACalculations.Obstructions;
 using NFPACalculations.Standard_Data;
 using StandardUtils.Spacing;
-using static PelnoFen.Enums;
+using PelnoFen.Enums;
 
 namespace StandardUtils.StandardUtils._2019.NFPA13
 {

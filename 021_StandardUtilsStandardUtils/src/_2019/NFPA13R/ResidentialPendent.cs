@@ -7,7 +7,7 @@ using StandardUtils.StandardUtils._2019.NFPA13;
 using System;
 using System.ComponentModel.DataAnnotations;
 using System.Linq;
-using static PelnoFen.Enums;
+using PelnoFen.Enums;
 
 namespace StandardUtils.StandardUtils._2019.NFPA13R
 {

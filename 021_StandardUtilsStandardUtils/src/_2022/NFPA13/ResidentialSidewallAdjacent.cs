@@ -1,5 +1,5 @@
 using System;
-using static PelnoFen.Enums;
+using PelnoFen.Enums;
 
 namespace StandardUtils.StandardUtils._2022.NFPA13
 {

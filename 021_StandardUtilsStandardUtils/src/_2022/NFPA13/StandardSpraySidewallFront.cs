@@ -1,4 +1,4 @@
-using static PelnoFen.Enums;
+using PelnoFen.Enums;
 
 namespace StandardUtils.StandardUtils._2022.NFPA13
 {
