@@ -11,7 +11,6 @@ using InsertBlock;
 using GardaVik.Objects;
 using PelnoFen.Enums;
 using StandardUtils.NSVObjects;
-using StandardUtils.SettingsLibrary;
 using System;
 using System.Collections.Generic;
 using System.Linq;

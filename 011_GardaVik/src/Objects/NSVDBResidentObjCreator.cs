@@ -9,7 +9,6 @@ using GardaVik.XData;
 using NSVLibUtils;
 using NSVLibUtils.Welmebex;
 using PelnoFen.Enums.BRAVOTRAObjects;
-using StandardUtils.NSVXData;
 using System;
 using System.Collections.Generic;
 using System.Drawing;

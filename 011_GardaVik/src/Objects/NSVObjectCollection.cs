@@ -4,13 +4,11 @@ using Autodesk.AutoCAD.DatabaseServices;
 using Gile.AutoCAD.R20.Geometry;
 using GardaVik.Standards;
 using NSVLibUtils;
-using StandardUtils.MyExceptions;
 using System;
 using System.Collections.Generic;
 using System.Linq;
 using PelnoFen.Enums;
 using PelnoFen.Enums.BRAVOTRAObjects;
-using StandardUtils.NSVXData;
 using StandardUtils.NSVObjects;
 using Autodesk.AutoCAD.EditorInput;
 

@@ -1,6 +1,6 @@
 using System;
 using Autodesk.AutoCAD.ApplicationServices;
-using StandardUtils.NSVObjects;
+using StandardUtils.BRAVOTRAObjects;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Runtime;
 using PelnoFen;
@@ -30,10 +30,10 @@ namespace GardaVik.Objects
         {
             InputData.Unit = unit;
             var db = Application.DocumentManager.MdiActiveDocument.Database;
-            NSVObjectGeometrics geometrics;
+            BRAVOTRAObjectGeometrics geometrics;
             try
             {
-                geometrics = new NSVObjectGeometrics(unit, standardEdition, standardName, type);
+                geometrics = new BRAVOTRAObjectGeometrics(unit, standardEdition, standardName, type);
             }
             catch (System.Exception e)
             {
@@ -74,10 +74,10 @@ namespace GardaVik.Objects
             Structures.SoffitStructutes = soffitStructures.ConvertAll<Polyline>(item => { return (Polyline)item.Clone(); });
             InputData.Unit = unit;
             var db = Application.DocumentManager.MdiActiveDocument.Database;
-            NSVObjectGeometrics geometrics;
+            BRAVOTRAObjectGeometrics geometrics;
             try
             {
-                geometrics = new NSVObjectGeometrics(unit, standardEdition, standardName, type);
+                geometrics = new BRAVOTRAObjectGeometrics(unit, standardEdition, standardName, type);
             }
             catch (System.Exception e)
             {
@@ -92,8 +92,8 @@ namespace GardaVik.Objects
                     return;
                 // Height and base are passed into the parameter slots in swapped order: height
                 // goes to baseLength and base to heightLength.
-                IntermediateRegion = TrapizoidCreator.CreateTrapezoid((entity.Clone() as Polyline), geometrics.TrapizoidIntermediate.heightLength, geometrics.TrapizoidIntermediate.baseLength, InputData.Unit);
-                RestrictedRegion = TrapizoidCreator.CreateTrapezoid((entity.Clone() as Polyline), geometrics.TrapizoidRestricted.heightLength, geometrics.TrapizoidRestricted.baseLength, InputData.Unit);
+                IntermediateRegion = TrapizoidCreator.CreateTrapezoid((entity.Clone() as Polyline), geometrics.TrapizoidIntermediate.Length, geometrics.TrapizoidIntermediate.Width, InputData.Unit);
+                RestrictedRegion = TrapizoidCreator.CreateTrapezoid((entity.Clone() as Polyline), geometrics.TrapizoidRestricted.Length, geometrics.TrapizoidRestricted.Width, InputData.Unit);
             }
             else if (geometrics.OffsetShape == Enums.BRAVOTRAObjects.OffsetShape.Circular)
             {

@@ -21,6 +21,10 @@ namespace StandardUtils
     /// </summary>
     public enum RuleType
     {
-        non,CanIgnore, CanMitigate, BeamRuleTable,PendentRequired
+        non,CanIgnore, CanMitigate, BeamRuleTable,PendentRequired,
+        // Results that 002's and 019's own checks test for.
+        OutOfRules, NfpaSection18, ObstructionHeightLessThan450_8_6_4_3_2,
+        MaxHorizontalDistance38_8_6_1_2_1, Allowed, NotAllowed, Sprinkler_To_Wall,
+        Sprinkler_CentrelineColumn
     }
 }

@@ -37,10 +37,10 @@ namespace StandardUtils
 		/// Computes the obstruction clearance. This may permanently overwrite
 		/// StandardData.DeflectorToCeiling, which affects later calls.
 		/// </summary>
-		public static NFPAResult GetObstructionRule(IObstruction obstacle, bool isSoffitRuleApp = false)
+		public static NFPAResult GetObstructionRule(IObstruction obstacle, bool limitToObstructionProtection = false)
 		{
 			NFPAResult nfpaResult = new NFPAResult();
-			if (!isSoffitRuleApp)
+			if (!limitToObstructionProtection)
 			{
 				if (StandardData.SprinklerOrientation == SprinklerOrientation.Pendent)
 				{

@@ -70,9 +70,7 @@ namespace StandardUtils.StandardUtils._2016
                                     }
                                     else
                                     {
-                                        // Standard spray sidewall next to an adjacent obstruction
-                                        // is routed to the residential adjacent rules.
-                                        result = NFPA13.ResidentialSidewallAdjacent.NFPARule(obstruction, bValue);
+                                        result = StandardSpraySidewallAdjacent.NFPARule(obstruction, bValue);
                                     }
                                     break;
                                 }

@@ -92,9 +92,7 @@ internal class NFPA2019
                 }
                else
                 {
-                    // This is the standard-spray front class, not an NFPA13D one, so it uses a
-                    // different rule set.
-                    result = StandardSpraySidewallFront.NFPARule(obstruction, bValue);
+                    result = NFPA13D.ResidentialSidewallFront.NFPARule(obstruction, bValue);
                 }
 
                  break;

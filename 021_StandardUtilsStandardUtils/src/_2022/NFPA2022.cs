@@ -31,9 +31,9 @@ namespace StandardUtils.StandardUtils._2022
                             }
                             else
                             {
-                                // Under NFPA 13 a soffit counts as adjacent to a sidewall
-                                // sprinkler and every other obstruction as in front of it.
-                                if (obstruction.Type == ObstructionType.Soffit)
+                                // An adjacent soffit takes the adjacent rule; every other
+                                // obstruction is in front of the sprinkler.
+                                if (obstruction.Type == ObstructionType.AdjacentSoffit)
                                 {
                                     result = NFPA13.ExtendedCoverageSidewallAdjacent.NFPARule(obstruction, bValue);
                                 }
@@ -51,7 +51,7 @@ namespace StandardUtils.StandardUtils._2022
                             }
                             else
                             {
-                                if (obstruction.Type == ObstructionType.Soffit)
+                                if (obstruction.Type == ObstructionType.AdjacentSoffit)
                                 {
                                     result = NFPA13.ResidentialSidewallAdjacent.NFPARule(obstruction, bValue);
                                 }
@@ -68,7 +68,7 @@ namespace StandardUtils.StandardUtils._2022
                             }
                             else
                             {
-                                if (obstruction.Type == ObstructionType.Soffit)
+                                if (obstruction.Type == ObstructionType.AdjacentSoffit)
                                 {
                                     result = NFPA13.StandardSpraySidewallAdjacent.NFPARule(obstruction, bValue);
                                 }
@@ -100,9 +100,9 @@ namespace StandardUtils.StandardUtils._2022
                     }
                     else
                     {
-                        // NFPA 13D and 13R split the other way: a deep beam goes to the front
-                        // rule, and everything else, soffits included, goes to the adjacent rule.
-                        if (obstruction.Type == ObstructionType.DeepBeam)
+                        // NFPA 13D and 13R: a deep beam or a front soffit goes to the front rule,
+                        // and everything else goes to the adjacent rule.
+                        if (obstruction.Type == ObstructionType.DeepBeam || obstruction.Type == ObstructionType.FrontSoffit)
                         {
                             result = NFPA13D.ResidentialSidewallFront.NFPARule(obstruction, bValue);
                         }
@@ -120,7 +120,7 @@ namespace StandardUtils.StandardUtils._2022
                     }
                     else
                     {
-                        if (obstruction.Type == ObstructionType.DeepBeam)
+                        if (obstruction.Type == ObstructionType.DeepBeam || obstruction.Type == ObstructionType.FrontSoffit)
                         {
                             result = NFPA13R.ResidentialSidewallFront.NFPARule(obstruction, bValue);
                         }

@@ -15,9 +15,7 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using StandardUtils;
-using StandardUtils.Extension;
 
-using StandardUtils.NFPA.NFPA_2014;
 
 namespace AutomaticBeamRule.Models;
 

@@ -1,7 +1,5 @@
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
-using StandardUtils.NFPA.NFPA_2014;
-using StandardUtils.Extension;
 
 using System.Diagnostics.CodeAnalysis;
 

@@ -1,5 +1,6 @@
 using PelnoFen.Enums;
 using PelnoFen.Enums.BRAVOTRAObjects;
+using StandardUtils.BRAVOTRAObjects;
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -8,7 +9,7 @@ namespace StandardUtils.NSVObjects
 {
     /// <summary>
     /// Builds the display message for one object type once, at construction, from a fixed template
-    /// per type and the clearances computed by NSVObjectGeometrics for the same unit, standard and
+    /// per type and the clearances computed by BRAVOTRAObjectGeometrics for the same unit, standard and
     /// edition.
     /// </summary>
     public class NSVObjectMessage
@@ -17,7 +18,7 @@ namespace StandardUtils.NSVObjects
         private StandardEdition _standardEdition;
         private StandardName _standardName;
         private ObjectType _objectType;
-        private NSVObjectGeometrics _geometrics;
+        private BRAVOTRAObjectGeometrics _geometrics;
         private string _ceilingFanExceptionTable;
 
 
@@ -40,7 +41,7 @@ namespace StandardUtils.NSVObjects
             _standardEdition = standardEdition;
             _standardName = standardName;
             _objectType = type;
-            _geometrics = new NSVObjectGeometrics(unit, standardEdition, standardName, type);
+            _geometrics = new BRAVOTRAObjectGeometrics(unit, standardEdition, standardName, type);
             // The template dictionary must be built before FindMessage runs, because FindMessage
             // looks the type up in the MessageDictionary field rather than in a local.
             MessageDictionary = ConrstructMessageDict();
@@ -217,13 +218,13 @@ namespace StandardUtils.NSVObjects
         /// Replacement order matters only in that UNIT and TABLE_NUM go first; no placeholder value
         /// contains another placeholder, so the remaining replacements do not affect one another.
         /// </summary>
-        private ObjectMessage FindMessage(Unit unit,ObjectType type,string tableName,NSVObjectGeometrics geometrics)
+        private ObjectMessage FindMessage(Unit unit,ObjectType type,string tableName,BRAVOTRAObjectGeometrics geometrics)
         {
             ObjectMessage dictMessage = MessageDictionary[type];
             string title = dictMessage.Title;
             string content = dictMessage.Content;
-            // Any unit other than Inch is reported as metres.
-            string unitStr = unit == Unit.Inch ? "inch" : "m";
+            // Any unit other than Inch is reported as millimetres.
+            string unitStr = unit == Unit.Inch ? "inch" : "mm";
             content = content.Replace(UNIT, unitStr);
             content = content.Replace(TABLE_NUM,tableName);
             // Trapezoid clearances fill both front and side values: widths give side distances and
@@ -231,10 +232,10 @@ namespace StandardUtils.NSVObjects
             // intermediate-temperature text and the intermediate shape feeding the
             // ordinary-temperature text.
             if (geometrics.OffsetShape == OffsetShape.Trapizoid) {
-                content = content.Replace(INTERMIDIATE_SIDE_DIST, geometrics.TrapizoidRestricted.width.ToString());
-                content = content.Replace(INTERMIDIATE_FRONT_DIST, geometrics.TrapizoidRestricted.length.ToString());
-                content = content.Replace(ORDINARY_SIDE_DIST, geometrics.TrapizoidIntermediate.width.ToString());
-                content = content.Replace(ORDINARY_FRONT_DIST, geometrics.TrapizoidIntermediate.length.ToString());
+                content = content.Replace(INTERMIDIATE_SIDE_DIST, geometrics.TrapizoidRestricted.Width.ToString());
+                content = content.Replace(INTERMIDIATE_FRONT_DIST, geometrics.TrapizoidRestricted.Length.ToString());
+                content = content.Replace(ORDINARY_SIDE_DIST, geometrics.TrapizoidIntermediate.Width.ToString());
+                content = content.Replace(ORDINARY_FRONT_DIST, geometrics.TrapizoidIntermediate.Length.ToString());
             }
             else {
                 // Non-trapezoid shapes have a single offset per temperature class, so only the

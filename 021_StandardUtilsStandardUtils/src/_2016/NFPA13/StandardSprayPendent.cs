@@ -23,7 +23,7 @@ namespace StandardUtils.StandardUtils._2016.NFPA13
         private static bool CanIgnore(IObstruction obstruction, double b, out NFPAResult result)
         {
             result = new NFPAResult()
-                        { NFPA_Section = "Fig 8.6.5.1.2(c)", A = 0, RuleType = StandardUtils.RuleType.CanIgnore };
+                        { NFPA_Section = "Fig 8.6.5.1.2(c)", A = 0, RuleType = global::StandardUtils.RuleType.CanIgnore };
 
             if (StandardData.Unit == Unit.Imperial)
             {

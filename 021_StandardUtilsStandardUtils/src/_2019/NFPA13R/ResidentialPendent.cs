@@ -1,8 +1,3 @@
-using NFPACalculations.Enums;
-using NFPACalculations.Obstructions;
-using NFPACalculations.Standard_Data;
-using NFPACalculations.StandardUtils.NFPA_13._2019.UtilsMethods;
-using StandardUtils.Spacing;
 using StandardUtils.StandardUtils._2019.NFPA13;
 using System;
 using System.ComponentModel.DataAnnotations;

@@ -1,7 +1,3 @@
-using NFPACalculations.Enums;
-using NFPACalculations.Obstructions;
-using NFPACalculations.Standard_Data;
-using StandardUtils.Spacing;
 using PelnoFen.Enums;
 
 namespace StandardUtils.StandardUtils._2019.NFPA13R
