@@ -374,7 +374,7 @@ namespace CeilingApps {
 						resultMessage = $"The sprinkler is installed below the soffit level; in accordance with Table \u200A{tableSection}, the sidewall sprinkler shall be installed a minimum of 4 ft from the soffit. {Environment.NewLine}";
 					else if(soffit.Width <= 24 && soffit.Depth <= 24) {
 						A = 0;
-						resultSection = $"{{resultSection}}";
+						resultSection = tableSection ?? "";
 						resultMessage = $"In accordance with Figure \u200A{tableSection}, no additional protection is required for the area under the soffit." +
 							$" Remember that the distance between the sprinkler and the wall behind the soffit shall not exceed half of the maximum allowable distance between sprinklers per the manufacturer's listing.{Environment.NewLine}";
 					} else {
@@ -393,7 +393,7 @@ namespace CeilingApps {
 						resultMessage = $"The sprinkler is installed below the soffit level; therefore, no additional protection is required for the area under the soffit." +
 							$" Remember that the distance between the sprinkler and the wall behind the soffit shall not exceed half of the maximum allowable distance between sprinklers per the manufacturer's listing.{Environment.NewLine}";
 					else {
-						resultSection = $"{{resultSection}}";
+						resultSection = tableSection ?? "";
 						// For an adjacent soffit the B limit is 17.5 in, higher than the front
 						// limit.
 						if(B > 17.5)

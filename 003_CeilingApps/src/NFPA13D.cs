@@ -261,14 +261,11 @@ namespace CeilingApps
                     }
                     break;
                 case PelnoFen.Enums.ObstructionType.Front:
-                    // A later if statement replaces the "below soffit" text, so for distances of
-                    // zero or less the final message comes from the table branch.
                     if (distanceBetweenDistanceToObstructionAndSprinkler <= 0)
                     {
                         completeMessage = "The sprinkler is installed below the soffit level; therefore, no additional protection is required for the area under the soffit. Remember that the distance between the sprinkler and the wall behind the soffit shall not exceed half of the maximum allowable distance between sprinklers per the manufacturer's listing.\r\n";
                     }
-
-                    if (distanceBetweenDistanceToObstructionAndSprinkler > 350)
+                    else if (distanceBetweenDistanceToObstructionAndSprinkler > 350)
                     {
                         completeMessage = "According to " + rule + ", there is no value for A” when “B” exceeds 350 mm., so the area under the soffit must be protected. (E.g., by installing a pendent sprinkler under the soffit.) ";
                     }
