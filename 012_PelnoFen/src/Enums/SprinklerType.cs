@@ -12,6 +12,9 @@ namespace PelnoFen.Enums
         ESFR,
         CMSA,
 
+        // Kinds of their own, each a separate case where it is used.
+        Custom, ORC, ECSR, Upright, Chandelier, OpenShower, OpenSprinkler, ELO, TY3226B, TY3226E,
+
         // Other spellings of the five kinds. Sidewall, Pendent and Horizontal are how 019's
         // ceiling-pocket form stores Extended Coverage, Residential and Standard Spray (its stored
         // indexes are 0, 1, 2); the EC_/Quartz_/SSU_ names give 019's spacing tables the same lists
@@ -25,9 +28,6 @@ namespace PelnoFen.Enums
         StandardSpray = Standard, Horizontal = Standard, Quartz_Sidewall = Standard,
         Quartz_Pendent = Standard, X5 = Standard,
         QuickResponseESFR = ESFR, EsferK700 = ESFR, SSU_Pendent = ESFR, Mandarin = ESFR,
-        ControlMode = CMSA, SSU_Quartz_Pendent = CMSA, Quantum = CMSA,
-
-        // Kinds of their own, each a separate case where it is used.
-        Custom, ORC, ECSR, Upright, Chandelier, OpenShower, OpenSprinkler, ELO, TY3226B, TY3226E
+        ControlMode = CMSA, SSU_Quartz_Pendent = CMSA, Quantum = CMSA
     }
 }

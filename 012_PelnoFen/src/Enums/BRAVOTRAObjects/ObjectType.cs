@@ -22,6 +22,14 @@ namespace PelnoFen.Enums.BRAVOTRAObjects
         Truss,
         Joist,
 
+        // Kinds of their own: 011's door opening and control sphere, 019's layout objects, 002's
+        // exchange-data and equipment kinds.
+        DoorOpening, ControlSphere, Sprinkler, Obstacle, ClearArea, AnyObject, DrycoterminusArea,
+        T_ACOUSTIC, T_WINDOW, T_SECONDLAW, T_SKYLIGHTE, T_RELATEDOBJECTS, T_MEP, Machine,
+        Chimney, RectangularAnchor, CircularAnchor, ReactangularDuct, RectangularAirConditiong,
+        CircularHighCapacityCoolingTower, CircularLowCapacityCoolingTower,
+        RectangularHighCapacityCoolingTower, RectangularLowCapacityCoolingTower,
+
         // The same sixteen kinds as 011's object form, 021's object messages and 021's clearance
         // table name them (the clearance table's circular, rectangular and trapezoid kinds match
         // the form's circles, rectangles and wall-mounted pieces).
@@ -45,14 +53,6 @@ namespace PelnoFen.Enums.BRAVOTRAObjects
         FIREPLACE_RECESSED = RecessedFirePlace, RecessedFireplace = RecessedFirePlace,
         TrapezoidalSmall = RecessedFirePlace,
         FIREPLACE_OPEN = OpenFirePlace, OpenFireplace = OpenFirePlace, MediumSize = OpenFirePlace,
-        CABLE_TRAY = CableTray, PIPE = Pipe, TEE_TRUSS = Truss, TEE_JOIST = Joist,
-
-        // Kinds of their own: 011's door opening and control sphere, 019's layout objects, 002's
-        // exchange-data and equipment kinds.
-        DoorOpening, ControlSphere, Sprinkler, Obstacle, ClearArea, AnyObject, DrycoterminusArea,
-        T_ACOUSTIC, T_WINDOW, T_SECONDLAW, T_SKYLIGHTE, T_RELATEDOBJECTS, T_MEP, Machine,
-        Chimney, RectangularAnchor, CircularAnchor, ReactangularDuct, RectangularAirConditiong,
-        CircularHighCapacityCoolingTower, CircularLowCapacityCoolingTower,
-        RectangularHighCapacityCoolingTower, RectangularLowCapacityCoolingTower
+        CABLE_TRAY = CableTray, PIPE = Pipe, TEE_TRUSS = Truss, TEE_JOIST = Joist
     }
 }

@@ -1,0 +1,105 @@
+using PelnoFen.Enums;
+using StandardUtils;
+using Xunit;
+
+namespace NSV.Tests;
+
+/// <summary>An obstruction as the callers hand it to the rules: a size and a kind.</summary>
+public class Obstruction : IObstruction
+{
+    public double Width { get; set; }
+    public double Depth { get; set; }
+    public ObstructionType Type { get; set; }
+}
+
+// The rules read one static StandardData, so every test that sets it runs in this collection.
+[Collection("StandardData")]
+public class StandardUtilsTests
+{
+    static NFPAResult Rule(StandardEdition edition, StandardName name, SprinklerType type,
+        SprinklerOrientation orientation, ObstructionType soffit, Unit unit = Unit.Metric)
+    {
+        // A 1000 mm wide soffit 300 mm deep, the deflector 200 mm below the ceiling: B = 100 mm.
+        Standard.SetStandardData(200, orientation, unit, edition, name, type);
+        var obstruction = new Obstruction { Width = 1000, Depth = 300, Type = soffit };
+        return Standard.GetObstructionRule(obstruction, limitToObstructionProtection: true);
+    }
+
+    // The three soffit calculators of 003 (NFPA 13, 13D, 13R) ask the rules for a soffit in front
+    // of or beside a sidewall head, each with its own spelling of the soffit kind.
+    [Theory]
+    [InlineData(StandardName.NFPA13, SprinklerType.StandardSpray, ObstructionType.FrontSoffit, "Table 11.3.6.1.3(a)", 1800)]
+    [InlineData(StandardName.NFPA13D, SprinklerType.Residential, ObstructionType.Front, "Table 8.2.5.4.2(a)", 3600)]
+    [InlineData(StandardName.NFPA13R, SprinklerType.Residential, ObstructionType.Adjacent, "Table 6.4.6.3.7.2(b)", 1200)]
+    public void ASoffitTakesItsStandardsFrontOrAdjacentTable(StandardName name, SprinklerType type,
+        ObstructionType soffit, string table, double a)
+    {
+        var result = Rule(StandardEdition.Year2022, name, type, SprinklerOrientation.Sidewall, soffit);
+
+        Assert.Equal(RuleType.BeamRuleTable, result.RuleType);
+        Assert.Equal(a, result.A);
+        Assert.Equal($"{table}\nB = 100 mm\nA ≥ {a} mm", result.NFPA_Section);
+    }
+
+    // Each edition sends a soffit beside a sidewall head to its own table for that head.
+    [Theory]
+    [InlineData(StandardEdition._2013, StandardName.NFPA13, SprinklerType.StandardSpray, ObstructionType.AdjacentSoffit, "Table 8.7.5.1.4", 457.2)]
+    [InlineData(StandardEdition._2016, StandardName.NFPA13, SprinklerType.StandardSpray, ObstructionType.AdjacentSoffit, "Table 8.7.5.1.4", 450)]
+    [InlineData(StandardEdition._2019, StandardName.NFPA13, SprinklerType.StandardSpray, ObstructionType.AdjacentSoffit, "Table 11.3.6.1.4", 1200)]
+    [InlineData(StandardEdition._2019, StandardName.NFPA13D, SprinklerType.Residential, ObstructionType.FrontSoffit, "Table 8.2.5.4.2(a)", 3600)]
+    [InlineData(StandardEdition._2025, StandardName.NFPA13, SprinklerType.StandardSpray, ObstructionType.AdjacentSoffit, "Table 11.3.6.1.4(a)", 1200)]
+    public void TheEditionPicksItsRule(StandardEdition edition, StandardName name, SprinklerType type,
+        ObstructionType soffit, string table, double a)
+    {
+        var result = Rule(edition, name, type, SprinklerOrientation.Sidewall, soffit);
+
+        Assert.Equal(a, result.A);
+        Assert.StartsWith(table + "\n", result.NFPA_Section);
+    }
+
+    // 002's beams under a pendent head: the rule measures B from 25 mm below the ceiling, then
+    // ignores a narrow beam, takes (D - 200) + B for a middling one and the table for a wide one.
+    [Theory]
+    [InlineData(500, RuleType.CanIgnore, 0, "Fig 10.2.7.2(c)\nD ≤ 600 mm\nNo Protection required under obstruction!")]
+    [InlineData(740, RuleType.CanMitigate, 640, "Fig 10.2.7.2(b) and A≥ (D-200) + B\nD = 740 mm\nB = 100 mm\nA ≥ (740- 200) + 100 mm\nA ≥ 640 mm")]
+    [InlineData(1000, RuleType.BeamRuleTable, 600, "Table 10.2.7.2(b)\nB = 100 mm\nA ≥ 600 mm")]
+    public void ABeamOverAPendentHeadGetsItsAValue(double width, RuleType rule, double a, string section)
+    {
+        Standard.SetStandardData(300, SprinklerOrientation.Pendent, Unit.Metric, StandardEdition._2022,
+            StandardName.NFPA13, SprinklerType.StandardSpray);
+        var beam = new Obstruction { Width = width, Depth = 125, Type = ObstructionType.StandardBeam };
+
+        var result = Standard.GetObstructionRule(beam, false);
+
+        Assert.Equal(rule, result.RuleType);
+        Assert.Equal(a, result.A);
+        Assert.Equal(section, result.NFPA_Section);
+    }
+
+    // 019's small-room check: a standard spray room at 20.9 m² a head and 4.6 m spacing, up to
+    // 74 m² (74.3 m² in 2013); the answer counts the heads the room needs. (019 sets standard
+    // spray as Horizontal.)
+    [Theory]
+    [InlineData(StandardEdition._2013, 74.2, true, "3.3.6", "8.6.2.1.2.1", 4)]
+    [InlineData(StandardEdition._2019, 60, true, "3.3.38", "10.2.4.1.2.1", 3)]
+    [InlineData(StandardEdition._2019, 74.2, false, null, null, 0)]
+    public void TheSmallRoomRuleCountsTheHeadsOfASmallRoom(StandardEdition edition, double squareMetres,
+        bool applies, string compartment, string section, int heads)
+    {
+        Standard.SetStandardData(100, SprinklerOrientation.Pendent, Unit.Metric, edition,
+            StandardName.NFPA13, SprinklerType.Horizontal);
+
+        var rule = new SmallRoomRule(squareMetres * 1000000, "20.9", "4.6");
+
+        Assert.Equal(applies, rule.IsApplicable);
+        if (!applies)
+        {
+            Assert.Empty(rule.Result);
+            return;
+        }
+        var text = rule.Result["Small Room Rule"];
+        Assert.StartsWith($"The area of the room is {squareMetres} m².", text);
+        Assert.Contains($"according to NFPA 13 {compartment},", text);
+        Assert.EndsWith($"requirements of section {section}, the minimum number of sprinkler(s) to protect this room is :{heads}", text);
+    }
+}
