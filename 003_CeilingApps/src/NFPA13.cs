@@ -378,7 +378,7 @@ namespace CeilingApps {
 						resultMessage = $"In accordance with Figure \u200A{tableSection}, no additional protection is required for the area under the soffit." +
 							$" Remember that the distance between the sprinkler and the wall behind the soffit shall not exceed half of the maximum allowable distance between sprinklers per the manufacturer's listing.{Environment.NewLine}";
 					} else {
-						resultSection = $"Table 8.7.5.1.3";
+						resultSection = tableSection ?? "";
 						// For a front soffit, the largest B with a table value is 14 in.
 						if(B > 14)
 							resultMessage = $"According to Table \u200A{tableSection}, there is no value for \"A\" when \"B\" exceeds 14 in., so the area under the soffit must be protected. (E.g., by installing a pendent sprinkler under the soffit.)";
@@ -435,7 +435,7 @@ namespace CeilingApps {
 						resultMessage = $"In accordance with {tableSection}, no additional protection is required for the area under the soffit." +
 							$" Remember that the distance between the sprinkler and the wall behind the soffit shall not exceed half of the maximum allowable distance between sprinklers per the manufacturer's listing.{Environment.NewLine}";
 					} else {
-						resultSection = $"Table 8.7.5.1.3";
+						resultSection = tableSection ?? "";
 						// For a front soffit, the largest B with a table value is 350 mm.
 						if(B > 350)
 							resultMessage = $"According to {tableSection}, there is no value for \"A\" when \"B\" exceeds 350 mm., so the area under the soffit must be protected. (E.g., by installing a pendent sprinkler under the soffit.)";

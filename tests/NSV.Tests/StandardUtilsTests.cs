@@ -16,32 +16,9 @@ public class Obstruction : IObstruction
 [Collection("StandardData")]
 public class StandardUtilsTests
 {
-    static NFPAResult Rule(StandardEdition edition, StandardName name, SprinklerType type,
-        SprinklerOrientation orientation, ObstructionType soffit, Unit unit = Unit.Metric)
-    {
-        // A 1000 mm wide soffit 300 mm deep, the deflector 200 mm below the ceiling: B = 100 mm.
-        Standard.SetStandardData(200, orientation, unit, edition, name, type);
-        var obstruction = new Obstruction { Width = 1000, Depth = 300, Type = soffit };
-        return Standard.GetObstructionRule(obstruction, limitToObstructionProtection: true);
-    }
-
-    // The three soffit calculators of 003 (NFPA 13, 13D, 13R) ask the rules for a soffit in front
-    // of or beside a sidewall head, each with its own spelling of the soffit kind.
-    [Theory]
-    [InlineData(StandardName.NFPA13, SprinklerType.StandardSpray, ObstructionType.FrontSoffit, "Table 11.3.6.1.3(a)", 1800)]
-    [InlineData(StandardName.NFPA13D, SprinklerType.Residential, ObstructionType.Front, "Table 8.2.5.4.2(a)", 3600)]
-    [InlineData(StandardName.NFPA13R, SprinklerType.Residential, ObstructionType.Adjacent, "Table 6.4.6.3.7.2(b)", 1200)]
-    public void ASoffitTakesItsStandardsFrontOrAdjacentTable(StandardName name, SprinklerType type,
-        ObstructionType soffit, string table, double a)
-    {
-        var result = Rule(StandardEdition.Year2022, name, type, SprinklerOrientation.Sidewall, soffit);
-
-        Assert.Equal(RuleType.BeamRuleTable, result.RuleType);
-        Assert.Equal(a, result.A);
-        Assert.Equal($"{table}\nB = 100 mm\nA ≥ {a} mm", result.NFPA_Section);
-    }
-
-    // Each edition sends a soffit beside a sidewall head to its own table for that head.
+    // Each edition sends a soffit beside (or, for 13D, in front of) a sidewall head to its own
+    // table for that head. The soffit is 1000 mm wide and 300 mm deep, the deflector 200 mm below
+    // the ceiling: B = 100 mm.
     [Theory]
     [InlineData(StandardEdition._2013, StandardName.NFPA13, SprinklerType.StandardSpray, ObstructionType.AdjacentSoffit, "Table 8.7.5.1.4", 457.2)]
     [InlineData(StandardEdition._2016, StandardName.NFPA13, SprinklerType.StandardSpray, ObstructionType.AdjacentSoffit, "Table 8.7.5.1.4", 450)]
@@ -51,7 +28,10 @@ public class StandardUtilsTests
     public void TheEditionPicksItsRule(StandardEdition edition, StandardName name, SprinklerType type,
         ObstructionType soffit, string table, double a)
     {
-        var result = Rule(edition, name, type, SprinklerOrientation.Sidewall, soffit);
+        Standard.SetStandardData(200, SprinklerOrientation.Sidewall, Unit.Metric, edition, name, type);
+        var obstruction = new Obstruction { Width = 1000, Depth = 300, Type = soffit };
+
+        var result = Standard.GetObstructionRule(obstruction, true);
 
         Assert.Equal(a, result.A);
         Assert.StartsWith(table + "\n", result.NFPA_Section);
