@@ -11,6 +11,7 @@ using System.Net.Http;
 using System.Reflection;
 using System.Windows.Forms;
 
+[assembly: CommandClass(typeof(NorbeDor.SprinklerActivator.Activator))]
 
 namespace NorbeDor.SprinklerActivator
 {
@@ -66,7 +67,7 @@ namespace NorbeDor.SprinklerActivator
                 
                 
             }
-            catch (Exception ex)
+            catch (System.Exception ex)
             {
                 // Any failure from the checks or forms is reported here and does not stop the
                 // plugin from loading.

@@ -10,7 +10,6 @@ using PelnoFen.Enums;
 using ExcelApp = Microsoft.Office.Interop.Excel;
 using Autodesk.AutoCAD.Geometry;
 using System.Text;
-using NorbeDor.LicenseValidator;
 using System.Windows.Forms;
 using Autodesk.AutoCAD.Windows;
 
