@@ -28,11 +28,10 @@ internal sealed partial class Settings : ApplicationSettingsBase
     }
 
     /// <summary>The update service's address; by default on this machine.</summary>
-    [UserScopedSetting]
+    [ApplicationScopedSetting]
     [DefaultSettingValue("http://127.0.0.1:8719/")]
     public string updateServiceUrl
     {
         get => (string)this[nameof(updateServiceUrl)];
-        set => this[nameof(updateServiceUrl)] = value;
     }
 }

@@ -1,0 +1,89 @@
+using System.Diagnostics;
+using Microsoft.Win32;
+using Xunit;
+
+namespace NSV.Tests;
+
+/// <summary>The activator (013) and the NorbeDor library (024): the licence refusal on load, BRAVOTRAActivate, BRAVOTRAUpdate.</summary>
+public class NorbeDorTests
+{
+    // On load the licence manager refuses: ResponseForm (its only button okButton) shows, then InstallerForm (closeButton).
+    private const string RefusedOnLoad = "DIALOG click okButton\nDIALOG click closeButton\n";
+
+    private static void AssertEveryDialogLineFoundItsForm(string output)
+    {
+        Assert.DoesNotContain("(no control named", output);
+        Assert.DoesNotContain("(no dialog is open)", output);
+        Assert.DoesNotContain("closed by the input", output);
+    }
+
+    [Fact]
+    public void LoadWithoutLicenceShowsResponseFormThenInstallerForm()
+    {
+        var output = HostSession.Run(RefusedOnLoad + "DIALOG click okButton\n");
+        var loaded = output.IndexOf("Loaded NSV.dll.");
+        Assert.True(loaded > output.IndexOf("DIALOG click closeButton"), output);
+        Assert.DoesNotContain("Error initialising", output);
+        // Both forms are closed once the plug-in has loaded.
+        Assert.Contains("(no dialog is open)", output.Substring(loaded));
+        AssertEveryDialogLineFoundItsForm(output.Substring(0, loaded));
+    }
+
+    [Fact]
+    public void ActivateWithoutLicenceOpensInstallerForm()
+    {
+        var output = HostSession.Run(RefusedOnLoad + "BRAVOTRAActivate\nDIALOG click closeButton\n");
+        Assert.Contains("Command: BRAVOTRAActivate\nDIALOG click closeButton", output.Replace("\r", ""));
+        Assert.DoesNotContain("already licensed", output);
+        AssertEveryDialogLineFoundItsForm(output);
+    }
+
+    [Fact]
+    public void UpdateReportsANewerVersionOrUpToDate()
+    {
+        var folder = HostSession.NewFolder();
+        var versionFile = Path.Combine(folder, "version.txt");
+        using (StartUpdateService(versionFile))
+        {
+            File.WriteAllText(versionFile, "1.0.0.0\n");
+            var upToDate = HostSession.Run(RefusedOnLoad + "BRAVOTRAUpdate\n");
+            Assert.Contains("[MessageBox] Check Update: BRAVOTRA Sprinkler Module is up to date", upToDate);
+
+            File.WriteAllText(versionFile, "2.3.1\n");
+            var newer = HostSession.Run(RefusedOnLoad + "BRAVOTRAUpdate\nDIALOG click okButton\n");
+            Assert.DoesNotContain("up to date", newer);
+            Assert.DoesNotContain("Unhandled exception", newer);
+            AssertEveryDialogLineFoundItsForm(newer);
+            Assert.Equal("2.3.1", Registry.GetValue(@"HKEY_CURRENT_USER\SOFTWARE\SmKMS", "lastVersionNotify", null));
+        }
+    }
+
+    /// <summary>Starts the update service stand-in at the plug-in's default address (waiting while another run holds it);
+    /// it stops when disposed.</summary>
+    private static IDisposable StartUpdateService(string versionFile)
+    {
+        var exe = Path.Combine(HostSession.Root, "bin", "UpdateService.exe");
+        for (var tries = 0; ; tries++)
+        {
+            var p = Process.Start(new ProcessStartInfo("mono", $"\"{exe}\" \"{versionFile}\"")
+            {
+                RedirectStandardInput = true, RedirectStandardOutput = true, RedirectStandardError = true, UseShellExecute = false,
+            });
+            var first = p.StandardOutput.ReadLine();
+            if (first != null && first.StartsWith("Serving")) return new Service(p);
+            p.WaitForExit();
+            if (tries == 30) throw new InvalidOperationException("The update service did not start: " + p.StandardError.ReadToEnd());
+            Thread.Sleep(2000);
+        }
+    }
+
+    private sealed class Service(Process process) : IDisposable
+    {
+        public void Dispose()
+        {
+            process.StandardInput.Close();
+            if (!process.WaitForExit(10000)) process.Kill();
+            process.Dispose();
+        }
+    }
+}
