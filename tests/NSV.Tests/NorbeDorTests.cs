@@ -49,12 +49,13 @@ public class NorbeDorTests
             var upToDate = HostSession.Run(RefusedOnLoad + "BRAVOTRAUpdate\n");
             Assert.Contains("[MessageBox] Check Update: BRAVOTRA Sprinkler Module is up to date", upToDate);
 
-            File.WriteAllText(versionFile, "2.3.1\n");
+            var newest = $"2.3.{Environment.TickCount & 0xffff}";
+            File.WriteAllText(versionFile, newest + "\n");
             var newer = HostSession.Run(RefusedOnLoad + "BRAVOTRAUpdate\nDIALOG click okButton\n");
             Assert.DoesNotContain("up to date", newer);
             Assert.DoesNotContain("Unhandled exception", newer);
             AssertEveryDialogLineFoundItsForm(newer);
-            Assert.Equal("2.3.1", Registry.GetValue(@"HKEY_CURRENT_USER\SOFTWARE\SmKMS", "lastVersionNotify", null));
+            Assert.Equal(newest, Registry.GetValue(@"HKEY_CURRENT_USER\SOFTWARE\SmKMS", "lastVersionNotify", null));
         }
     }
 
