@@ -1,0 +1,87 @@
+using Autodesk.AutoCAD.ApplicationServices;
+using Autodesk.AutoCAD.DatabaseServices;
+using PelnoFen.Enums;
+
+namespace NorbeDor;
+
+/// <summary>
+/// The library's set-up of the active drawing for one app, called at the start of each of its commands: it
+/// adds the layers that the app's commands draw on, make current, change or select from, and registers the
+/// application names under which they write XData. What the drawing already has is left as it is.
+/// </summary>
+public static class Initialize
+{
+    // What the shared libraries read. TalsaNix's wall and soffit jigs refuse to start without their layers.
+    private static readonly string[] TalsaNix = [BRAVOTRALayers.BRAVOTRAWall.ToString(), BRAVOTRALayers.BRAVOTRASoffit.ToString()];
+    // GardaVik's objects: drawn on Objects with NSV_XDATA_3 XData, found within the soffits, picked off the walls.
+    private static readonly string[] GardaVikObjects = [NSVLayers.Objects.ToString(), .. TalsaNix];
+    // GardaVik's walls (a rectangle goes on General), beams and columns (tagged BeamRuleApp), soffits ("Layout App").
+    private static readonly string[] GardaVik = [.. GardaVikObjects, BRAVOTRALayers.General.ToString(), NSVLayers.Beam.ToString(), NSVLayers.Column.ToString()];
+    private static readonly string[] GardaVikRegApps = [NSVRegAppNames.NSV_XDATA_3.ToString(), BRAVOTRARegAppNames.BeamRuleApp.ToString(), "Layout App"];
+
+    /// <summary>For each app, the layers and the XData application names that its commands use and do not make.</summary>
+    private static readonly Dictionary<AppsNames, (string[] Layers, string[] RegApps)> Apps = new()
+    {
+        // 004 NOR and 006 NGN show forms (NGN's notes go on the current layer), 020 NSLOM reads blocks, and
+        // 015's layers are the user's and its XData is only read: nothing to prepare.
+        [AppsNames.NOR] = ([], []),
+        [AppsNames.NGN] = ([], []),
+        [AppsNames.VELRIVIO] = ([], []),
+        [AppsNames.PlanPrep] = ([], []),
+        // 005 NLOM selects pipes on the wet and dry pipe layers.
+        [AppsNames.GruddNivLibV2] = ([BRAVOTRALayers.WetPipe.ToString(), BRAVOTRALayers.DryPipe.ToString()], []),
+        // 007 NIS, NRSB, NID place sprinklers and valves on BRAVOTRALayout.
+        [AppsNames.BRAVOTRALuid] = ([BRAVOTRALayers.BRAVOTRALayout.ToString()], []),
+        // 008 NIN places nodes on "NSVLayout" and hides the pretty pipes on "NSVPrettyPipe" while it runs.
+        [AppsNames.NSVTools_Commands] = (["NSVLayout", "NSVPrettyPipe"], []),
+        // 009 NLD defines walls, soffits, beams, columns and objects through GardaVik and TalsaNix.
+        [AppsNames.DefineLayout] = (GardaVik, GardaVikRegApps),
+        // 002 NBC, BeamSpec, CheckNBC: sprinklers jigged on BRAVOTRALayout, beams drawn on BRAVOTRABeam and
+        // found on Beam, columns, walls and obstructions, BeamRuleApp XData; objects through GardaVik.
+        [AppsNames.Design_Assistant] = (
+            [BRAVOTRALayers.BRAVOTRALayout.ToString(), BRAVOTRALayers.BRAVOTRABeam.ToString(), BRAVOTRALayers.Obstructions.ToString(),
+             NSVLayers.Beam.ToString(), NSVLayers.Column.ToString(), .. GardaVikObjects],
+            [BRAVOTRARegAppNames.BeamRuleApp.ToString(), NSVRegAppNames.NSV_XDATA_3.ToString()]),
+        // 018 NTSC, NAC, ToggleACA: the room's walls drawn with TalsaNix, coverage results and texts with FindACA XData.
+        [AppsNames.BRAVOTRACoverageVisualizer] = (
+            [BRAVOTRALayers.BRAVOTRAWall.ToString(), BRAVOTRALayers.BRAVOTRALayout.ToString(), BRAVOTRALayers.BRAVOTRAResults.ToString()],
+            ["FindACA"]),
+        // 019 NSL, NPC, NSIT, CheckNSL, NSHR, NCP, DeleteNSVObjects: sprinklers jigged on BRAVOTRALayout with
+        // "Layout App" XData, design, construction and debug drawings; rooms and objects through GardaVik.
+        [AppsNames.NSV] = (
+            [BRAVOTRALayers.BRAVOTRALayout.ToString(), NSVLayers.Design.ToString(), NSVLayers.Construction.ToString(), NSVLayers.Debug.ToString(), .. GardaVik],
+            GardaVikRegApps),
+    };
+
+    /// <summary>
+    /// Prepares the active drawing for the app. Throws when there is no drawing to prepare; callers then end
+    /// the command.
+    /// </summary>
+    public static void INITIALIZE(AppsNames app)
+    {
+        Document doc = Application.DocumentManager.MdiActiveDocument;
+        Database db = doc.Database;
+        if (!Apps.TryGetValue(app, out var names)) return;
+        using (doc.LockDocument())
+        using (Transaction tr = db.TransactionManager.StartTransaction())
+        {
+            var layers = (LayerTable)tr.GetObject(db.LayerTableId, OpenMode.ForRead);
+            foreach (string name in names.Layers.Distinct().Where(n => !layers.Has(n)))
+            {
+                layers.UpgradeOpen();
+                var layer = new LayerTableRecord { Name = name };
+                layers.Add(layer);
+                tr.AddNewlyCreatedDBObject(layer, true);
+            }
+            var regApps = (RegAppTable)tr.GetObject(db.RegAppTableId, OpenMode.ForRead);
+            foreach (string name in names.RegApps.Distinct().Where(n => !regApps.Has(n)))
+            {
+                regApps.UpgradeOpen();
+                var regApp = new RegAppTableRecord { Name = name };
+                regApps.Add(regApp);
+                tr.AddNewlyCreatedDBObject(regApp, true);
+            }
+            tr.Commit();
+        }
+    }
+}
