@@ -2,11 +2,12 @@ using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
 using Autodesk.AutoCAD.Runtime;
 using Form1;
-using GeneralNote;
 using NorbeDor;
 using System;
 using System.IO;
 using System.Linq;
+
+[assembly: CommandClass(typeof(Form1.CommandClass))]
 
 namespace Form1
 {
@@ -36,6 +37,28 @@ namespace Form1
             if (f.formSaving)
             {
                 f.Show();
+            }
+        }
+        /// <summary>
+        /// Places the notes built by FormProj: the user picks the insertion point with JigMtext, and the
+        /// MText, in the chosen font, is appended to model space. Nothing is placed when the jig is off or
+        /// the pick is cancelled.
+        /// </summary>
+        public static void showMtext(MText mtext, string fontStyle, bool jigStatus)
+        {
+            if (!jigStatus) return;
+            var db = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database;
+            mtext.Contents = "{\\f" + fontStyle + "|b0|i0|c0|p0;" + mtext.Contents + "}";
+            var jig = new JigMtext(mtext);
+            if (!jig.Position.HasValue) return;
+            using (var tr = db.TransactionManager.StartTransaction())
+            {
+                var blockTable = (BlockTable)tr.GetObject(db.BlockTableId, OpenMode.ForRead);
+                var modelSpace = (BlockTableRecord)tr.GetObject(blockTable[BlockTableRecord.ModelSpace], OpenMode.ForWrite);
+                mtext.Location = jig.Position.Value;
+                modelSpace.AppendEntity(mtext);
+                tr.AddNewlyCreatedDBObject(mtext, true);
+                tr.Commit();
             }
         }
         // 读取 JSON 文件的方法（使用 StreamReader）

@@ -76,11 +76,11 @@ namespace Form1
             // backslash, so the folder is kept with its trailing separator, e.g. "Jobs\Plan.dwg"
             // becomes "Jobs\".
             _filePath = doc.Name;
-            // Scanning from the end removes one character per step until a '\\' is met. If there
-            // is no backslash at all, every character is removed.
+            // Scanning from the end removes one character per step until a folder separator is met.
+            // If there is none at all, every character is removed.
             for (var i = _filePath.Length-1; i >= 0; i--)
             {
-                if (_filePath[i] == '\\') break;
+                if (_filePath[i] == '\\' || _filePath[i] == System.IO.Path.DirectorySeparatorChar) break;
                 _filePath=_filePath.Remove(i, 1);
             }
 

@@ -2,15 +2,11 @@ using System;
 using System.Drawing;
 using System.IO;
 using System.Windows.Forms;
-using NSVAPP;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
 using Autodesk.AutoCAD.Runtime;
 using Application = Autodesk.AutoCAD.ApplicationServices.Application;
 using Acad = Autodesk.AutoCAD.ApplicationServices.Application;
-using NSVAPP.Properties;
-using NSVLIB;
-using NSVLIB.Constants;
 using Autodesk.AutoCAD.ApplicationServices;
 using NorbeDor;
 
