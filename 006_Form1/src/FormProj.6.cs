@@ -1323,7 +1323,7 @@ FOR ORDINARY HAZARD II OCCUPANCIES:
                         // Commits the read-only transaction before showMtext takes over placing
                         // the text.
                         myT.Commit();
-                        mydoc.LockDocument();
+                        using (mydoc.LockDocument())
                         
                         // Passes the built MText, the chosen font style and JigStatus to
                         // showMtext, which does the placement in the drawing.

@@ -764,7 +764,7 @@ namespace Form1
             {
                 addRowSystemPiping();
             }
-            for (int i = 0; i < (systemPipingTable.RowCount -1) - systemPipingTableNumeric.Value; i++)
+            while ((systemPipingTable.RowCount -1) > systemPipingTableNumeric.Value)
             {
                 removeRowSystemPiping();
             }
@@ -781,7 +781,7 @@ namespace Form1
             {
                 addRowSystemFitting();
             }
-            for (int i = 0; i < (systemFittingTable.RowCount - 1) - systemFittingTableNumeric.Value; i++)
+            while ((systemFittingTable.RowCount - 1) > systemFittingTableNumeric.Value)
             {
                 removeRowSystemFitting();
             }
@@ -800,7 +800,7 @@ namespace Form1
             {
                 addRowStandpipePiping();
             }
-            for (int i = 0; i < (standpipePipingTable.RowCount - 1) - standpipePipingTableNumeric.Value; i++)
+            while ((standpipePipingTable.RowCount - 1) > standpipePipingTableNumeric.Value)
             {
                 removeRowStandpipePiping();
             }
@@ -818,7 +818,7 @@ namespace Form1
             {
                 addRowStandpipeFitting();
             }
-            for (int i = 0; i < (standpipeFittingTable.RowCount - 1) - standpipeFittingTableNumeric.Value; i++)
+            while ((standpipeFittingTable.RowCount - 1) > standpipeFittingTableNumeric.Value)
             {
                 removeRowStandpipeFitting();
             }

@@ -361,7 +361,7 @@ namespace Form1
             creatMaterialComboStandpipeFitting(standpipeFittingTable.RowCount - 1);
             creatStartSizeComboStandpipeFitting(standpipeFittingTable.RowCount - 1);
             creatEndSizeComboStandpipeFitting(standpipeFittingTable.RowCount - 1);
-            standpipeFittingTable.Size = new System.Drawing.Size(Convert.ToInt32(standpipeFittingTable.Width * 0.96), standpipeFittingTable.Size.Height + standpipeFittingTable.Size.Height / (standpipeFittingTable.RowCount - 1));
+            standpipeFittingTable.Size = new System.Drawing.Size(Convert.ToInt32(standpipeFittingPanel.Width * 0.96), standpipeFittingTable.Size.Height + standpipeFittingTable.Size.Height / (standpipeFittingTable.RowCount - 1));
 
         }
         private void removeRowStandpipeFitting()

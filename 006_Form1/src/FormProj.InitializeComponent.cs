@@ -13,7 +13,7 @@ namespace Form1
         private void InitializeComponent()
         {
             components = new System.ComponentModel.Container();
-            colorDialog1 = new ColorDialog();
+            colorDialog1 = new ColorDialog { Color = Color.White };
             SuspendLayout();
             Name = "FormProj";
             Text = "General Notes";

@@ -2,7 +2,8 @@
 // While a modal form is open, each `DIALOG <control> <value>` line sets a control, `DIALOG click <control>`
 // clicks it through its own handlers, `DIALOG key <Keys>` presses a key on the form; a line without DIALOG
 // closes the form (as Cancel) and goes on to the command. Message boxes print their text and take
-// `DIALOG click <button text>`, or their first button.
+// `DIALOG click <button text>`, or their first button. A file dialog (Open/Save) takes `DIALOG file <name>`:
+// the name is typed as its file name (relative to the folder it shows) and its Open/Save button pressed.
 using System.Reflection;
 using System.Windows.Forms;
 
@@ -36,7 +37,15 @@ internal static class Dialogs
         {
             if (IsMessageBox(form)) { AnswerMessageBox(form); return; }
             var line = Session.NextLine();
-            if (line != null && line.StartsWith("DIALOG ", StringComparison.OrdinalIgnoreCase))
+            if (line != null && line.StartsWith("DIALOG file ", StringComparison.OrdinalIgnoreCase) && form.AcceptButton is Button accept
+                && form.Controls.OfType<ComboBox>().FirstOrDefault(c => c.GetType() == typeof(ComboBox) && c.DropDownStyle == ComboBoxStyle.DropDown) is ComboBox fileName)
+            {
+                Session.Out.WriteLine(line);
+                fileName.Text = line.Substring("DIALOG file ".Length).Trim();
+                stepping = false;
+                accept.PerformClick();
+            }
+            else if (line != null && line.StartsWith("DIALOG ", StringComparison.OrdinalIgnoreCase))
             {
                 stepping = false;
                 Apply(line);
