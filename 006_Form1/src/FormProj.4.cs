@@ -6,10 +6,12 @@ using Autodesk.AutoCAD.Geometry;
 using System;
 using System.Windows.Forms;
 using System.IO;
+using Newtonsoft.Json;
 using Autodesk.AutoCAD.EditorInput;
 using System.Runtime.Remoting.Metadata.W3cXsd2001;
 using System.Security.Cryptography.X509Certificates;
 using System.Drawing;
+using Newtonsoft.Json.Linq;
 using Autodesk.AutoCAD.Runtime;
 using Font = System.Drawing.Font;
 

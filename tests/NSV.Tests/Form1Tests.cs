@@ -7,6 +7,8 @@ namespace NSV.Tests;
 public class Form1Tests
 {
     private const string Drawing = "LAYER \"0\" color=7\n";
+    // The licence manager refuses on load: its two forms are closed first.
+    private const string LicenceForms = "DIALOG click okButton\nDIALOG click closeButton\n";
     private static readonly string Font = new System.Drawing.Text.InstalledFontCollection().Families[0].Name;
 
     /// <summary>The lines that place the notes: font, Insert, the JSON file (when asked) and the insertion point.</summary>
@@ -19,7 +21,7 @@ public class Form1Tests
     public void NgnPlacesTheNotesOfEveryPageAndReopeningRestoresThemFromTheJson()
     {
         var folder = HostSession.NewFolder();
-        var output = HostSession.Run(
+        var output = HostSession.Run(LicenceForms +
             "NGN\n" +
             "DIALOG DesigningCheckBox on\nDIALOG wetCheckBox on\nDIALOG newBuildingRadio on\nDIALOG scopeAreaTextBox 1200\n" +
             "DIALOG click buildingButton\nDIALOG descriptionTextBox Office tower\nDIALOG storeyTextBox 12\n" +
@@ -35,6 +37,7 @@ public class Form1Tests
             "NGN\nDIALOG click settingButton\nDIALOG click openFileButton\nDIALOG file notes.json\nDIALOG click insertButton\n5000,2000\nDUMP\n",
             Drawing, folder);
 
+        Assert.DoesNotContain("(no control named", output);
         Assert.True(File.Exists(Path.Combine(folder, "notes.json")), output);
         var notes = Notes(output);
         Assert.Equal(2, notes.Length);
@@ -50,7 +53,7 @@ public class Form1Tests
     [Fact]
     public void NgnOnADrawingNeverSavedAsksToSaveItFirstAndOpensNoForm()
     {
-        var output = HostSession.Run("NGN\nDIALOG click OK\nDIALOG click insertButton\nDUMP\n");
+        var output = HostSession.Run(LicenceForms + "NGN\nDIALOG click OK\nDIALOG click insertButton\nDUMP\n");
         Assert.Contains("[MessageBox] Warning: Please Save Your Layout First !", output);
         Assert.Contains("(no dialog is open)", output);
         Assert.Empty(Notes(output));
@@ -59,7 +62,7 @@ public class Form1Tests
     [Fact]
     public void TheNotesOfTwoHazardClassesCarryTheirDensityHoseAllowanceAndStorage()
     {
-        var output = HostSession.Run(
+        var output = HostSession.Run(LicenceForms +
             "NGN\nDIALOG click systemButton\nDIALOG numericUpDown3 1\nDIALOG numericUpDown6 1\nDIALOG click standardsNextButton\n" +
             "DIALOG ordinaryHazard1AreaIncludeno1TextBox Parking\nDIALOG ordinaryHazard1no11Radio on\nDIALOG ordinaryHazard1no1percentTextBox 25\n" +
             "DIALOG ordinaryHazard1no1appiedComboBox Quick Response Sprinklers\nDIALOG ordinaryHazard1no1resultTextBox 1125\n" +
@@ -82,7 +85,7 @@ public class Form1Tests
     [Fact]
     public void LoweringTheRowCountOfAMaterialsTableDropsEveryRowAboveIt()
     {
-        var output = HostSession.Run(
+        var output = HostSession.Run(LicenceForms +
             "NGN\nDIALOG click materialsButton\nDIALOG systemPipingTableNumeric 3\n" +
             "DIALOG materialComboSystemPiping1 CPVC\nDIALOG materialComboSystemPiping2 CPVC\nDIALOG materialComboSystemPiping3 CPVC\n" +
             "DIALOG systemPipingTableNumeric 1\n" + Insert("notes.json", "0,0") + "DUMP\n", Drawing);
