@@ -14,6 +14,8 @@ using Application = Autodesk.AutoCAD.ApplicationServices.Application;
 using PelnoFen;
 using NorbeDor;
 
+[assembly: CommandClass(typeof(InsertNodeNumbering.CommandClass))]
+
 namespace InsertNodeNumbering
 {
     /// <summary>
@@ -124,7 +126,7 @@ namespace InsertNodeNumbering
                             GetNodeID getNodeId = new (acDoc, nodeType, nodeID, _nodeIds);
                             if (getNodeId.Cancel)
                             {
-	                            formTable.Close();
+	                            ((Form)formTable).Close();
                                 return;
                             }
                             _nodeIds = getNodeId.NodeIds;
@@ -268,7 +270,7 @@ namespace InsertNodeNumbering
 
             catch (System.Exception)
             {
-                _ = Application.ShowAlertDialog("Operation failed");
+                Application.ShowAlertDialog("Operation failed");
                 return;
             }
             finally

@@ -64,6 +64,16 @@ namespace JIGBlockRef
             JigNode(nodeProperties, startProject, unitConvert);
         }
 
+        /// <summary>
+        /// For a jig that drags a reference already built (NodeJig): no session is run here.
+        /// </summary>
+        protected DragEntitiesFromOriginJig(Transaction tr, BlockReference blockReference, Dictionary<ObjectId, ObjectId> atts)
+        {
+            _tr = tr;
+            blkRef = blockReference;
+            _atts = atts;
+        }
+
         private void JigNode(NodeProperties nodeProperties, bool startProject, double unitConvert)
         {
             double scale = 1;

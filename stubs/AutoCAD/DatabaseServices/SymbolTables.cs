@@ -28,6 +28,7 @@ public abstract class SymbolTable : DBObject, IEnumerable<ObjectId>
         db?.TransactionManager.TopTransaction?.Touch(this);
         var id = db.AddObject(record, ObjectId);
         Records.Add(id);
+        if (record is BlockTableRecord { pending: { } entities } block) { block.pending = null; foreach (var e in entities) block.AppendEntity(e); }
         return id;
     }
     public ObjectId GetAt(string name) => Has(name) ? this[name] : ObjectId.Null;
@@ -67,9 +68,12 @@ public class BlockTableRecord : SymbolTableRecord, IEnumerable<ObjectId>
     public bool HasAttributeDefinitions => Entities.Any(e => e.Target is AttributeDefinition && !e.IsErased);
     public System.Drawing.Bitmap PreviewIcon { get; set; }
 
+    /// <summary>Entities appended before the block is in a database; they go in when it is added.</summary>
+    internal List<Entity> pending;
     public ObjectId AppendEntity(Entity entity)
     {
-        var owner = Database ?? throw new Runtime.Exception(ErrorStatus.NotInDatabase);
+        if (Database == null) { (pending ??= []).Add(entity); return ObjectId.Null; }
+        var owner = Database;
         owner.TransactionManager.TopTransaction?.Touch(this);
         var id = owner.AddObject(entity, ObjectId);
         Entities.Add(id);

@@ -1,0 +1,53 @@
+using ClosedXML.Excel;
+using Xunit;
+
+namespace NSV.Tests;
+
+/// <summary>008_InsertNodeNumbering: NIN places numbered nodes, sums the pipes between them into its table,
+/// and the table's "Export To Excel" writes the rows to an .xlsx.</summary>
+public class InsertNodeNumberingTests
+{
+    private const string Pipes = """
+        LINE #A1 layer="0" from=1000,1000,0 to=4000,1000,0
+        LINE #A2 layer="0" from=4000,1000,0 to=4000,3000,0
+        LINE #A3 layer="0" from=4000,3000,0 to=7000,3000,0
+        """;
+
+    /// <summary>Runs NIN with the answers given, exports the table and returns what the host printed and the sheet's rows.</summary>
+    private static (string output, List<string[]> rows) Nin(string answers, string drawing)
+    {
+        var folder = HostSession.NewFolder();
+        var xlsx = Path.Combine(folder, "nodes.xlsx");
+        // On load the licence manager refuses: its two forms are closed first.
+        var output = HostSession.Run($"DIALOG click okButton\nDIALOG click closeButton\nNIN\n{answers}\nDIALOG click ExportButtons\nDIALOG file {xlsx}\n*Cancel*\nDIALOG click Yes\nDUMP\n", drawing, folder);
+        Assert.True(File.Exists(xlsx), output);
+        using var book = new XLWorkbook(xlsx);
+        var sheet = book.Worksheet(1);
+        var rows = sheet.RowsUsed().Select(r => Enumerable.Range(1, 3).Select(c => r.Cell(c).GetString()).ToArray()).ToList();
+        return (output, rows);
+    }
+
+    [Fact]
+    public void NinPlacesThreeNodesAndExportsTheSummedPipeLengths()
+    {
+        var (output, rows) = Nin("Metric\nN1\n1000,1000\n4000,3000\nA1\nA2\n\n7000,3000\nA3\n", Pipes);
+
+        Assert.Contains("block=\"SingleNode\" at=1000,1000,0", output);
+        Assert.Contains("block=\"SingleNode\" at=4000,3000,0", output);
+        Assert.Contains("block=\"SingleNode\" at=7000,3000,0", output);
+        Assert.Contains("text=\"N3\"", output);
+        Assert.Equal(["Start Node", "End Node", "Pipe Lenght (mm)"], rows[0]);
+        Assert.Equal(["N1", "N2", "5000"], rows[1]);
+        Assert.Equal(["N2", "N3", "3000"], rows[2]);
+        Assert.Equal(3, rows.Count);
+    }
+
+    [Fact]
+    public void ImperialLengthsAreConvertedFromInchesToFeet()
+    {
+        var (_, rows) = Nin("Imperial\n1\n1000,1000\n4000,1000\nA1\n", Pipes);
+
+        Assert.Equal(["Start Node", "End Node", "Pipe Lenght (ft)"], rows[0]);
+        Assert.Equal(["1", "2", "250"], rows[1]);
+    }
+}
