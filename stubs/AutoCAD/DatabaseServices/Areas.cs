@@ -259,7 +259,21 @@ public class Region : Entity
             foreach (LineSeg s in ring) { var l = new Line(s.A, s.B); l.SetPropertiesFrom(this); entitySet.Add(l); }
     }
     public Plane GetPlane() => new(new Point3d(0, 0, Elevation), Vector3d.ZAxis);
+    /// <summary>Area, perimeter and centroid, the centroid in the coordinates that origin and the axes set.</summary>
+    public RegionAreaProperties AreaProperties(ref Point3d origin, ref Vector3d xAxis, ref Vector3d yAxis)
+    {
+        var c = Geom.Centroid; var v = new Point3d(c.X, c.Y, Elevation) - origin;
+        return new RegionAreaProperties(Area, Perimeter, new Point2d(v.DotProduct(xAxis.GetNormal()), v.DotProduct(yAxis.GetNormal())));
+    }
     protected override void Deepen() { Geom = Geom.Copy(); }
+}
+
+public struct RegionAreaProperties
+{
+    public RegionAreaProperties(double area, double perimeter, Point2d centroid) { Area = area; Perimeter = perimeter; Centroid = centroid; }
+    public double Area { get; }
+    public double Perimeter { get; }
+    public Point2d Centroid { get; }
 }
 
 public class MPolygonLoop : BulgeVertexCollection { }
