@@ -6,7 +6,7 @@ using Autodesk.AutoCAD.Runtime;
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using BRAVOTRALibUtils;
+using NSVLibUtils;
 using NorbeDor;
 using PelnoFen.Enums;
 using Autodesk.AutoCAD.ApplicationServices.Core;

@@ -1,7 +1,7 @@
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
 using Gile.AutoCAD.R20.Geometry;
-using BRAVOTRALibUtils;
+using NSVLibUtils;
 
 namespace TalsaNix {
     /// <summary>

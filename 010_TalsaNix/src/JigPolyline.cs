@@ -7,7 +7,7 @@ using Autodesk.AutoCAD.Geometry;
 using Gile.AutoCAD.R20.Geometry;
 using TalsaNix.KeywordHandlers;
 using TalsaNix.PromptHandler;
-using BRAVOTRALibUtils;
+using NSVLibUtils;
 using PelnoFen.Enums;
 
 namespace TalsaNix {

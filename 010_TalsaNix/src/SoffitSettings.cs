@@ -1,7 +1,7 @@
 using System;
 using Autodesk.AutoCAD.Colors;
 using Autodesk.AutoCAD.DatabaseServices;
-using BRAVOTRALibUtils;
+using NSVLibUtils;
 
 namespace TalsaNix {
     /// <summary>

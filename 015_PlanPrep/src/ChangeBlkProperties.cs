@@ -1,6 +1,6 @@
 using System.Collections.Generic;
 using Autodesk.AutoCAD.DatabaseServices;
-using BRAVOTRALibUtils;
+using NSVLibUtils;
 
 namespace PlanPrep
 {
@@ -37,18 +37,18 @@ namespace PlanPrep
 								{
 									// If the prevColor xdata is missing or not a number, TryParse
 									// sets colorIndex to 0 rather than keeping the form's value.
-									int.TryParse(BRAVOTRALibUtils.XDataUtil.ReadXData(transaction, objId, "BRAVOTRARetrieveEntity", "prevColor"), out colorIndex);
+									int.TryParse(NSVLibUtils.XDataUtil.ReadXData(transaction, objId, "BRAVOTRARetrieveEntity", "prevColor"), out colorIndex);
 									// colorIndex and layer are reused across the loop, so a value
 									// read from one block's xdata carries over to later blocks
 									// that lack their own.
-									if (form.UseXdataLayer) layer = BRAVOTRALibUtils.XDataUtil.ReadXData(transaction, objId, "BRAVOTRARetrieveEntity", "prevLayer");
+									if (form.UseXdataLayer) layer = NSVLibUtils.XDataUtil.ReadXData(transaction, objId, "BRAVOTRARetrieveEntity", "prevLayer");
 									blkReference.ColorIndex = colorIndex;
 									blkReference.Layer = layer;
 									ChangeSpecialEntity.Change(blkReference, colorIndex, transaction, layer);
 								}
 								else
 								{
-									if (form.UseXdataLayer) layer = BRAVOTRALibUtils.XDataUtil.ReadXData(transaction, objId, "BRAVOTRARetrieveEntity", "prevLayer");
+									if (form.UseXdataLayer) layer = NSVLibUtils.XDataUtil.ReadXData(transaction, objId, "BRAVOTRARetrieveEntity", "prevLayer");
 									blkReference.ColorIndex = colorIndex;
 									blkReference.Layer = layer;
 								}
@@ -93,15 +93,15 @@ namespace PlanPrep
 							{
 								// As at the top level, the xdata values replace the passed-in
 								// color and layer for all later siblings in this loop.
-								int.TryParse(BRAVOTRALibUtils.XDataUtil.ReadXData(transaction, obj, "BRAVOTRARetrieveEntity", "prevColor"), out colorIndex);
-								if (useXdataLayer) layerName = BRAVOTRALibUtils.XDataUtil.ReadXData(transaction, obj, "BRAVOTRARetrieveEntity", "prevLayer");
+								int.TryParse(NSVLibUtils.XDataUtil.ReadXData(transaction, obj, "BRAVOTRARetrieveEntity", "prevColor"), out colorIndex);
+								if (useXdataLayer) layerName = NSVLibUtils.XDataUtil.ReadXData(transaction, obj, "BRAVOTRARetrieveEntity", "prevLayer");
 								bkr.ColorIndex = colorIndex;
 								bkr.Layer = layerName;
 								ChangeSpecialEntity.Change(bkr, colorIndex, transaction, layerName);
 							}
 							else
 							{
-								if (useXdataLayer) layerName = BRAVOTRALibUtils.XDataUtil.ReadXData(transaction, obj, "BRAVOTRARetrieveEntity", "prevLayer");
+								if (useXdataLayer) layerName = NSVLibUtils.XDataUtil.ReadXData(transaction, obj, "BRAVOTRARetrieveEntity", "prevLayer");
 								bkr.ColorIndex = colorIndex;
 								bkr.Layer = layerName;
 							}
@@ -144,10 +144,10 @@ namespace PlanPrep
 							{
 								// With xdata enabled, each entity's own stored values are used,
 								// and an unparsable color gives 0.
-								int.TryParse(BRAVOTRALibUtils.XDataUtil.ReadXData(transaction, obj, "BRAVOTRARetrieveEntity", "prevColor"), out colorIndex);
-								if (useXdataLayer) layerName = BRAVOTRALibUtils.XDataUtil.ReadXData(transaction, obj, "BRAVOTRARetrieveEntity", "prevLayer");
+								int.TryParse(NSVLibUtils.XDataUtil.ReadXData(transaction, obj, "BRAVOTRARetrieveEntity", "prevColor"), out colorIndex);
+								if (useXdataLayer) layerName = NSVLibUtils.XDataUtil.ReadXData(transaction, obj, "BRAVOTRARetrieveEntity", "prevLayer");
 							}
-							else if (useXdataLayer) layerName = BRAVOTRALibUtils.XDataUtil.ReadXData(transaction, obj, "BRAVOTRARetrieveEntity", "prevLayer");
+							else if (useXdataLayer) layerName = NSVLibUtils.XDataUtil.ReadXData(transaction, obj, "BRAVOTRARetrieveEntity", "prevLayer");
 
 							if (ent != null)
 							{

@@ -4,7 +4,7 @@ using System.Drawing;
 using System.Windows.Forms;
 using Autodesk.AutoCAD.DatabaseServices;
 using PelnoFen;
-using BRAVOTRALibUtils;
+using NSVLibUtils;
 using Autodesk.AutoCAD.Colors;
 using Autodesk.AutoCAD.ApplicationServices;
 using Color = System.Drawing.Color;

@@ -5,7 +5,7 @@ using PelnoFen.Enums;
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using BC = BRAVOTRALibUtils.AttributeUtils;
+using BC = NSVLibUtils.AttributeUtils;
 
 namespace sprinklerArrange
 {

@@ -1,6 +1,6 @@
 using System.Collections.Immutable;
 using Autodesk.AutoCAD.Geometry;
-using BRAVOTRALibUtils;
+using NSVLibUtils;
 using PelnoFen.Enums;
 using Unit = PelnoFen.Enums.Unit;
 

@@ -1,9 +1,8 @@
 using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
-using DebugDisposables;
 using Gile.AutoCAD.R20.Geometry;
-using NSVLIB.Geometry;
+using NSVLibUtils;
 using PelnoFen;
 using System;
 using System.Collections.Generic;

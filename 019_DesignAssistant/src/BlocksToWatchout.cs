@@ -1,3 +1,4 @@
+using NSVLibUtils;
 using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;
@@ -22,7 +23,7 @@ namespace Design_Assistant
             // Only vertices are used, so arc segments become straight chords.
             for (int i = 0; i < wallPolyline.NumberOfVertices; i++) { pointCollection.Add(wallPolyline.GetPoint3dAt(i)); }
 
-            List<string> blockNames = BlockDefs.GetBRAVOTRASprinklerBlocks();
+            List<string> blockNames = BlockDefs.GetNSVSprinklerBlocks();
             blockNames.AddRange(BlockDefs.GetUserSprinklerBlocks());
             blockNames.Add("NSVPENDENTTEMPSPRINKLER");
             blockNames.Add("NSVSIDETEMPSPRINKLER");

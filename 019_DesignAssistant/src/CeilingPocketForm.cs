@@ -1,3 +1,4 @@
+using NSVLibUtils;
 using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;
@@ -11,7 +12,6 @@ using System.Windows.Forms;
 using System.Xml.Linq;
 using PelnoFen;
 using NorbeDor;
-using GeometryExtensions;
 using GardaVik;
 using Application = Autodesk.AutoCAD.ApplicationServices.Application;
 using Unit = PelnoFen.Enums.Unit;

@@ -1,3 +1,4 @@
+using NSVLibUtils;
 using Autodesk.AutoCAD.Geometry;
 using Autodesk.AutoCAD.DatabaseServices;
 using System;

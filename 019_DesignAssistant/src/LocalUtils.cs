@@ -1,3 +1,4 @@
+using NSVLibUtils;
 using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
@@ -163,7 +164,7 @@ namespace Design_Assistant
         /// <summary>
         /// Returns double.MaxValue when the polyline has no segments.
         /// </summary>
-        internal static double GetDistanceToPl(Point3d vertex, Polyline pl)
+        internal static double GetDistanceToPl(this Point3d vertex, Polyline pl)
         {
             Database db = Application.DocumentManager.MdiActiveDocument.Database;
             double res = double.MaxValue;

@@ -1,3 +1,4 @@
+using NSVLibUtils;
 using Design_Assistant.Sprinkler;
 using System;
 using System.Collections.Generic;

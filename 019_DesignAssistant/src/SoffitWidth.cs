@@ -1,3 +1,4 @@
+using NSVLibUtils;
 using Autodesk.AutoCAD.DatabaseServices;
 using static System.Windows.Forms.VisualStyles.VisualStyleElement;
 using static Autodesk.AutoCAD.DatabaseServices.TransactionManager;

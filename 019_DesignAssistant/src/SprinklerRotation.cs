@@ -1,3 +1,4 @@
+using NSVLibUtils;
 using System;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;

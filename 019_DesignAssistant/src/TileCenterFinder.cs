@@ -1,3 +1,4 @@
+using NSVLibUtils;
 using System;
 using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.ApplicationServices.Core;

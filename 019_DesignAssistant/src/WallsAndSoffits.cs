@@ -1,3 +1,4 @@
+using NSVLibUtils;
 using System.Collections.Generic;
 using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.DatabaseServices;

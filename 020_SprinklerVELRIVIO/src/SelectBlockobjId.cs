@@ -50,9 +50,9 @@ namespace SprinklerVELRIVIO
         {
             using (OpenCloseTransaction tr = _db.TransactionManager.StartOpenCloseTransaction())
             {
-                List<string> blockNameList = BRAVOTRALibUtils.BlockDefs.GetBRAVOTRASprinklerBlocks();
+                List<string> blockNameList = NSVLibUtils.BlockDefs.GetNSVSprinklerBlocks();
 
-                blockNameList.AddRange(BRAVOTRALibUtils.BlockDefs.GetUserSprinklerBlocks());
+                blockNameList.AddRange(NSVLibUtils.BlockDefs.GetUserSprinklerBlocks());
                 blockNameList.Add("NSVPENDENTTEMPSPRINKLER");
                 blockNameList.Add("NSVSIDETEMPSPRINKLER");
                 // A comma in a block-name filter separates alternatives. For example, "A,B"

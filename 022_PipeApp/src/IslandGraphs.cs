@@ -7,7 +7,6 @@ using QuikGraph;
 using QuikGraph.Algorithms.ConnectedComponents;
 using static NSVLibUtils.Bahrani.Utilities;
 using System.Linq;
-using NSVLibUtils.Dijkstra;
 
 namespace PipeApp
 {

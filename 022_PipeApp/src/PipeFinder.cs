@@ -1,3 +1,4 @@
+using NSVLibUtils;
 using System;
 using System.Collections.Generic;
 using Autodesk.AutoCAD.ApplicationServices.Core;

@@ -7,7 +7,7 @@ using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.Geometry;
 using Autodesk.AutoCAD.BoundaryRepresentation;
-using BRAVOTRALibUtils;
+using NSVLibUtils;
 using Document = Autodesk.AutoCAD.ApplicationServices.Document;
 
 namespace PipeApp
@@ -73,8 +73,8 @@ namespace PipeApp
                         var oldLine = new Line(pipe.StartPoint, pipe.EndPoint);
 
                         if (colPoints.Count is not 0 ||
-                            BRAVOTRALibUtils.Check.IsPointInside(range, pipe.StartPoint) &&
-                            BRAVOTRALibUtils.Check.IsPointInside(range, pipe.EndPoint)) 
+                            NSVLibUtils.Check.IsPointInside(range, pipe.StartPoint) &&
+                            NSVLibUtils.Check.IsPointInside(range, pipe.EndPoint)) 
                         {
                             if (shouldNotTrim is null || 
                                 !(oldLine.StartPoint == shouldNotTrim.PipeLine.StartPoint && oldLine.EndPoint == shouldNotTrim.PipeLine.EndPoint) &&
@@ -326,7 +326,7 @@ namespace PipeApp
 
             foreach (Autodesk.AutoCAD.DatabaseServices.ObjectId id in idCol) {
                 Polyline i = tr.GetObject(id, OpenMode.ForWrite) as Polyline;
-                if (BRAVOTRALibUtils.Check.IsPointOnLine(i.GetLineSegmentAt(0).MidPoint, ln)) {
+                if (NSVLibUtils.Check.IsPointOnLine(i.GetLineSegmentAt(0).MidPoint, ln)) {
                     selectedPipe.Add(i);
                 }
             }

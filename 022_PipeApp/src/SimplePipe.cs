@@ -6,7 +6,6 @@ using ApplicationServices = Autodesk.AutoCAD.ApplicationServices;
 using DatabaseServices = Autodesk.AutoCAD.DatabaseServices;
 using EditorInput = Autodesk.AutoCAD.EditorInput;
 using Geometry = Autodesk.AutoCAD.Geometry;
-using NSVLibUtils.Dijkstra;
 using System.Runtime.CompilerServices;
 
 namespace PipeApp

@@ -14,16 +14,8 @@ public static class Check
     /// <summary>Distance, in drawing units, within which a point lies on a curve.</summary>
     public const double PointTolerance = 1e-4;
 
-    /// <summary>Whether the point lies inside the area the closed curve encloses (an open polyline is closed through its first vertex).</summary>
-    public static bool IsPointInside(this Curve curve, Point3d point)
-    {
-        if (curve is Polyline { Closed: false } open)
-        {
-            curve = (Polyline)open.Clone();
-            curve.Closed = true;
-        }
-        return RegionUtils.CreateRegions(curve).Cast<Region>().Any(region => region.IsPointInside(point));
-    }
+    /// <summary>Whether the point lies inside the area the closed curve encloses, or on the curve.</summary>
+    public static bool IsPointInside(this Curve curve, Point3d point) => Area(curve).IsPointInside(point);
 
     /// <summary>Whether the point lies inside the region or on its boundary.</summary>
     public static bool IsPointInside(this Region region, Point3d point)
@@ -68,8 +60,14 @@ public static class Check
     /// <summary>Whether no part of the line lies outside the region.</summary>
     public static bool IsLineCompletelyInside(this Line line, Region region) => PiecesInside(line, region).All(inside => inside);
 
+    /// <summary>Whether no part of the line lies outside the area the closed curve encloses.</summary>
+    public static bool IsLineCompletelyInside(this Line line, Curve boundary) => line.IsLineCompletelyInside(Area(boundary));
+
     /// <summary>Whether some part of the line lies inside the region.</summary>
     public static bool IsLineInside(Line line, Region region) => PiecesInside(line, region).Any(inside => inside);
+
+    /// <summary>Whether some part of the line lies inside the area the closed curve encloses.</summary>
+    public static bool IsLineInside(Line line, Curve boundary) => IsLineInside(line, Area(boundary));
 
     /// <summary>
     /// The direction of the line as an angle from 0 up to (not including) pi, so lines running
@@ -79,6 +77,20 @@ public static class Check
     {
         double angle = Math.Round(line.Angle % Math.PI, 6);
         return angle >= Math.Round(Math.PI, 6) ? 0 : angle;
+    }
+
+    /// <summary>The area the closed curve encloses, an open polyline being closed through its first vertex.</summary>
+    private static Region Area(Curve curve)
+    {
+        if (curve is Polyline { Closed: false } open)
+        {
+            curve = (Polyline)open.Clone();
+            curve.Closed = true;
+        }
+        var regions = RegionUtils.CreateRegions(curve);
+        var area = new Region();
+        foreach (Region region in regions) area.BooleanOperation(BooleanOperationType.BoolUnite, region);
+        return area;
     }
 
     /// <summary>For each piece of the line between its crossings with the region's boundary: whether it lies inside.</summary>

@@ -3,7 +3,7 @@ using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.Runtime;
 using PelnoFen.Enums;
-using BRAVOTRALibUtils;
+using NSVLibUtils;
 
 namespace AutomaticBeamRule
 {

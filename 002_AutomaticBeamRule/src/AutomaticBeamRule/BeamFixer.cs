@@ -1,7 +1,7 @@
 using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;
-using BRAVOTRALibUtils;
+using NSVLibUtils;
 
 namespace AutomaticBeamRule
 {

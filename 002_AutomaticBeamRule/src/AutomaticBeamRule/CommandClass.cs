@@ -1,4 +1,4 @@
-using AcMgdLib.Diagnostics.DebugDisposable;
+using static AcMgdLib.Diagnostics.DebugDisposable;
 using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;
@@ -7,11 +7,11 @@ using Autodesk.AutoCAD.Runtime;
 using AutomaticBeamRule.Models;
 using AutomaticBeamRule.NSVObjects;
 using AutomaticBeamRule.ObstructionObjects;
-using BlockReferenceExtensions;
 using Design_Assistant;
 using PelnoFen;
 using NorbeDor;
 using NSVLibUtils;
+using ObjectsUtils = NSVLibUtils.ObjectsUtils;
 using GardaVik.Objects;
 using System;
 using System.Collections.Generic;

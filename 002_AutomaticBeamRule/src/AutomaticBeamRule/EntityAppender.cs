@@ -2,7 +2,6 @@ using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;
 using AutomaticBeamRule.Models;
-using BlockReferenceExtensions;
 using Gile.AutoCAD.R20.Geometry;
 using JigWithDimension;
 using NSVLibUtils;

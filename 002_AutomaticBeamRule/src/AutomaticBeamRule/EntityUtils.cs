@@ -9,7 +9,7 @@ namespace AutomaticBeamRule
         /// Returns the midpoint of the bounding box diagonal, which may lie outside the entity's
         /// own geometry.
         /// </summary>
-        public static Point3d GetEntityCenter(Entity entity)
+        public static Point3d GetEntityCenter(this Entity entity)
         {
             Point3d minPoint = entity.GeometricExtents.MinPoint;
             Point3d maxPoint = entity.GeometricExtents.MaxPoint;

@@ -4,7 +4,7 @@ using Autodesk.AutoCAD.Geometry;
 using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.Runtime;
 using System;
-using BRAVOTRALibUtils;
+using NSVLibUtils;
 using PelnoFen;
 using AutomaticBeamRule.Models;
 using AutomaticBeamRule;

@@ -9,7 +9,7 @@ using GardaVik.Column;
 using GardaVik.WallSoffit;
 using PelnoFen;
 using NorbeDor;
-using BRAVOTRALibUtils;
+using NSVLibUtils;
 using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
@@ -203,8 +203,8 @@ namespace DefineLayout
                         if (InputData.UsetLineWeight)
                         {
                             Application.SetSystemVariable("LWDISPLAY", 1);
-                            BRAVOTRALibUtils.LayerUtils.ChangeLineWeight("BRAVOTRAWall", InputData.LineWeight);
-                            BRAVOTRALibUtils.LayerUtils.ChangeLineWeight("BRAVOTRASoffit", InputData.LineWeight);
+                            NSVLibUtils.LayerUtils.ChangeLineWeight("BRAVOTRAWall", InputData.LineWeight);
+                            NSVLibUtils.LayerUtils.ChangeLineWeight("BRAVOTRASoffit", InputData.LineWeight);
                         }
                         else
                         {

@@ -3,8 +3,8 @@ using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.Geometry;
 using GardaVik.WallSoffit;
-using BRAVOTRALibUtils;
-using BRAVOTRALibUtils.Welmebex;
+using NSVLibUtils;
+using NSVLibUtils.Welmebex;
 using PelnoFen;
 using System;
 

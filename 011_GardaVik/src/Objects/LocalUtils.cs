@@ -2,7 +2,7 @@ using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
 
-using BRAVOTRALibUtils;
+using NSVLibUtils;
 
 using System;
 using System.Collections.Generic;
@@ -104,7 +104,7 @@ namespace GardaVik.Objects
 		/// <summary>
 		/// Returns double.MaxValue for a polyline with no segments; throws on any arc segment.
 		/// </summary>
-		internal static double GetDistanceToPl(Point3d vertex, Polyline pl)
+		internal static double GetDistanceToPl(this Point3d vertex, Polyline pl)
 		{
 			var db = Application.DocumentManager.MdiActiveDocument.Database;
 			double minDist = double.MaxValue;

@@ -4,7 +4,6 @@ using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.Geometry;
 using Autodesk.AutoCAD.Runtime;
 using Gile.AutoCAD.R20.Geometry;
-using GeometryExtensions;
 using GardaVik.XData;
 using NSVLibUtils;
 using NSVLibUtils.Welmebex;

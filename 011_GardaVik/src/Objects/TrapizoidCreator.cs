@@ -92,9 +92,9 @@ namespace GardaVik.Objects
                 var currDistance = 0d;
                 // If the diffuser is on neither, every distance stays 0, and the last two vertices
                 // win through the <= ties.
-                if (DBUtils.IsDiffuserOnWall(obstaclePl))
+                if (NSVDBResidentObjCreator.IsDiffuserOnWall(obstaclePl))
                     currDistance = point.GetDistanceToPl(Structures.Wall);
-                else if (DBUtils.IsDiffuserOnSoffit(obstaclePl, out var nSVWall))
+                else if (NSVDBResidentObjCreator.IsDiffuserOnSoffit(obstaclePl, out var nSVWall))
                     currDistance = point.GetDistanceToPl(nSVWall);
 
                 // The closest is demoted to second closest, so the two nearest vertices are kept.

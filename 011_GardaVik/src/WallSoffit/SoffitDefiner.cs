@@ -5,7 +5,7 @@ using Autodesk.AutoCAD.Geometry;
 
 using TalsaNix;
 
-using BRAVOTRALibUtils;
+using NSVLibUtils;
 
 using PelnoFen.Enums;
 

@@ -8,7 +8,7 @@ using Gile.AutoCAD.R20.Geometry;
 
 using TalsaNix;
 
-using BRAVOTRALibUtils;
+using NSVLibUtils;
 
 using PelnoFen.Enums;
 

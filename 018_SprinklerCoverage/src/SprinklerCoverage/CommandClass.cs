@@ -7,7 +7,7 @@ using Autodesk.AutoCAD.DatabaseServices.Filters;
 using Autodesk.AutoCAD.Geometry;
 using AcAp = Autodesk.AutoCAD.ApplicationServices.Application;
 using AcMgdLib.Diagnostics;
-using BRAVOTRALibUtils;
+using NSVLibUtils;
 
 
 namespace SprinklerCoverage;
@@ -79,7 +79,7 @@ public class CommandClass
         try{NorbeDor.Initialize.INITIALIZE(PelnoFen.Enums.AppsNames.BRAVOTRACoverageVisualizer);}
         catch {return;}
         //Initializer
-        BRAVOTRALibUtils.LayerUtils _layerUtils = new BRAVOTRALibUtils.LayerUtils();
+        NSVLibUtils.LayerUtils _layerUtils = new NSVLibUtils.LayerUtils();
         var doc = AcAp.DocumentManager.MdiActiveDocument;
         var db = doc.Database;
         var ed = doc.Editor;

@@ -123,7 +123,7 @@ namespace PotentialCoverageArea
             double shift1 = _pcaGeometric.MaxArea / _pcaGeometric.MaxSpacing;
             double shift2 = (_pcaGeometric.MaxSpacing - shift1) / 2;
             double diagDist = Math.Pow(2, 0.5) * shift2;
-            double buldge = Design_Assistant.BuldgeUtils.GetBuldge(_pcaGeometric.Radius, d: diagDist);
+            double buldge = NSVLibUtils.BuldgeUtils.GetBuldge(_pcaGeometric.Radius, d: diagDist);
             SmallRoomExtensionLine = new Line(new Point3d(-spacing / 2, -spacing / 2, 0), new Point3d(spacing / 2, -spacing / 2, 0));
             SmallRoomExtensionLine.Linetype = LoadLineType.LineType("DASHED");
             // Exact double comparisons are used, so the spacing must equal the table value
@@ -265,7 +265,7 @@ namespace PotentialCoverageArea
                 // chord is 27·√2 ≈ 38.2.
                 double shift2 = (_pcaGeometric.MaxSpacing - shift1) / 2;
                 double diagDist = Math.Pow(2, 0.5) * shift2;
-                double buldge = Design_Assistant.BuldgeUtils.GetBuldge(_pcaGeometric.Radius, d: diagDist);
+                double buldge = NSVLibUtils.BuldgeUtils.GetBuldge(_pcaGeometric.Radius, d: diagDist);
 
                 insertionPoint = new Point2d(-spacing / 2 + shift2, -spacing / 2);
                 polyline.AddVertexAt(0, insertionPoint, 0, 0, 0);
@@ -349,7 +349,7 @@ namespace PotentialCoverageArea
 
 
                 double shift4 = Math.Pow((Math.Pow(shift3, 2) + Math.Pow(shift1, 2)), 0.5);
-                double buldge = Design_Assistant.BuldgeUtils.GetBuldge(_pcaGeometric.Radius, d: shift4);
+                double buldge = NSVLibUtils.BuldgeUtils.GetBuldge(_pcaGeometric.Radius, d: shift4);
 
                 double width1 = _pcaGeometric.Width;
 

@@ -3,7 +3,7 @@ using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.Geometry;
 using Gile.AutoCAD.R20.Geometry;
-using BRAVOTRALibUtils;
+using NSVLibUtils;
 using GardaVik.Objects;
 using System;
 using System.Collections.Generic;

@@ -3,7 +3,6 @@ using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
 using AutomaticBeamRule.NSVObjects;
 using AutomaticBeamRule.ObstructionObjects;
-using DebugDisposables;
 using InsertBlock;
 using GardaVik;
 using GardaVik.Objects;

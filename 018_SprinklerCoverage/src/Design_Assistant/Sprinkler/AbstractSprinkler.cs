@@ -5,8 +5,8 @@ using Autodesk.AutoCAD.Geometry;
 using Autodesk.AutoCAD.Runtime;
 using Design_Assistant.PotentialCoverageArea;
 using Gile.AutoCAD.R20.Geometry;
-using BRAVOTRALibUtils;
-using BRAVOTRALibUtils.Welmebex;
+using NSVLibUtils;
+using NSVLibUtils.Welmebex;
 using PelnoFen;
 using System;
 

@@ -2,8 +2,8 @@ using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
 using PelnoFen.Enums;
-using BRAVOTRALibUtils;
-using BRAVOTRALibUtils.Welmebex;
+using NSVLibUtils;
+using NSVLibUtils.Welmebex;
 using SprinklerCoverage;
 using System;
 

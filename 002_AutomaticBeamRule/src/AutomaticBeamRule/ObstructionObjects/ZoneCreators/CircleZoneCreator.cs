@@ -1,7 +1,7 @@
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
 using AutomaticBeamRule.Obstructions;
-using BRAVOTRALibUtils.Welmebex;
+using NSVLibUtils.Welmebex;
 using System;
 using System.Linq;
 

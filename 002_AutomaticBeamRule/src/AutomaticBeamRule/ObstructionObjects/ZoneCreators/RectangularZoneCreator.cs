@@ -1,6 +1,6 @@
 using Autodesk.AutoCAD.DatabaseServices;
 using AutomaticBeamRule.Obstructions;
-using BRAVOTRALibUtils.Welmebex;
+using NSVLibUtils.Welmebex;
 using System;
 using System.Linq;
 

@@ -1,6 +1,6 @@
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
-using BRAVOTRALibUtils;
+using NSVLibUtils;
 
 namespace AutomaticBeamRule.ObstructionObjects.ZoneCreators
 {
