@@ -7,7 +7,8 @@ namespace NSVLibUtils;
 
 /// <summary>
 /// Selections of the drawn pipes: pipe lines are LINEs on the PIPE layer; a pretty pipe is the wide
-/// LWPOLYLINE on the BRAVOTRAPrettyPipe layer drawn over a pipe line. Each gives null when nothing matches.
+/// LWPOLYLINE on the NSVPrettyPipe layer (where 008 finds them too) drawn over a pipe line. Each gives null when
+/// nothing matches.
 /// </summary>
 public static class FilterSelection
 {
@@ -30,7 +31,7 @@ public static class FilterSelection
         return over.Count == 0 ? null : over;
     }
 
-    private static SelectionFilter PrettyPipeFilter() => Filter("LWPOLYLINE", BRAVOTRALayers.BRAVOTRAPrettyPipe.ToString());
+    private static SelectionFilter PrettyPipeFilter() => Filter("LWPOLYLINE", "NSVPrettyPipe");
 
     private static SelectionFilter Filter(string type, string layer) =>
         new([new TypedValue((int)DxfCode.Start, type), new TypedValue((int)DxfCode.LayerName, layer)]);
