@@ -12,7 +12,7 @@ namespace NSVLibUtils;
 public static class Check
 {
     /// <summary>Distance, in drawing units, within which a point lies on a curve.</summary>
-    public const double PointTolerance = 1e-4;
+    internal const double PointTolerance = 1e-4;
 
     /// <summary>Whether the point lies inside the area the closed curve encloses, or on the curve.</summary>
     public static bool IsPointInside(this Curve curve, Point3d point) => Area(curve).IsPointInside(point);

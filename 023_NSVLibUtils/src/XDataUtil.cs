@@ -8,7 +8,7 @@ namespace NSVLibUtils;
 public static class XDataUtil
 {
     /// <summary>The value read when an entity has no entry for the key.</summary>
-    public const string NotSet = "Not Set";
+    private const string NotSet = "Not Set";
 
     /// <summary>
     /// Writes the pairs as the entity's XData for the application, replacing what it held there, and
