@@ -9,7 +9,7 @@ using Autodesk.AutoCAD.Geometry;
 using Autodesk.AutoCAD.Runtime;
 using Autodesk.AutoCAD.ApplicationServices.Core;
 using Autodesk.AutoCAD.ApplicationServices;
-using System.Windows;
+using MessageBox = System.Windows.Forms.MessageBox;
 
 
 namespace Design_Assistant

@@ -7,6 +7,9 @@ namespace NSVLibUtils;
 
 public static class BlockUtils
 {
+    /// <summary>The name the user sees of a (dynamic) block reference (019's Design_Assistant.Extensions).</summary>
+    public static string TrueName(this BlockReference blockReference) => Design_Assistant.Extensions.TrueName(blockReference);
+
     /// <summary>
     /// Asks the user to pick an entity of a block and gives the names of the blocks that hold it,
     /// outermost first (the user's names of dynamic blocks); empty when nothing in a block is picked.

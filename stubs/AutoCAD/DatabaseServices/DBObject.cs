@@ -129,7 +129,7 @@ public abstract class Entity : DBObject
         set => layer = ((LayerTableRecord)value.Target).Name;
     }
     public Color Color { get => color; set => color = value; }
-    public short ColorIndex { get => color.ColorIndex; set => color = Color.FromColorIndex(value == 256 ? ColorMethod.ByLayer : value == 0 ? ColorMethod.ByBlock : ColorMethod.ByAci, value); }
+    public int ColorIndex { get => color.ColorIndex; set => color = Color.FromColorIndex(value == 256 ? ColorMethod.ByLayer : value == 0 ? ColorMethod.ByBlock : ColorMethod.ByAci, (short)value); }
     public EntityColor EntityColor => new(color.ColorIndex);
     public string Linetype { get => linetype; set => linetype = value; }
     public ObjectId LinetypeId

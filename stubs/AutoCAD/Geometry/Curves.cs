@@ -158,6 +158,47 @@ public class ExternalCurve3d : Curve3d
     public override Curve3d GetReverseParameterCurve() => new ExternalCurve3d(NativeCurve.GetReverseParameterCurve());
 }
 
+public class EllipticalArc3d : Curve3d
+{
+    public EllipticalArc3d(Point3d center, Vector3d majorAxis, Vector3d minorAxis, double majorRadius, double minorRadius, double startAngle, double endAngle)
+    {
+        Center = center; MajorAxis = majorAxis.GetNormal(); MinorAxis = minorAxis.GetNormal(); MajorRadius = majorRadius; MinorRadius = minorRadius; StartAngle = startAngle; EndAngle = endAngle;
+    }
+    public Point3d Center { get; private set; }
+    public Vector3d MajorAxis { get; private set; }
+    public Vector3d MinorAxis { get; private set; }
+    public double MajorRadius { get; }
+    public double MinorRadius { get; }
+    public double StartAngle { get; }
+    public double EndAngle { get; }
+    public override Point3d EvaluatePoint(double a) => Center + MajorAxis * (MajorRadius * Math.Cos(a)) + MinorAxis * (MinorRadius * Math.Sin(a));
+    public override Point3d StartPoint => EvaluatePoint(StartAngle);
+    public override Point3d EndPoint => EvaluatePoint(EndAngle);
+    public override double GetParameterOf(Point3d p) { var v = p - Center; return Math.Atan2(v.DotProduct(MinorAxis) / MinorRadius, v.DotProduct(MajorAxis) / MajorRadius); }
+    public override Curve3d GetReverseParameterCurve() => new EllipticalArc3d(Center, MajorAxis, -MinorAxis, MajorRadius, MinorRadius, -EndAngle, -StartAngle);
+}
+
+/// <summary>A spline kept by its control points, evaluated as the polyline through them.</summary>
+public class NurbCurve3d : Curve3d
+{
+    private readonly List<Point3d> points;
+    public NurbCurve3d(int degree, KnotCollection knots, Point3dCollection controlPoints, bool isPeriodic) { Degree = degree; Knots = knots; points = [.. controlPoints]; }
+    public int Degree { get; }
+    public KnotCollection Knots { get; }
+    public int NumberOfControlPoints => points.Count;
+    public Point3d ControlPointAt(int index) => points[index];
+    public bool IsPeriodic(out double period) { period = 0; return false; }
+    public override Point3d StartPoint => points[0];
+    public override Point3d EndPoint => points[points.Count - 1];
+    public override Point3d EvaluatePoint(double t)
+    {
+        int n = points.Count - 1; double x = Math.Max(0, Math.Min(1, t)) * n; int i = Math.Min((int)x, Math.Max(0, n - 1));
+        return n == 0 ? points[0] : points[i] + (points[i + 1] - points[i]) * (x - i);
+    }
+    public override double GetParameterOf(Point3d p) => 0;
+    public override Curve3d GetReverseParameterCurve() { var c = new Point3dCollection(); foreach (var q in Enumerable.Reverse(points)) c.Add(q); return new NurbCurve3d(Degree, Knots, c, false); }
+}
+
 public abstract class Curve2d : ICloneable
 {
     public abstract Point2d StartPoint { get; }
@@ -216,7 +257,7 @@ public class CircularArc2d : Curve2d
         double ux = ((ax * ax + ay * ay) * (by - cy) + (bx * bx + by * by) * (cy - ay) + (cx * cx + cy * cy) * (ay - by)) / d;
         double uy = ((ax * ax + ay * ay) * (cx - bx) + (bx * bx + by * by) * (ax - cx) + (cx * cx + cy * cy) * (bx - ax)) / d;
         Center = new(ux, uy); Radius = Center.DistanceTo(start); ReferenceVector = Vector2d.XAxis;
-        IsClockWise = (point - start).X * (end - start).Y - (point - start).Y * (end - start).X > 0;
+        IsClockWise = (point - start).X * (end - start).Y - (point - start).Y * (end - start).X < 0;
         double s = (start - Center).Angle, e = (end - Center).Angle;
         if (IsClockWise) { StartAngle = e; EndAngle = s; } else { StartAngle = s; EndAngle = e; }
         if (EndAngle < StartAngle) EndAngle += 2 * Math.PI;
@@ -258,6 +299,7 @@ public class NurbCurve2d : Curve2d
     {
         Degree = degree; ControlPoints = controlPoints;
     }
+    public NurbCurve2d(int degree, KnotCollection knots, Point2dCollection controlPoints, bool periodic) : this(degree, knots, controlPoints, null, periodic) { }
     public int Degree { get; }
     public Point2dCollection ControlPoints { get; }
     public override Point2d StartPoint => ControlPoints[0];

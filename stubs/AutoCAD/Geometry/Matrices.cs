@@ -138,7 +138,7 @@ public struct CoordinateSystem3d
     public Vector3d Zaxis => Xaxis.CrossProduct(Yaxis);
 }
 
-public abstract class Entity3d
+public abstract class Entity3d : Runtime.DisposableWrapper
 {
     public virtual Entity3d TransformBy(Matrix3d m) => this;
 }

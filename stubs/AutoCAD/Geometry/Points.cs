@@ -202,10 +202,13 @@ public struct Scale3d
     public override string ToString() => $"({Point3d.Fmt(X)},{Point3d.Fmt(Y)},{Point3d.Fmt(Z)})";
 }
 
-public class Tolerance
+public struct Tolerance : IEquatable<Tolerance>
 {
     public Tolerance(double equalVector, double equalPoint) { EqualVector = equalVector; EqualPoint = equalPoint; }
     public double EqualVector { get; }
     public double EqualPoint { get; }
     public static Tolerance Global { get; set; } = new(1e-10, 1e-10);
+    public bool Equals(Tolerance o) => o.EqualVector == EqualVector && o.EqualPoint == EqualPoint;
+    public override bool Equals(object o) => o is Tolerance t && Equals(t);
+    public override int GetHashCode() => EqualVector.GetHashCode() ^ EqualPoint.GetHashCode();
 }
