@@ -51,6 +51,7 @@ public struct Point2d : IEquatable<Point2d>
     public static readonly Point2d Origin = new(0, 0);
     public double this[int i] => i == 0 ? X : Y;
     public double DistanceTo(Point2d p) => (p - this).Length;
+    public double GetDistanceTo(Point2d p) => DistanceTo(p);
     public Vector2d GetVectorTo(Point2d p) => p - this;
     public Point2d Add(Vector2d v) => this + v;
     public Point2d Subtract(Vector2d v) => this - v;
