@@ -9,6 +9,10 @@ using PelnoFen.Enums;
 using Autodesk.AutoCAD.DatabaseServices;
 using System.Windows.Forms;
 using NSVLibUtils;
+using ListOfMaterial;
+using SprinklerVELRIVIO.Enums;
+
+[assembly: CommandClass(typeof(GeneralEngineering.CommandClass))]
 
 namespace GeneralEngineering
 {
@@ -119,11 +123,11 @@ namespace GeneralEngineering
 
                 var exportType = ExportResult.ChooseExportType();
 
-                // Here we only want to ask for fixed height if we need to make an excel sheet without manual insertion
+                // The text height is asked whenever a table goes into the drawing
 
                 var measerment = 0d;
 
-                if (exportType == ExportType.Excel || exportType == ExportType.Both)
+                if (exportType == ExportType.InCAD || exportType == ExportType.Both)
                 {
                     // A text height of 0 is taken as a cancel, so the whole command stops before
                     // any form or export is made.
@@ -134,8 +138,8 @@ namespace GeneralEngineering
                     }
                 }
 
-                // Export is handled inside CreateTable, so an Excel-only run still builds the
-                // forms but never shows the chooser.
+                // Export is handled inside CreateTable, so a drawing-only run gets no form back and never
+                // shows the chooser.
                 var forms = new List<FormTable>();
                 // Simple If statements to make the rest of the  use cases
                 if (blocks.Count() > 0)

@@ -89,9 +89,7 @@ namespace GeneralEngineering
                                     result = Math.Round(reSize * 0.00328, 2).ToString();
                                     break;
                                 case "ft-in":
-                                    // 0.039337 is the multiplier for ft-in here, while the in case
-                                    // below uses 0.03937, so the two can differ slightly.
-                                    double totalIn = Math.Round(reSize * 0.039337, 2);
+                                    double totalIn = Math.Round(reSize * 0.03937, 2);
                                     int totalFt = (int)totalIn / 12;
                                     double totalFti = totalIn - (totalFt * 12);
 
@@ -291,7 +289,7 @@ namespace GeneralEngineering
                                     result = Math.Round(reSize * 0.00328, 2).ToString();
                                     break;
                                 case "ft-in":
-                                    int totalFt = (int)Math.Round(reSize * 0.039337, 2) / 12;
+                                    int totalFt = (int)Math.Round(reSize * 0.03937, 2) / 12;
 
                                     result = totalFt.ToString();
                                     break;

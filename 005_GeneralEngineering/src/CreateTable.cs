@@ -11,16 +11,26 @@ using Autodesk.AutoCAD.EditorInput;
 
 namespace GeneralEngineering
 {
-    internal class CreateTable
+    internal class InsertTable
     {
         public Table Table;
         /// <summary>
         /// Builds the drawing table and appends it to the current space as soon as the object is
         /// constructed.
         /// </summary>
-        public CreateTable(NSVTable table, double txtHeight)
+        public InsertTable(NSVTable table, double txtHeight)
         {
             Table = FillandInsertTableOnScreen(table, txtHeight);
+        }
+
+        /// <summary>
+        /// Asks the text height of the table; 0 when the user gives none, which callers take as a cancel.
+        /// </summary>
+        public static double GetTextHeight()
+        {
+            Editor ed = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor;
+            PromptDoubleResult result = ed.GetDouble(new PromptDoubleOptions("\nEnter the text height of the table: ") { AllowZero = false, AllowNegative = false });
+            return result.Status == PromptStatus.OK ? result.Value : 0;
         }
 
         /// <summary>
@@ -46,7 +56,7 @@ namespace GeneralEngineering
                 mtext.Height = txtHeight;
                 // The inline height code makes the measured size follow txtHeight rather than the
                 // style's default height.
-                mtext.Contents = "\\H " + txtHeight.ToString() + " " + name;
+                mtext.Contents = "\\H" + txtHeight.ToString() + ";" + name;
                 var width = mtext.Width;
                 mtextWidth = mtext.ActualWidth;
                 mTextHeight = mtext.ActualHeight;
@@ -86,7 +96,7 @@ namespace GeneralEngineering
                     var width = double.MinValue;
                     // Measures each column cell by cell to find the widest text, so a column fits
                     // its longest entry.
-                    for (int i = 0; i < autoCadTable.Rows.Count + 2; i++)
+                    for (int i = 0; i < autoCadTable.Rows.Count; i++)
                     {
                         var rr = autoCadTable.Cells[i, j].TextString;
                         SizeF size = CalculateMtextWidth(rr, txtHeight);
@@ -196,7 +206,7 @@ namespace GeneralEngineering
             {
                 string textt = " " + blkName;
                 SizeF size = CalculateMtextWidth(textt, txtHeight);
-                table.Cells[i, 1].TextString = "\\H " + txtHeight.ToString() + textt;
+                table.Cells[i, 1].TextString = "\\H" + txtHeight.ToString() + ";" + textt;
                 ((CellRange)table.Cells[i, 1]).Alignment = CellAlignment.MiddleCenter;
                 if (size.Width > maxWidth)
                 {
@@ -219,10 +229,10 @@ namespace GeneralEngineering
 
         private void InsertHeaders(Table table, string tableName, double txtHeight, List<string> colTitles)
         {
-            table.Cells[0, 0].TextString = "\\H " + txtHeight.ToString() + tableName;
+            table.Cells[0, 0].TextString = "\\H" + txtHeight.ToString() + ";" + tableName;
             for (int i = 0; i < colTitles.Count; i++)
             {
-                table.Cells[1, i].TextString = $"\\H{txtHeight}" + colTitles[i];
+                table.Cells[1, i].TextString = $"\\H{txtHeight};" + colTitles[i];
                 // Header widths start at 1.5 times the title text width; later rows can only widen
                 // them.
                 table.Columns[i].Width = CalculateMtextWidth(colTitles[i], txtHeight).Width * 1.5;

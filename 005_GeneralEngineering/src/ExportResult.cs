@@ -2,6 +2,7 @@ using GeneralEngineering.TableShit;
 using NSVLibUtils;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;
+using SprinklerVELRIVIO.Enums;
 
 namespace GeneralEngineering
 {
@@ -32,8 +33,8 @@ namespace GeneralEngineering
         {
             var doc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument;
             PromptKeywordOptions se = new PromptKeywordOptions("Which way do you want to export?");
-            se.Keywords.Add("Table on CAD");
-            se.Keywords.Add("Insert To Form");
+            se.Keywords.Add("Table", "Table", "Table on CAD");
+            se.Keywords.Add("Insert", "Insert", "Insert To Form");
             se.Keywords.Add("Both");
 
             var prin = doc.Editor.GetKeywords(se);
@@ -42,8 +43,8 @@ namespace GeneralEngineering
             if (prin.Status != PromptStatus.OK)
                 throw new System.Exception("PromptKeywordOptions Failed");
 
-            // The editor returns only the first word of a multi-word keyword, so "Table on CAD"
-            // comes back as "Table" and "Insert To Form" as "Insert".
+            // Each keyword is the first word of the name it shows, so "Table on CAD" comes back as
+            // "Table" and "Insert To Form" as "Insert".
             switch (prin.StringResult)
             {
                 case "Table":

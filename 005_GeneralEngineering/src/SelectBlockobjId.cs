@@ -247,7 +247,7 @@ namespace GeneralEngineering
                     var filter = new SelectionFilter(acSelFtr_AA);
 
                     // The current view is kept so it can be restored after the temporary zoom.
-                    var screenCoordinate = ScreenSize.GetScreenCoordinate(doc);
+                    var screenCoordinate = NSVLibUtils.ScreenSizeUtils.GetScreenCoordinate(doc);
 
                     var point1 = windowPoint[0];
                     var point2 = windowPoint[1];

@@ -7,6 +7,8 @@ using Autodesk.AutoCAD.Runtime;
 using NorbeDor;
 using PelnoFen.Enums;
 
+[assembly: CommandClass(typeof(SprinklerVELRIVIO.CommandClass))]
+
 namespace SprinklerVELRIVIO
 {
     public class CommandClass

@@ -82,7 +82,7 @@ namespace SprinklerVELRIVIO
                 mText.Height = txtHeight;
                 // Puts a height override in front of the text, so the measured size matches the
                 // text height the table cells use.
-                mText.Contents = ("\\H " + txtHeight.ToString() + " " + name);
+                mText.Contents = ("\\H" + txtHeight.ToString() + ";" + name);
                 BlockTable bt = tr.GetObject(_db.BlockTableId, OpenMode.ForRead) as BlockTable;
                 BlockTableRecord btr = tr.GetObject(_db.CurrentSpaceId, OpenMode.ForWrite) as BlockTableRecord;
 
@@ -148,7 +148,7 @@ namespace SprinklerVELRIVIO
                     
                     // Overwrites the column widths set by the fill steps. Each width becomes 1.2
                     // times the widest cell text in that column. TextString still holds the \H
-                    // prefix, so that prefix is measured too.
+                    // code, which the measuring MText takes as its height.
                     for (int col = 0; col < colCount; col++)
                     {
                         //get the max cell width and assign all the ceils with max width
@@ -204,7 +204,7 @@ namespace SprinklerVELRIVIO
                         }
                         if (attRef != null)
                         {
-                            table.Cells[row, col].TextString = $"\\H {txtHeight} {attRef.TextString}";
+                            table.Cells[row, col].TextString = $"\\H{txtHeight};{attRef.TextString}";
                             Column column = table.Columns[col];
                             SizeF cellSize = CalculateMtextWidth(attRef.TextString, txtHeight);
                             column.Width = cellSize.Width * 1.5;
@@ -295,7 +295,7 @@ namespace SprinklerVELRIVIO
                 string nameStr = " " + name.ToString();
                 SizeF size = CalculateMtextWidth(nameStr, txtHeight);
 
-                table.Cells[row, 1].TextString = "\\H " + txtHeight.ToString() + nameStr;
+                table.Cells[row, 1].TextString = "\\H" + txtHeight.ToString() + ";" + nameStr;
                 table.Cells[row, 1].Alignment = Autodesk.AutoCAD.DatabaseServices.CellAlignment.MiddleCenter;
                 if (size.Width > maxWidth)
                 {
@@ -320,13 +320,12 @@ namespace SprinklerVELRIVIO
 
         private void InsertHeaders(Table table, double txtHeight, List<string> colTitles)
         {
-            // This has no space between the height value and the text, unlike the data cells.
-            table.Cells[0, 0].TextString = "\\H " + txtHeight.ToString() + "List of Sprinklers";
+            table.Cells[0, 0].TextString = "\\H" + txtHeight.ToString() + ";List of Sprinklers";
 
             for (int i = 0; i < colTitles.Count; i++)
             {
                 
-                table.Cells[1, i].TextString = $"\\H{txtHeight}{colTitles[i]}";
+                table.Cells[1, i].TextString = $"\\H{txtHeight};{colTitles[i]}";
                 table.Columns[i].Width = CalculateMtextWidth(colTitles[i], txtHeight).Width * 1.5;
                 table.Cells[1, i].TextHeight = txtHeight;
                 table.Cells[1, i].Alignment = Autodesk.AutoCAD.DatabaseServices.CellAlignment.MiddleCenter;

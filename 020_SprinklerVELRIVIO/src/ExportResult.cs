@@ -52,11 +52,11 @@ namespace SprinklerVELRIVIO
         {
             try
             {
-                // Each keyword's first word is what comes back in StringResult, which is why the
-                // cases below are "Table", "Insert" and "Both".
+                // Each keyword is the first word of the name it shows, which is what comes back in
+                // StringResult: the cases below are "Table", "Insert" and "Both".
                 PromptKeywordOptions kwOpt = new PromptKeywordOptions("Which way do you want to export?");
-                kwOpt.Keywords.Add("Table on CAD");
-                kwOpt.Keywords.Add("Insert To Form");
+                kwOpt.Keywords.Add("Table", "Table", "Table on CAD");
+                kwOpt.Keywords.Add("Insert", "Insert", "Insert To Form");
                 kwOpt.Keywords.Add("Both");
 
                 PromptResult getKeyResult = doc.Editor.GetKeywords(kwOpt);

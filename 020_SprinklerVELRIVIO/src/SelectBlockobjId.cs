@@ -63,7 +63,7 @@ namespace SprinklerVELRIVIO
            { new TypedValue((int)DxfCode.BlockName, blkNames)});
 
                 // The current view is captured before zooming so it can be restored afterwards.
-                Point3dCollection windowPointColl = ScreenSize.GetScreenCoordinate(_doc);
+                Point3dCollection windowPointColl = NSVLibUtils.ScreenSizeUtils.GetScreenCoordinate(_doc);
 
                 // windowPoint must hold at least two points, the opposite corners of the window.
                 Point3d startpt = windowPoint[0];

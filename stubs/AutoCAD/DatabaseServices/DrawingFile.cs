@@ -5,7 +5,8 @@
 //   LINE #2A layer="0" color=256 from=x,y,z to=x,y,z xapp="APP" x1000="text" x1040=1.5 ...
 // Entities are LINE, CIRCLE, ARC, LWPOLYLINE (v=x,y[,bulge]), POLYLINE2D, POLYLINE3D, POINT, TEXT, MTEXT,
 // ATTDEF, INSERT (followed by its ATTRIB lines), HATCH and MPOLYGON (loop=x,y,bulge;...), REGION (wkt=...),
-// DIMENSION, XLINE, RAY, ELLIPSE, SPLINE, LEADER, SOLID. The DUMP command prints the same lines.
+// DIMENSION, XLINE, RAY, ELLIPSE, SPLINE, LEADER, SOLID, TABLE (heights=, widths=, r0c0="cell text",
+// r2c0block="block name"). The DUMP command prints the same lines.
 using System.Globalization;
 using System.Text;
 using Autodesk.AutoCAD.Colors;
@@ -108,7 +109,7 @@ internal static class DrawingFile
         if (e is BlockReference b) foreach (var a in b.Attributes) if (a.Target is AttributeReference att && !att.IsErased) Entity(sb, att, indent + "  ");
     }
     /// <summary>Writers of entity kinds added by other files of the stand-in (tables).</summary>
-    internal static readonly Dictionary<Type, Action<Entity, StringBuilder>> Extra = [];
+    internal static readonly Dictionary<Type, Action<Entity, StringBuilder>> Extra = new() { [typeof(Table)] = Table.Write };
 
     private static void Text(StringBuilder s, DBText t) =>
         s.Append($" text={Q(t.TextString)} at={P(t.Position)} height={N(t.Height)} rotation={N(t.Rotation)}{(t.IsDefaultAlignment ? "" : $" justify={(int)t.Justify} align={P(t.AlignmentPoint)}")}");
@@ -264,7 +265,7 @@ internal static class DrawingFile
         : Colors.Color.FromColorIndex(ColorMethod.ByAci, short.Parse(c, Inv));
 
     /// <summary>Readers of entity kinds added by other files of the stand-in (tables).</summary>
-    internal static readonly Dictionary<string, Func<Func<string, string>, List<(string Key, string Value)>, Entity>> ExtraReaders = [];
+    internal static readonly Dictionary<string, Func<Database, Func<string, string>, List<(string Key, string Value)>, Entity>> ExtraReaders = new() { ["TABLE"] = Table.Read };
 
     private static Entity Make(Database db, string kind, Func<string, string> get, Func<string, bool> has, List<(string Key, string Value)> props)
     {
@@ -332,7 +333,7 @@ internal static class DrawingFile
                     : new AlignedDimension(Pt(get("p1")), Pt(get("p2")), Pt(get("dimline")), get("text"), ObjectId.Null);
             case "SOLID": { var ps = All("p").Select(Pt).ToArray(); return new Solid(ps[0], ps[1], ps[2], ps[3]); }
         }
-        return ExtraReaders.TryGetValue(kind, out var r) ? r(get, props) : null;
+        return ExtraReaders.TryGetValue(kind, out var r) ? r(db, get, props) : null;
     }
 
 }

@@ -121,8 +121,11 @@ public class MText : Entity
     public LineSpacingStyle LineSpacingStyle { get; set; } = LineSpacingStyle.AtLeast;
     public void SetAttachmentMovingLocation(AttachmentPoint value) => Attachment = value;
     private string[] Lines => Text.Split('\n');
-    public double ActualHeight => Lines.Length * TextHeight * 1.667 * LineSpacingFactor;
-    public double ActualWidth => Width > 0 ? Width : Lines.Max(l => l.Length) * TextHeight * 0.8;
+    /// <summary>The height the text shows at: the last \H code's (\H5; or, times TextHeight, \H2x;), else TextHeight.</summary>
+    internal double ShownHeight => System.Text.RegularExpressions.Regex.Matches(Contents, @"\\H([0-9.]+)(x?);").Cast<System.Text.RegularExpressions.Match>().LastOrDefault() is { } m
+        && double.TryParse(m.Groups[1].Value, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, out var h) ? (m.Groups[2].Value == "x" ? h * TextHeight : h) : TextHeight;
+    public double ActualHeight => Lines.Length * ShownHeight * 1.667 * LineSpacingFactor;
+    public double ActualWidth => Width > 0 ? Width : Lines.Max(l => l.Length) * ShownHeight * 0.8;
     internal override IEnumerable<Point3d> ExtentPoints()
     {
         double w = ActualWidth, h = ActualHeight;

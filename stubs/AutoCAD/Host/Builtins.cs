@@ -211,7 +211,7 @@ internal static class Builtins
                 }
             case MText m:
                 {
-                    using var font = new Font(FontFamily.GenericSansSerif, (float)Math.Max(1, m.TextHeight * scale), GraphicsUnit.Pixel);
+                    using var font = new Font(FontFamily.GenericSansSerif, (float)Math.Max(1, m.ShownHeight * scale), GraphicsUnit.Pixel);
                     var p = map(m.Location);
                     g.DrawString(m.Text, font, new SolidBrush(color), p.X, p.Y);
                     break;
@@ -220,6 +220,7 @@ internal static class Builtins
                 foreach (var part in br.Placed()) Draw(g, part, map, scale);
                 foreach (var a in br.Attributes) if (a.Target is AttributeReference ar && !ar.IsErased) Draw(g, ar, map, scale);
                 break;
+            case Table table: foreach (var part in table.Placed()) Draw(g, part, map, scale); break;
             case DBPoint pt: { var p = map(pt.Position); g.DrawEllipse(pen, p.X - 2, p.Y - 2, 4, 4); break; }
             case Dimension d:
                 {

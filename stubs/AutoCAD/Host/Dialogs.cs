@@ -4,6 +4,8 @@
 // closes the form (as Cancel) and goes on to the command. Message boxes print their text and take
 // `DIALOG click <button text>`, or their first button. A file dialog (Open/Save) takes `DIALOG file <name>`:
 // the name is typed as its file name (relative to the folder it shows) and its Open/Save button pressed.
+// `DIALOG show <control>` prints what a control shows (a grid's header and rows, one line each, cells
+// between " | ").
 using System.Reflection;
 using System.Windows.Forms;
 
@@ -116,8 +118,8 @@ internal static class Dialogs
             return;
         }
         if (first.Equals("close", StringComparison.OrdinalIgnoreCase)) { forms[0].Close(); Pump(); return; }
-        bool click = first.Equals("click", StringComparison.OrdinalIgnoreCase);
-        string name = click ? value.Trim() : first;
+        bool click = first.Equals("click", StringComparison.OrdinalIgnoreCase), show = first.Equals("show", StringComparison.OrdinalIgnoreCase);
+        string name = click || show ? value.Trim() : first;
         Control control = null; ToolStripItem item = null;
         foreach (var f in forms)
         {
@@ -128,11 +130,16 @@ internal static class Dialogs
         }
         if (item != null) { item.PerformClick(); Pump(); return; }
         if (control == null) { Session.Out.WriteLine($"(no control named {name})"); return; }
+        if (show) { Session.Out.WriteLine(control is DataGridView grid ? Shown(grid) : control.Text); return; }
         if (!control.Enabled) { Session.Out.WriteLine($"(control {name} is disabled)"); return; }
         if (click) Invoke(control, "OnClick", EventArgs.Empty);
         else Set(control, value);
         Pump();
     }
+
+    private static string Shown(DataGridView grid) => string.Join("\n", grid.Rows.Cast<DataGridViewRow>().Where(r => !r.IsNewRow)
+        .Select(r => r.Cells.Cast<DataGridViewCell>().Select(c => Convert.ToString(c.FormattedValue)))
+        .Prepend(grid.Columns.Cast<DataGridViewColumn>().Select(c => c.HeaderText)).Select(cells => string.Join(" | ", cells)));
 
     private static void Set(Control c, string value)
     {

@@ -21,6 +21,8 @@ public static class Program
             else plugins.Add(args[i]);
         }
         System.Windows.Forms.Application.EnableVisualStyles();
+        // As .NET's unhandled-exception dialog does when Continue is chosen: the error is shown and the form stays.
+        System.Windows.Forms.Application.ThreadException += (_, e) => Session.Out.WriteLine($"Unhandled exception in a form: {e.Exception.GetType().FullName}: {e.Exception.Message}");
         Dialogs.Start();
         if (drawing != null && File.Exists(drawing)) Session.OpenDrawing(drawing);
         else { Session.NewDrawing(drawing != null ? Path.GetFileName(drawing) : "Drawing1.dwg"); if (drawing != null) Session.Document.Database.Filename = ""; }
