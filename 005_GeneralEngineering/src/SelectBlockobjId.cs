@@ -6,6 +6,7 @@ using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.Geometry;
 using PelnoFen.Enums;
+using static Design_Assistant.Extensions;
 using Line = Autodesk.AutoCAD.DatabaseServices.Line;
 
 // ReSharper disable CheckNamespace
