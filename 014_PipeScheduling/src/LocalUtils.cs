@@ -35,8 +35,7 @@ namespace PipeScheduling
 
         /// <summary>
         /// Node equality is tolerance-based, so a picked point slightly off a pipe end still
-        /// matches. The hash code, however, rounds to 3 decimals, which can make hashed lookups
-        /// miss.
+        /// matches.
         /// </summary>
         internal static bool IsPointOnGraph(UndirectedGraph<Node, PipeData> graph, Point3d startPoint)
         {

@@ -84,11 +84,13 @@ namespace PipeScheduling
         }
 
         /// <summary>
-        /// Only X and Y feed the hash, so nodes that differ only in Z share a bucket.
+        /// Nodes equal within the tolerance must share a hash, and any rounding of the coordinates
+        /// would part two such points that straddle a rounding step, so every node shares one:
+        /// hashed lookups (the graph's vertex dictionary, the levels in TreeUtils) then go by ==.
         /// </summary>
         public override int GetHashCode()
         {
-            return (((17 * 23) + Math.Round(Point.X, 3).GetHashCode()) * 23) + Math.Round(Point.Y, 3).GetHashCode();
+            return 0;
         }
 
         public override string ToString()

@@ -3,7 +3,6 @@ using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.Geometry;
 using NSVLibUtils;
-using PipingConnections.Enums;
 using System;
 using System.Collections.Generic;
 
@@ -34,7 +33,7 @@ namespace PipeApp
         /// Returns the main pipe first. The second item is null when the user picks the side
         /// branch, meaning there is no through run.
         /// </summary>
-        public (IPipe, IPipe?) ThreeWay(bool isFirstTime)
+        public (IPipe firstP, IPipe? secondP) ThreeWay(bool isFirstTime)
         {
             var pipeOnSide = FindPerpLineOnThreeways();
             var pipes = PipeJoiner.JoinPipes(_pipeList);
@@ -114,7 +113,7 @@ namespace PipeApp
             return Math.Abs(dir1.DotProduct(dir2)) < 0.99;
         }
 
-        public (IPipe, IPipe?) FourWays(bool isFirstTime)
+        public (IPipe firstP, IPipe? secondP) FourWays(bool isFirstTime)
         {
             var pipePieces = PipeJoiner.JoinPipes(_pipeList);
 

@@ -60,7 +60,7 @@ namespace PipeApp
             {
                 ObjectId[] objects = promptSelectionResult.Value.GetObjectIds();
                 // After reversing, the first entry is the last one returned by the selection.
-                objects = objects.Reverse().ToArray();
+                objects = Enumerable.Reverse(objects).ToArray();
                 var blkRef = (_tr.GetObject(objects[0], OpenMode.ForWrite) as BlockReference);
                 var scale = blkRef.ScaleFactors;
                 return scale[0];

@@ -1,7 +1,6 @@
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
 using PelnoFen;
-using PipingConnections.Enums;
 using System;
 
 namespace PipeApp

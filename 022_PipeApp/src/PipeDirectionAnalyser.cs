@@ -1,6 +1,5 @@
 using Autodesk.AutoCAD.DatabaseServices;
 using NSVLibUtils;
-using PipingConnections.Enums;
 using System.Collections.Generic;
 
 namespace PipeApp

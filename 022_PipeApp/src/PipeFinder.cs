@@ -6,6 +6,7 @@ using PipeApp;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.Geometry;
+using NSVLibUtils;
 
 namespace PipeApp
 {

@@ -61,7 +61,7 @@ namespace PipeApp
             {
                 get
                 {
-                    // X is made positive and a Y of ±1 becomes 1, so segments drawn in opposite
+                    // The vector is turned to a positive X and a Y of ±1 becomes 1, so segments drawn in opposite
                     // directions get the same key, e.g. (-0.71, 0.71) and (0.71, -0.71) both give
                     // (0.71, -0.71).
                     Vector3d pipeVector = Pipe.PipeLine.StartPoint.GetVectorTo(Pipe.PipeLine.EndPoint).GetNormal();
@@ -69,7 +69,7 @@ namespace PipeApp
                     double x = Math.Abs(Math.Round(pipeVector.X, 2));
                     // Rounding to two decimals lets nearly parallel segments share one dictionary
                     // key.
-                    double y = Math.Round(pipeVector.Y, 2);
+                    double y = Math.Round(pipeVector.X < 0 ? -pipeVector.Y : pipeVector.Y, 2);
 
                     y = Math.Abs(y) == 1 ? 1 : y;
                     _pipeDirection = new Vector3d(x, y, pipeVector.Z);

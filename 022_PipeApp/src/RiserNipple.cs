@@ -28,8 +28,8 @@ namespace PipeApp
         public bool isFirstTime { get; private set; }
 
         /// <summary>
-        /// Checks run in order. Exactly two pipes always takes the two-way branch, before the shape
-        /// checks run.
+        /// Checks run in order. Two pipes take the two-way branch unless one ends partway along the
+        /// other, which is a tee (a three-way).
         /// </summary>
         public IConnection GetConnection()
         {
@@ -38,7 +38,7 @@ namespace PipeApp
                 var LookDown = new LookDown(_pickedPoint, _pipeList[0]);
                 return LookDown;
             }
-            else if (_pipeList.Count == 2 || PipeDirectionAnalyser.IsTwoWaysStraight(_pipeList) || PipeDirectionAnalyser.IsCorner(_pipeList))
+            else if ((_pipeList.Count == 2 && !PipeDirectionAnalyser.IsThreeWay(_pipeList)) || PipeDirectionAnalyser.IsTwoWaysStraight(_pipeList) || PipeDirectionAnalyser.IsCorner(_pipeList))
             {
                 var LookDown = new LookDown(_pickedPoint, _connectionAssigner.TwoWays());
                 return LookDown;
@@ -84,7 +84,7 @@ namespace PipeApp
                 var LookDown = new LookDown(_pickedPoint, _pipeList[0]);
                 return LookDown.GetBlock();
             }
-            else if (_pipeList.Count == 2 || PipeDirectionAnalyser.IsTwoWaysStraight(_pipeList) || PipeDirectionAnalyser.IsCorner(_pipeList))
+            else if ((_pipeList.Count == 2 && !PipeDirectionAnalyser.IsThreeWay(_pipeList)) || PipeDirectionAnalyser.IsTwoWaysStraight(_pipeList) || PipeDirectionAnalyser.IsCorner(_pipeList))
             {
                 var LookDown = new LookDown(_pickedPoint, _connectionAssigner.TwoWays());
                 return LookDown.GetBlock();

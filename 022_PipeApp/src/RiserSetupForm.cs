@@ -207,7 +207,7 @@ namespace PipeApp
             else if (flexibleRadioButton.Checked)
                 Properties.Settings.Default.ConnectionType = (int)ConnectionType.FH;
             else
-                Properties.Settings.Default.ConnectionType = 7;
+                Properties.Settings.Default.ConnectionType = (int)ConnectionType.RN;
             Properties.Settings.Default.riserLenghtText = riserLenghtTextBox.Text;
             Properties.Settings.Default.RotationAngle = (int)(rotationAngleUpDown.Value);
             Properties.Settings.Default.DiameterComboIndex = diameterComboBox.SelectedIndex;

@@ -32,8 +32,12 @@ public static class Initialize
         [AppsNames.GruddNivLibV2] = ([BRAVOTRALayers.WetPipe.ToString(), BRAVOTRALayers.DryPipe.ToString()], []),
         // 007 NIS, NRSB, NID place sprinklers and valves on BRAVOTRALayout.
         [AppsNames.BRAVOTRALuid] = ([BRAVOTRALayers.BRAVOTRALayout.ToString()], []),
-        // 008 NIN places nodes on "NSVLayout" and hides the pretty pipes on "NSVPrettyPipe" while it runs.
-        [AppsNames.NSVTools_Commands] = (["NSVLayout", "NSVPrettyPipe"], []),
+        // 008 NIN places nodes on "NSVLayout" and hides the pretty pipes on "NSVPrettyPipe" while it runs. 014 NPS
+        // sizes the pipes on the hydraulic layers; 022 NIC places connections on "NSVConnections" labelled on
+        // SPMNoPlot3Dues, NASE draws pipe lines on PIPE, NPG draws pipe graphs on MULTILINE3D.
+        [AppsNames.NSVTools_Commands] = (
+            ["NSVLayout", "NSVPrettyPipe", NSVLayers.Hydraulic_Before.ToString(), NSVLayers.Hydraulic_After.ToString(), "NSVConnections",
+             NSVLayers.SPMNoPlot3Dues.ToString(), NSVLayers.PIPE.ToString(), NSVLayers.MULTILINE3D.ToString()], []),
         // 009 NLD defines walls, soffits, beams, columns and objects through GardaVik and TalsaNix.
         [AppsNames.DefineLayout] = (GardaVik, GardaVikRegApps),
         // 002 NBC, BeamSpec, CheckNBC: sprinklers jigged on BRAVOTRALayout, beams drawn on BRAVOTRABeam and

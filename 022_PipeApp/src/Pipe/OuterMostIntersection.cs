@@ -7,6 +7,7 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Windows;
 using Color = Autodesk.AutoCAD.Colors.Color;
+using Face = Autodesk.AutoCAD.BoundaryRepresentation.Face;
 
 namespace Pipe
 {

@@ -41,7 +41,7 @@ internal static class DrawingFile
             foreach (var t in db.RegApps.Cast<ObjectId>().Select(i => (RegAppTableRecord)i.Target).Skip(1)) sb.AppendLine($"REGAPP {Q(t.Name)}");
             foreach (var b in db.Blocks.Cast<ObjectId>().Select(i => (BlockTableRecord)i.Target).Where(b => !b.IsLayout))
             {
-                sb.AppendLine($"BLOCK {Q(b.Name)} origin={P(b.Origin)}");
+                sb.AppendLine($"BLOCK {Q(b.Name)} origin={P(b.Origin)}{string.Concat(b.Parameters.Select(p => " param=" + Q(p.Key + "=" + N(p.Value))))}");
                 foreach (var id in b) if (id.Target is Entity e) Entity(sb, e, "  ");
                 sb.AppendLine("ENDBLOCK");
             }
@@ -85,7 +85,9 @@ internal static class DrawingFile
             case DBText t: Text(s, t); break;
             case MText m: s.Append($" text={Q(m.Contents)} at={P(m.Location)} height={N(m.TextHeight)} width={N(m.Width)} rotation={N(m.Rotation)} attach={(int)m.Attachment}"); break;
             case BlockReference br:
-                s.Append($" block={Q(br.Name)} at={P(br.Position)} rotation={N(br.Rotation)} scale={N(br.ScaleFactors.X)},{N(br.ScaleFactors.Y)},{N(br.ScaleFactors.Z)}"); break;
+                s.Append($" block={Q(br.Name)} at={P(br.Position)} rotation={N(br.Rotation)} scale={N(br.ScaleFactors.X)},{N(br.ScaleFactors.Y)},{N(br.ScaleFactors.Z)}");
+                if (br.IsDynamicBlock) foreach (var dp in br.DynamicBlockReferencePropertyCollection) s.Append(" dyn=").Append(Q(dp.PropertyName + "=" + Convert.ToString(dp.Value, Inv)));
+                break;
             case Hatch h:
                 s.Append($" pattern={Q(h.PatternName)} scale={N(h.PatternScale)} angle={N(h.PatternAngle)} area={N(h.Area)}");
                 foreach (var loop in h.LoopSegs) s.Append(" loop=").Append(Loop(loop));
@@ -203,6 +205,7 @@ internal static class DrawingFile
                     target = db.Blocks.Find(name) as BlockTableRecord;
                     if (target == null) { target = new BlockTableRecord { Name = name }; db.Blocks.Add(target); }
                     if (Get("origin") is string o) target.Origin = Pt(o);
+                    foreach (var (_, p) in props.Where(p => p.Key == "param")) target.Parameters[p.Split('=')[0]] = D(p.Split('=')[1]);
                     continue;
                 case "ENDBLOCK": target = db.ModelSpace; continue;
             }
@@ -309,7 +312,9 @@ internal static class DrawingFile
             case "INSERT":
                 {
                     var s = (get("scale") ?? "1,1,1").Split(',').Select(x => D(x)).ToArray();
-                    return new BlockReference(Pt(get("at")), db.Blocks[get("block")]) { Rotation = D(get("rotation") ?? "0"), ScaleFactors = new Scale3d(s[0], s.Length > 1 ? s[1] : s[0], s.Length > 2 ? s[2] : s[0]) };
+                    var insert = new BlockReference(Pt(get("at")), db.Blocks[get("block")]) { Rotation = D(get("rotation") ?? "0"), ScaleFactors = new Scale3d(s[0], s.Length > 1 ? s[1] : s[0], s.Length > 2 ? s[2] : s[0]) };
+                    foreach (var dp in All("dyn")) insert.DynamicBlockReferencePropertyCollection.First(p => p.PropertyName == dp.Split('=')[0]).Value = D(dp.Split('=')[1]);
+                    return insert;
                 }
             case "HATCH":
             case "MPOLYGON":

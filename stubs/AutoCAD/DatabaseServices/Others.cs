@@ -243,7 +243,7 @@ internal static class Cloner
         BlockTableRecord target;
         if (to.Blocks.Has(newName)) { target = (BlockTableRecord)to.Blocks[newName].Target; foreach (var id in target.Entities.ToList()) id.Target.Erase(true); }
         else { target = new BlockTableRecord { Name = newName }; to.Blocks.Add(target); }
-        target.Origin = src.Origin; target.Comments = src.Comments; target.Explodable = src.Explodable; target.Units = src.Units;
+        target.Origin = src.Origin; target.Comments = src.Comments; target.Explodable = src.Explodable; target.Units = src.Units; target.Parameters = new(src.Parameters);
         foreach (var id in src) if (id.Target is Entity e) { var nid = target.AppendEntity(Copy(e, from, to, map)); map.Add(new IdPair(id, nid, true)); Attach(nid); }
         return target.ObjectId;
     }
@@ -261,4 +261,19 @@ internal static class Cloner
         foreach (var b in from.Blocks.Cast<ObjectId>().Select(i => (BlockTableRecord)i.Target).Where(b => !b.IsLayout)) CopyBlock(from, to, b.Name, b.Name, map, DuplicateRecordCloning.Ignore);
         foreach (var id in from.ModelSpace) if (id.Target is Entity e) Attach(to.ModelSpace.AppendEntity(Copy(e, from, to, map)));
     }
+}
+
+[Flags]
+public enum ObjectSnapModes { ModeEnd = 0x1, ModeMid = 0x2, ModeCen = 0x4, ModeNode = 0x8, ModeQuad = 0x10, ModeIns = 0x40, ModePerp = 0x80, ModeTan = 0x100, ModeNear = 0x200 }
+
+/// <summary>Overrules an entity's object snap points; the base gives the entity's own (its grip points). The host
+/// takes typed coordinates, which AutoCAD does not snap either, so only callers ask for them.</summary>
+public abstract class OsnapOverrule : Overrule
+{
+    public virtual void GetObjectSnapPoints(Entity entity, ObjectSnapModes snapMode, IntPtr gsSelectionMark, Point3d pickPoint,
+        Point3d lastPoint, Matrix3d viewTransform, Point3dCollection snapPoints, IntegerCollection geometryIds) =>
+        entity.GetGripPoints(snapPoints, new IntegerCollection(), geometryIds);
+    public virtual void GetObjectSnapPoints(Entity entity, ObjectSnapModes snapMode, IntPtr gsSelectionMark, Point3d pickPoint,
+        Point3d lastPoint, Matrix3d viewTransform, Point3dCollection snapPoints, IntegerCollection geometryIds, Matrix3d insertionMat) =>
+        entity.GetTransformedCopy(insertionMat).GetGripPoints(snapPoints, new IntegerCollection(), geometryIds);
 }

@@ -60,7 +60,9 @@ public class BlockTableRecord : SymbolTableRecord, IEnumerable<ObjectId>
     public bool IncludingErased { get; set; }
     public bool IsLayout => Name.StartsWith("*Model_Space", StringComparison.OrdinalIgnoreCase) || Name.StartsWith("*Paper_Space", StringComparison.OrdinalIgnoreCase);
     public bool IsAnonymous => Name.StartsWith("*") && !IsLayout;
-    public bool IsDynamicBlock => false;
+    /// <summary>The parameters of a dynamic block by name, with their default values (the file's param="Name=value").</summary>
+    internal Dictionary<string, double> Parameters = [];
+    public bool IsDynamicBlock => Parameters.Count > 0;
     public bool IsFromExternalReference => false;
     public bool IsFromOverlayReference => false;
     public bool IsDependent2 => false;

@@ -220,10 +220,13 @@ public class BlockReference : Entity
     public ObjectId BlockTableRecord { get => block; set => block = value; }
     public ObjectId DynamicBlockTableRecord => block;
     public ObjectId AnonymousBlockTableRecord => ObjectId.Null;
-    public bool IsDynamicBlock => false;
+    public bool IsDynamicBlock => block.Target is BlockTableRecord { IsDynamicBlock: true };
     public string Name => block.Target is BlockTableRecord b ? b.Name : "";
     public AttributeCollection AttributeCollection => new(this);
-    public DynamicBlockReferencePropertyCollection DynamicBlockReferencePropertyCollection { get; private set; } = new();
+    private DynamicBlockReferencePropertyCollection dynamicProperties;
+    /// <summary>The reference's own values of its block's parameters, starting from the block's.</summary>
+    public DynamicBlockReferencePropertyCollection DynamicBlockReferencePropertyCollection => dynamicProperties ??=
+        new((block.Target as BlockTableRecord)?.Parameters.Select(p => new DynamicBlockReferenceProperty { PropertyName = p.Key, Value = p.Value }) ?? []);
     public Matrix3d BlockTransform
     {
         get
@@ -276,7 +279,7 @@ public class BlockReference : Entity
     public void ConvertToStaticBlock() { }
     public void ConvertToStaticBlock(string newBlockName) { }
     public Matrix3d BlockUnit => Matrix3d.Identity;
-    protected override void Deepen() { Attributes = [.. Attributes]; DynamicBlockReferencePropertyCollection = new(); }
+    protected override void Deepen() { Attributes = [.. Attributes]; dynamicProperties = dynamicProperties == null ? null : new(dynamicProperties.Select(p => new DynamicBlockReferenceProperty { PropertyName = p.PropertyName, Value = p.Value })); }
 }
 
 public class DynamicBlockReferenceProperty
@@ -290,4 +293,8 @@ public class DynamicBlockReferenceProperty
     public object[] GetAllowedValues() => [];
 }
 
-public class DynamicBlockReferencePropertyCollection : List<DynamicBlockReferenceProperty> { }
+public class DynamicBlockReferencePropertyCollection : List<DynamicBlockReferenceProperty>
+{
+    public DynamicBlockReferencePropertyCollection() { }
+    internal DynamicBlockReferencePropertyCollection(IEnumerable<DynamicBlockReferenceProperty> properties) : base(properties) { }
+}

@@ -58,7 +58,8 @@ public abstract class DisposableWrapper : IDisposable
     public bool IsDisposed { get; private set; }
     public bool AutoDelete { get; set; } = true;
     public IntPtr UnmanagedObject => IntPtr.Zero;
-    public virtual void Dispose() { IsDisposed = true; GC.SuppressFinalize(this); }
+    public virtual void Dispose() { Dispose(true); IsDisposed = true; GC.SuppressFinalize(this); }
+    protected virtual void Dispose(bool disposing) { }
 }
 
 public abstract class RXObject : DisposableWrapper, ICloneable
