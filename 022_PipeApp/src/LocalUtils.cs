@@ -24,9 +24,9 @@ namespace PipeApp
     }
     public static Extents3d GetGeometricExtents(BlockReference br)
     {
-      // Starts empty and grows only from visible entities with bounds, so a block with none of
-      // these returns the empty default.
-      Extents3d extents = new();
+      // Starts empty (inverted: a default Extents3d is the box at the origin, which would stay in it)
+      // and grows only from visible entities with bounds, so a block with none of these returns it empty.
+      Extents3d extents = new(new Point3d(double.MaxValue, double.MaxValue, double.MaxValue), new Point3d(double.MinValue, double.MinValue, double.MinValue));
       Database db = Acad.DocumentManager.MdiActiveDocument.Database;
       using (DBObjectCollection objColl = new DBObjectCollection())
       {

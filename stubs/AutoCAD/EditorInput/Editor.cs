@@ -299,7 +299,9 @@ public class Editor
     private IEnumerable<ObjectId> InPolygon(List<Point3d> pts, bool crossing, SelectionFilter filter)
     {
         var ring = pts.Select(p => new Coordinate(p.X, p.Y)).Append(new Coordinate(pts[0].X, pts[0].Y)).ToArray();
-        var area = SegMath.Factory.CreatePolygon(ring).Buffer(0);
+        var polygon = SegMath.Factory.CreatePolygon(ring);
+        // A window of no width (its corners in line) still takes what lies across that line.
+        var area = polygon.Area > 0 ? polygon.Buffer(0) : SegMath.Factory.CreateLineString(ring);
         foreach (var id in Selectable())
         {
             var e = (Entity)id.Target;
