@@ -1,12 +1,14 @@
 using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;
-using InsertNodeNumbering;
 using PelnoFen;
 using System.Collections.Generic;
 
 namespace JIGBlockRef
 {
+    // Inside the namespace, so that Pipe is this part's class rather than PipeApp's namespace Pipe.
+    using InsertNodeNumbering;
+
     public class FindConnectionBetweenNodes
     {
         Document _doc;
