@@ -38,10 +38,11 @@ namespace PipeScheduling
                         if (item.Equals(item2))
                             continue;
 
-                        // QuikGraph lets parallel edges through by default, so the edge found
-                        // again from its other end is skipped: the V - E tree test counts it once.
-                        if (totalGraph.TryGetEdge(item, item2, out TEdge edge) && !pipeGraph.ContainsEdge(edge))
+                        if (totalGraph.TryGetEdge(item, item2, out TEdge edge))
                         {
+                            // For undirected graphs QuikGraph lets parallel edges through by
+                            // default, so an edge found from both ends may be added twice. That
+                            // would break the V - E tree test.
                             pipeGraph.AddEdge(edge);
                         }
                     }

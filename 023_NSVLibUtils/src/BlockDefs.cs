@@ -46,7 +46,8 @@ public static class BlockDefs
     private static IEnumerable<string> Libraries()
     {
         Address heads = new HeadsAddress(), valves = new ValvesAddress();
-        return [heads.BravotraDwgAddress, heads.UserDwgAddress, valves.BravotraDwgAddress, valves.UserDwgAddress];
+        // The last is PipeApp's library of pipe fittings and marks, which holds "Break Pipe".
+        return [heads.BravotraDwgAddress, heads.UserDwgAddress, valves.BravotraDwgAddress, valves.UserDwgAddress, Address.cadPath + @"\dwgFiles\InsertConnectionsBlocks.dwg"];
     }
 
     /// <summary>The names of the blocks that the drawing file defines (not its layouts or anonymous blocks).</summary>
