@@ -160,17 +160,19 @@ public class Database : DisposableWrapper
     public ObjectId Insert(string blockName, string sourceBlockName, Database source, bool preserveSourceDatabase) =>
         Cloner.CopyBlock(source, this, sourceBlockName, blockName, new IdMapping(), DuplicateRecordCloning.Ignore);
 
-    /// <summary>Copies objects of another database under an owner of this one (block definitions with their contents).</summary>
+    /// <summary>Copies objects of one database under an owner of another (block definitions with their contents), whichever
+    /// of the two it is called on.</summary>
     public void WblockCloneObjects(ObjectIdCollection ids, ObjectId owner, IdMapping mapping, DuplicateRecordCloning cloning, bool deferTranslation)
     {
+        var to = owner.Database ?? this;
         foreach (ObjectId id in ids)
         {
             switch (id.Target)
             {
-                case BlockTableRecord b: mapping.Add(new IdPair(id, Cloner.CopyBlock(id.Database, this, b.Name, b.Name, mapping, cloning), true)); break;
-                case LayerTableRecord l: mapping.Add(new IdPair(id, Cloner.CopyLayer(l, this), true)); break;
+                case BlockTableRecord b: mapping.Add(new IdPair(id, Cloner.CopyBlock(id.Database, to, b.Name, b.Name, mapping, cloning), true)); break;
+                case LayerTableRecord l: mapping.Add(new IdPair(id, Cloner.CopyLayer(l, to), true)); break;
                 case Entity e when owner.Target is BlockTableRecord target:
-                    var copy = Cloner.Copy(e, id.Database, this, mapping);
+                    var copy = Cloner.Copy(e, id.Database, to, mapping);
                     mapping.Add(new IdPair(id, target.AppendEntity(copy), true)); break;
                 case DBObject o when owner.Target is DBDictionary dict:
                     var name = ((DBDictionary)o.OwnerId.Target)?.NameOf(id) ?? o.Handle.ToString();

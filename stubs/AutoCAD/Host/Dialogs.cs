@@ -33,7 +33,8 @@ internal static class Dialogs
     private static void Step()
     {
         var form = TopModal();
-        if (form == null || stepping || form.DialogResult != DialogResult.None) return;
+        if (form == null || stepping || form.DialogResult != DialogResult.None || Closing()) return;
+        if (!fed.Contains(form)) fed.Add(form);
         stepping = true;
         try
         {
@@ -67,6 +68,15 @@ internal static class Dialogs
         }
     }
 
+    /// <summary>The modal forms fed so far whose ShowDialog has not returned (it destroys the form's handle).</summary>
+    private static readonly List<Form> fed = [];
+    /// <summary>True while a fed form is closed but its ShowDialog has not returned (a dialog opened from another one):
+    /// the form under it waits, or the input it would take keeps the closed one's loop from ending.</summary>
+    private static bool Closing()
+    {
+        fed.RemoveAll(f => f.IsDisposed || !f.IsHandleCreated);
+        return fed.Any(f => !f.Visible);
+    }
     private static bool IsMessageBox(Form f) => f.GetType().Name.Contains("MessageBox");
     private static void AnswerMessageBox(Form box)
     {
@@ -157,6 +167,7 @@ internal static class Dialogs
                     break;
                 }
             case ListBox lb: { int i = Index(lb.Items, value); if (i >= 0) lb.SelectedIndex = i; else Session.Out.WriteLine($"(no item {value})"); break; }
+            case ListView lv: { var it = lv.Items.Cast<ListViewItem>().FirstOrDefault(x => string.Equals(x.Text, value, StringComparison.OrdinalIgnoreCase)); if (it != null) it.Selected = true; else Session.Out.WriteLine($"(no item {value})"); break; }
             case ComboBox combo:
                 {
                     int i = Index(combo.Items, value);
