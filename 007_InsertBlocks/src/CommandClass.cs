@@ -12,6 +12,8 @@ using PelnoFen.Enums;
 using Autodesk.AutoCAD.ApplicationServices.Core;
 using Application = Autodesk.AutoCAD.ApplicationServices.Core.Application;
 
+[assembly: CommandClass(typeof(InsertBlocks.CommandClass))]
+
 namespace InsertBlocks
 {
     public class CommandClass
@@ -40,7 +42,7 @@ namespace InsertBlocks
                 layerUtils.UnlockLayers();
 
                 // Lock document
-                doc.LockDocument();
+                using DocumentLock documentLock = doc.LockDocument();
 
                 // show sprinkler heads form
                 SprinklerHeadsForm sprinklerHeadsForm = new SprinklerHeadsForm();
@@ -158,6 +160,7 @@ namespace InsertBlocks
                     var previousRadius = new Line(br.GeometricExtents.MinPoint, br.GeometricExtents.MaxPoint);
                     BlockReference replacedBr = new BlockReference(br.Position, replacementBlock.BlockTableRecord);
                     btr.AppendEntity(replacedBr);
+                    tr.AddNewlyCreatedDBObject(replacedBr, true);
                     insertedObjects.Add(replacedBr.ObjectId);
                     AttributeUtils.AssignAttributeToBlock(replacedBr.ObjectId, sprinklerHeadsForm.Spec);
                     // Extents are read after the attributes are assigned, so they include the
@@ -175,7 +178,6 @@ namespace InsertBlocks
                     replacedBr.Rotation = br.Rotation;
                     replacedBr.Position = br.Position;
                     br.Erase();
-                    tr.AddNewlyCreatedDBObject(replacedBr, true);
                 }
                 tr.Commit();
             }
@@ -234,7 +236,7 @@ namespace InsertBlocks
             }
             Document doc = Application.DocumentManager.MdiActiveDocument;
             // This command does not touch the layers, so it does not unlock or relock them.
-            doc.LockDocument();
+            using DocumentLock documentLock = doc.LockDocument();
 
             ValveForm valveForm = new ValveForm();
             valveForm.ShowDialog();
