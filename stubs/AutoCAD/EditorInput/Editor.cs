@@ -324,7 +324,8 @@ public class Editor
     }
 
     // ---- jigs and boundaries ----
-    /// <summary>Runs a jig on the next answer: its sampler takes the answer, then it updates (or draws) once.</summary>
+    /// <summary>Runs a jig on the next answer: its sampler takes the answer, then it updates (or draws) once — also when
+    /// the sampler finds the point unchanged, as the moves before a click would have left the jig there.</summary>
     public PromptResult Drag(Jig jig)
     {
         var prompts = new JigPrompts();
@@ -332,7 +333,7 @@ public class Editor
         if (!prompts.Asked) prompts.AcquirePoint(new JigPromptPointOptions("Drag: "));
         var answer = prompts.Answer;
         var draw = new WorldDraw();
-        if (status == SamplerStatus.OK) jig.Refresh(draw);
+        if (status != SamplerStatus.Cancel) jig.Refresh(draw);
         Session.LastJigPreview = draw.Drawn;
         if (Answer(answer) is PromptStatus s) return new PromptResult(s);
         if (prompts.Keywords.Match(answer) is Keyword kw) return new PromptResult(PromptStatus.Keyword, kw.GlobalName);
