@@ -2,6 +2,7 @@ using System.Collections.Generic;
 using System.Drawing;
 using System.Windows.Forms;
 using ExeLoader.Enums;
+using CategoryNumber = SprinklerVELRIVIO.Enums.CategoryNumber;
 
 namespace ExeLoader
 {
@@ -386,7 +387,7 @@ namespace ExeLoader
         /// StandardSpray, get Maximum and Minimum. Standard spray sidewall gets three captions,
         /// matching its three spacing fields. Any other orientation returns an empty list.
         /// </summary>
-        private List<string> SpacingSubtitle(SprinklerOrientation sprinklerOrientation, SprinklerType sprinklerType)
+        internal static List<string> SpacingSubtitle(SprinklerOrientation sprinklerOrientation, SprinklerType sprinklerType)
         {
             List<string> subtitleList = new List<string>();
 

@@ -1,4 +1,5 @@
 using ExeLoader.Enums;
+using CategoryNumber = SprinklerVELRIVIO.Enums.CategoryNumber;
 
 namespace ExeLoader
 {

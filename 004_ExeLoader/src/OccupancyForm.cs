@@ -1,4 +1,5 @@
 using ExeLoader.Enums;
+using CategoryNumber = SprinklerVELRIVIO.Enums.CategoryNumber;
 using ExeLoader.Properties;
 using System;
 using System.Collections.Generic;
@@ -146,8 +147,8 @@ namespace ExeLoader
             _itemCheck = true;
         }
         /// <summary>
-        /// Adds panelNumber sprinkler-type panels to the first tab whose text contains tabPageName,
-        /// ignoring case. Returns that tab and the last panel added. The returned title panel is a
+        /// Adds panelNumber sprinkler-type panels to the tab whose text is tabPageName. Returns that
+        /// tab and the last panel added. The returned title panel is a
         /// new panel that is never added to any control. If no tab matches, a new unattached tab
         /// and panel are returned.
         /// </summary>
@@ -168,7 +169,7 @@ namespace ExeLoader
 
             foreach (TabPage t in tabControl1.TabPages)
             {
-                if (t.Text.ToLower().Contains(tabPageName.ToLower()))
+                if (t.Text == tabPageName)
                 {
                     tabPage = t;
                     for (int i = 0; i < panelNumber; i++)
@@ -770,6 +771,7 @@ namespace ExeLoader
         {
             CategoryNumber itemCategory = this.FindItemCategory(itemText, FormResults.NFPACode);
             FormResults.CategoryNumber = itemCategory;
+            FormResults.Occupancy = itemText.Substring(0, itemText.LastIndexOf('-'));
             //Create the tab component
             if (FormResults.NFPACode != NFPACode.NFPA13D || (itemCategory != CategoryNumber.Six && itemCategory != CategoryNumber.Seven))
             {
@@ -898,8 +900,8 @@ namespace ExeLoader
             }
         }
         /// <summary>
-        /// Leaves edit mode, removes the Save button, and stores the text under whatever
-        /// FormResults holds at click time.
+        /// Leaves edit mode, removes the Save button, and stores the text under the tab's occupancy
+        /// and the standard, edition and orientation FormResults holds at click time.
         /// </summary>
         private void SaveButt_Click(object sender, EventArgs e, RichTextBox richTextBox, Button butt, TabPage tabPage)
         {
@@ -920,6 +922,7 @@ namespace ExeLoader
             // here.
             string noteText = richTextBox.Text;
 
+            FormResults.Occupancy = tabPage.Text.Substring(0, tabPage.Text.LastIndexOf('-'));
             OccupancyNoteDictionary.InputInfo(FormResults, noteText);
         }
         /// <summary>
@@ -1035,7 +1038,7 @@ namespace ExeLoader
                                     break;
                             }
                             break;
-                        case "picBox2":
+                        case "picBox3":
                             switch (sprinklerOrientation)
                             {
                                 case SprinklerOrientation.Upright:
@@ -1046,7 +1049,7 @@ namespace ExeLoader
                                     break;
                             }
                             break;
-                        case "picBox3":
+                        case "picBox2":
                             switch (sprinklerOrientation)
                             {
                                 case SprinklerOrientation.Upright:
@@ -1068,7 +1071,8 @@ namespace ExeLoader
         private void FillPanelTitleandSubtitle(Panel panel, FormResult formResults, Panel titlePanel)
         {
             Label panelSubtitleLabel = new Label();
-            foreach (Control c in panel.Controls)
+            // A copy: the subtitles added below must not be walked (Mono's enumerator, unlike .NET's, sees them).
+            foreach (Control c in panel.Controls.Cast<Control>().ToList())
             {
                 Panel panelTitle = c as Panel;
                 if (panelTitle != null)
@@ -1093,8 +1097,8 @@ namespace ExeLoader
             }
         }
         /// <summary>
-        /// Walks backwards so removing an item does not shift indexes still to be visited. Only
-        /// Panel controls are removed.
+        /// Walks backwards so removing an item does not shift indexes still to be visited. Every
+        /// control goes, as the rebuild adds the panels, requirement and note boxes again.
         /// </summary>
         private void DeletePreviousSubtitle()
         {
@@ -1103,10 +1107,7 @@ namespace ExeLoader
 
                 for (int i = t.Controls.Count - 1; i >= 0; i--)
                 {
-                    if (t.Controls[i] is Panel)
-                    {
-                        t.Controls.RemoveAt(i);
-                    }
+                    t.Controls.RemoveAt(i);
                 }
 
 
@@ -1201,8 +1202,7 @@ namespace ExeLoader
             return CategoryNumber.None;
         }
         /// <summary>
-        /// Exact, case-sensitive match on tab text, unlike the Contains match in
-        /// MakePanelinTabpage.
+        /// Exact, case-sensitive match on tab text.
         /// </summary>
         private (bool tabPageExisits, TabPage tabPage) TabPageExists(string checkBoxName)
         {
