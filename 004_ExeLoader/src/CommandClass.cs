@@ -13,6 +13,9 @@ using System.Diagnostics;
 using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
+
+[assembly: CommandClass(typeof(ExeLoader.CommandClass))]
+
 namespace ExeLoader
 {
     /// <summary>
@@ -186,7 +189,7 @@ namespace ExeLoader
         /// </summary>
         private void KillAllProcessesByName(string processName)
         {
-            var processes = Process.GetProcessesByName(processName);
+            var processes = Process.GetProcessesByName(processName).Concat(RunByMono(processName));
             foreach (var process in processes)
             {
                 try
@@ -202,7 +205,7 @@ namespace ExeLoader
         }
         /// <summary>
         /// Returns true on the first matching process with a main window handle; no matches or only
-        /// windowless ones give false.
+        /// windowless ones give false. Under Mono, which gives no window handles, a running copy counts.
         /// </summary>
         private bool IsWindowOpen(string processName)
         {
@@ -215,7 +218,23 @@ namespace ExeLoader
                     return true;
                 }
             }
-            return false;
+            return RunByMono(processName).Any();
+        }
+        /// <summary>
+        /// Under Mono a program's process takes the runtime's name ("mono-sgen"), not the program's, and
+        /// MainWindowHandle is always zero: these are the runtime's processes that run processName.exe,
+        /// found by their command line (none where there is no /proc).
+        /// </summary>
+        private static IEnumerable<Process> RunByMono(string processName)
+        {
+            foreach (var process in Process.GetProcesses())
+            {
+                string[] args;
+                try { args = File.ReadAllText("/proc/" + process.Id + "/cmdline").Split('\0'); }
+                catch (System.Exception) { continue; }
+                if (Path.GetFileName(args[0]).StartsWith("mono") && args.Skip(1).Any(a => Path.GetFileName(a.Replace('\\', '/')).Equals(processName + ".exe", StringComparison.OrdinalIgnoreCase)))
+                    yield return process;
+            }
         }
     }
 }

@@ -1,0 +1,118 @@
+using System.Windows.Forms;
+using ExeLoader;
+using ExeLoader.Enums;
+using SprinklerVELRIVIO.Enums;
+using Xunit;
+
+namespace NSV.Tests;
+
+/// <summary>004_ExeLoader: NOR (the occupancy requirements form), NFDG and NSDG (the guide programs).</summary>
+public class ExeLoaderTests
+{
+    // On load the licence manager refuses: its two forms are closed first.
+    private const string LicenceForms = "DIALOG click okButton\nDIALOG click closeButton\n";
+    private const string AlreadyRunning = "[MessageBox] Info: This application is already running.";
+
+    private static int Count(string text, string part) => (text.Length - text.Replace(part, "").Length) / part.Length;
+
+    /// <summary>Whether a runtime process still runs the program (the guides run under mono).</summary>
+    private static bool Runs(string exe) => Directory.GetDirectories("/proc").Any(d =>
+    {
+        try { return File.ReadAllText(Path.Combine(d, "cmdline")).Split('\0').Any(a => a.EndsWith("\\" + exe) || a.EndsWith("/" + exe)); }
+        catch (Exception) { return false; }
+    });
+
+    [Fact]
+    public void NorShowsATabPerTickedOccupancyWithItsCategorysPanels()
+    {
+        // A panel is named after its tab: category One (Bedroom) has three, category Two (Office) two.
+        var output = HostSession.Run(LicenceForms + "NOR\n" +
+            "DIALOG occupancyCheckedLBox Bedroom\nDIALOG occupancyCheckedLBox Office\n" +
+            "DIALOG click Bedroom- NFPA 13 (2013) panel2\nDIALOG click Office- NFPA 13 (2013) panel1\nDIALOG click Office- NFPA 13 (2013) panel2\n" +
+            "DIALOG occupancyCheckedLBox !Office\nDIALOG click Office- NFPA 13 (2013) panel0\nDIALOG key Escape\nDUMP\n");
+        Assert.DoesNotContain("(no control named Bedroom- NFPA 13 (2013) panel2)", output);
+        Assert.DoesNotContain("(no control named Office- NFPA 13 (2013) panel1)", output);
+        Assert.Contains("(no control named Office- NFPA 13 (2013) panel2)", output);
+        // Unticking Office closes its tab.
+        Assert.Contains("(no control named Office- NFPA 13 (2013) panel0)", output);
+        Assert.DoesNotContain("closed by the input", output);
+    }
+
+    [Fact]
+    public void NfdgStartsTheFoamGuideOnceAndEndsItWhenTheDrawingCloses()
+    {
+        var output = HostSession.Run(LicenceForms + "NFDG\nNFDG\nSAVE closed.dwg\nOPEN closed.dwg\nNFDG\n").Replace("\r", "");
+        int open = output.IndexOf("Command: OPEN");
+        Assert.Equal(1, Count(output, AlreadyRunning));
+        Assert.True(output.IndexOf(AlreadyRunning) < open, output);
+        // Closing the drawing ended the first guide, so the NFDG after OPEN starts another (and the last
+        // drawing's close at exit ends that).
+        Assert.DoesNotContain("Failed to start", output);
+        Assert.False(Runs("FoamDesignGuide.exe"));
+    }
+
+    [Fact]
+    public void NsdgStartsTheSprinklerGuideOnce()
+    {
+        var output = HostSession.Run(LicenceForms + "NSDG\nNSDG\n");
+        Assert.Contains(AlreadyRunning + " If you need to open it again, please close the currently open window.\n\nIf you can't locate the open window, you can End task \"SprinklerDesignGuide.exe\"", output.Replace("\r", ""));
+        Assert.False(Runs("SprinklerDesignGuide.exe"));
+    }
+
+    private static T Find<T>(Control parent, string name) where T : Control => (T)parent.Controls.Find(name, true)[0];
+    private static IEnumerable<Control> All(Control c) => c.Controls.Cast<Control>().SelectMany(k => new[] { k }.Concat(All(k)));
+    private static TabPage Tab(Form form, string text) => Find<TabControl>(form, "tabControl1").TabPages.Cast<TabPage>().Single(t => t.Text == text);
+
+    /// <summary>The form as NOR shows it, with the occupancies ticked in order (driven in-process to read its tabs).</summary>
+    private static OccupancyForm Tick(params string[] occupancies)
+    {
+        var form = new OccupancyForm();
+        form.Show();
+        Application.DoEvents();
+        var list = Find<CheckedListBox>(form, "occupancyCheckedLBox");
+        foreach (var occupancy in occupancies)
+            list.SetItemChecked(list.Items.IndexOf(occupancy), true);
+        Application.DoEvents();
+        return form;
+    }
+
+    [Fact]
+    public void ATickedOccupancysTabShowsItsOwnTableRows()
+    {
+        // Master Bedroom first: Bedroom's panels must go to its own tab, not to the tab whose name holds it.
+        using var form = Tick("Master Bedroom", "Bedroom");
+        var tab = Tab(form, "Bedroom- NFPA 13 (2013)");
+        var panel = Find<Panel>(tab, "Bedroom- NFPA 13 (2013) panel0");
+        var rows = NFPA13Edition2013.Upright(SprinklerType.StandardSpray, CategoryNumber.One);
+        Assert.Equal("QR Standard Spray", Find<Label>(panel, "Title0").Text);
+        Assert.Equal(rows.ProtectionArea, Find<Label>(panel, "subtitle1").Text);
+        Assert.Equal(rows.TempratureRating, Find<Label>(panel, "subtitle3").Text);
+        Assert.Equal(["Maximum: " + rows.MaxSpacing, "Minimum: " + rows.MinSpacing], panel.Controls.Find("subtitle2", false).Select(l => l.Text));
+        Assert.Equal(3, tab.Controls.OfType<Panel>().Count());
+        Assert.Equal(3, Tab(form, "Master Bedroom- NFPA 13 (2013)").Controls.OfType<Panel>().Count());
+        Assert.Contains("Table 8.6.2.2.1(a)", tab.Controls.OfType<RichTextBox>().First().Text);
+    }
+
+    [Fact]
+    public void ANoteIsKeptUnderItsTabsOccupancyAcrossAnOrientationSwitch()
+    {
+        string note = "Keep clear " + Guid.NewGuid();
+        using (var form = Tick("Bedroom", "Office"))
+        {
+            var tab = Tab(form, "Bedroom- NFPA 13 (2013)");
+            tab.Controls.OfType<Button>().Single().PerformClick();
+            tab.Controls.OfType<RichTextBox>().Last().Text = note;
+            tab.Controls.OfType<Button>().Single(b => b.Text == "Save").PerformClick();
+        }
+        using (var form = Tick("Office", "Bedroom"))
+        {
+            // Switching the orientation and back rebuilds every tab, each with its own note.
+            Find<RadioButton>(form, "rdButtSidewall").Checked = true;
+            Find<RadioButton>(form, "rdButtUpright").Checked = true;
+            var boxes = Tab(form, "Bedroom- NFPA 13 (2013)").Controls.OfType<RichTextBox>();
+            Assert.Equal(2, boxes.Count());
+            Assert.Equal(note, boxes.Last().Text);
+            Assert.NotEqual(note, Tab(form, "Office- NFPA 13 (2013)").Controls.OfType<RichTextBox>().Last().Text);
+        }
+    }
+}
