@@ -16,7 +16,8 @@ namespace ExeLoader
             string nfpaCode = formResults.NFPACode.ToString();
             string edition = formResults.Edition.ToString();  
             string sprinklerOrientation = formResults.SprinklerOrientation.ToString();
-            string occupancy = formResults.Occupancy.ToString();
+            // A '/' in the occupancy ("W/D (Washer & Dryer)") is escaped: the key's four parts are split on it.
+            string occupancy = formResults.Occupancy.ToString().Replace("/", "%2F");
 
             // The key joins the four enum names with slashes and lowercases them, so the same case
             // always maps to the same entry. For example, NFPA13, Year2016, Upright, and an
@@ -52,7 +53,7 @@ namespace ExeLoader
             string nfpaCode = formResults.NFPACode.ToString();
             string edition = formResults.Edition.ToString();
             string sprinklerOrientation = formResults.SprinklerOrientation.ToString();
-            string occupancy = formResults.Occupancy.ToString();
+            string occupancy = formResults.Occupancy.ToString().Replace("/", "%2F");
 
             string Key = $"{nfpaCode}/{edition}/{sprinklerOrientation}/{occupancy}".ToLower();
 

@@ -97,19 +97,19 @@ public class ExeLoaderTests
     public void ANoteIsKeptUnderItsTabsOccupancyAcrossAnOrientationSwitch()
     {
         string note = "Keep clear " + Guid.NewGuid();
-        using (var form = Tick("Bedroom", "Office"))
+        using (var form = Tick("W/D (Washer & Dryer)", "Office"))
         {
-            var tab = Tab(form, "Bedroom- NFPA 13 (2013)");
+            var tab = Tab(form, "W/D (Washer & Dryer)- NFPA 13 (2013)");
             tab.Controls.OfType<Button>().Single().PerformClick();
             tab.Controls.OfType<RichTextBox>().Last().Text = note;
             tab.Controls.OfType<Button>().Single(b => b.Text == "Save").PerformClick();
         }
-        using (var form = Tick("Office", "Bedroom"))
+        using (var form = Tick("Office", "W/D (Washer & Dryer)"))
         {
             // Switching the orientation and back rebuilds every tab, each with its own note.
             Find<RadioButton>(form, "rdButtSidewall").Checked = true;
             Find<RadioButton>(form, "rdButtUpright").Checked = true;
-            var boxes = Tab(form, "Bedroom- NFPA 13 (2013)").Controls.OfType<RichTextBox>();
+            var boxes = Tab(form, "W/D (Washer & Dryer)- NFPA 13 (2013)").Controls.OfType<RichTextBox>();
             Assert.Equal(2, boxes.Count());
             Assert.Equal(note, boxes.Last().Text);
             Assert.NotEqual(note, Tab(form, "Office- NFPA 13 (2013)").Controls.OfType<RichTextBox>().Last().Text);
