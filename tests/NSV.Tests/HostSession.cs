@@ -40,12 +40,21 @@ public static class HostSession
             UseShellExecute = false, WorkingDirectory = folder,
         };
         psi.EnvironmentVariables["MONO_IOMAP"] = "all";
-        using var p = Process.Start(psi);
-        var err = p.StandardError.ReadToEndAsync();
+        var output = new System.Text.StringBuilder();
+        var errors = new System.Text.StringBuilder();
+        using var p = new Process { StartInfo = psi };
+        using var outputEnded = new ManualResetEvent(false);
+        using var errorsEnded = new ManualResetEvent(false);
+        p.OutputDataReceived += (_, e) => { if (e.Data == null) outputEnded.Set(); else lock (output) output.AppendLine(e.Data); };
+        p.ErrorDataReceived += (_, e) => { if (e.Data == null) errorsEnded.Set(); else lock (errors) errors.AppendLine(e.Data); };
+        p.Start();
+        p.BeginOutputReadLine();
+        p.BeginErrorReadLine();
         p.StandardInput.Write(script.Replace("\r", ""));
         p.StandardInput.Close();
-        var output = p.StandardOutput.ReadToEnd();
+        // A program the session started (a guide) may keep the output open after the host ends: wait for the host only.
         if (!p.WaitForExit(120000)) { p.Kill(); throw new TimeoutException("acad.exe did not end:\n" + output); }
-        return output + err.Result;
+        WaitHandle.WaitAll([outputEnded, errorsEnded], 15000);
+        lock (output) lock (errors) return output.ToString() + errors;
     }
 }
