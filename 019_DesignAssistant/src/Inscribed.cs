@@ -3,6 +3,7 @@ using System;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
 using Gile.AutoCAD.R20.Geometry;
+using NSVLibUtils;
 
 namespace Design_Assistant
 {

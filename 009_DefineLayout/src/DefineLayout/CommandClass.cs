@@ -159,16 +159,14 @@ namespace DefineLayout
                         List<Polyline> drawColumn = columnDefiner.CreateColumn();
                         if (columnDefiner.ShowForm)
                             _returnStatus = PromptStatus.Modeless;
-                        // Drawing column is not done, retuning to main form!
-                        else if (drawColumn == null)
+                        // Drawing column is not done (cancelled: no column came back)
+                        else if (drawColumn == null || drawColumn.Count == 0)
                         {
                             _editor.WriteMessage("Could not add column!");
                             _returnStatus = PromptStatus.Error;
                         }
                         else
                         {
-                            // Columns are built only from a non-null list; unlike selection, an
-                            // empty list is not treated as a failure here.
                             ColumnFactory.CreateColumns(drawColumn.ToArray());
                             _returnStatus = PromptStatus.OK;
                         }
@@ -190,8 +188,8 @@ namespace DefineLayout
                         }
                         break;
                 }
-                // Modeless means the step handed control back to the window; any other non-Error
-                // status repeats the same action.
+                // Modeless means the step handed control back to the window; any other status
+                // but Error and Cancel (Esc) repeats the same action.
                 if (_returnStatus == PromptStatus.Modeless || action == ButtonHandlerResult.Cancel)//Show main form
                 {
                     // A fresh form is shown each time; its Load handler reloads the saved settings
@@ -219,7 +217,7 @@ namespace DefineLayout
                         return;
 
                 }
-            } while (_returnStatus != PromptStatus.Error);
+            } while (_returnStatus != PromptStatus.Error && _returnStatus != PromptStatus.Cancel);
         }
         #endregion
 

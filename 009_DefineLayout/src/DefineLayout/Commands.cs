@@ -21,15 +21,15 @@ namespace DefineLayout
     {
         /// <summary>
         /// Defines one beam in the current mode. Status is Cancel when no polyline comes back, and
-        /// Other when the definer asks for the form. Other overrides Cancel because it is checked
-        /// last.
+        /// Modeless when the definer asks for the form. Modeless overrides Cancel because it is
+        /// checked last.
         /// </summary>
         public static Polyline Create(out PromptStatus status)
         {
             status = PromptStatus.None;
             Polyline pl = new Polyline();
             string typ = string.Empty;
-            var beamDefiner = new GardaVik.Beam.BeamDefiner(InputData.Unit);
+            var beamDefiner = new GardaVik.Beam.BeamDefiner(InputData.Unit, -1, -1, true);
             if (InputData.BeamCreationType == BeamCreationType.Linear)
             {
                 pl = beamDefiner.DefineLinearBeam(out typ);
@@ -61,7 +61,7 @@ namespace DefineLayout
 
             if (beamDefiner.ShowForm)
             {
-                status = PromptStatus.Other;
+                status = PromptStatus.Modeless;
             }
             return pl;
         }

@@ -34,6 +34,8 @@ namespace DefineLayout
                 Status = PromptStatus.Modeless;
                 return;
             }
+            // No wall comes back when the first corner is cancelled.
+            if (WallPolyline == null) { Status = PromptStatus.Cancel; return; }
             // Status is Error only when the wall outline cannot be turned into a region.
             WallRegion = WallPolyline.ToRegion();
             if (WallRegion == null)

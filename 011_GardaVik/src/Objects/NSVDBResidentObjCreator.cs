@@ -4,7 +4,6 @@ using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.Geometry;
 using Autodesk.AutoCAD.Runtime;
 using Gile.AutoCAD.R20.Geometry;
-using GardaVik.XData;
 using NSVLibUtils;
 using NSVLibUtils.Welmebex;
 using PelnoFen.Enums.BRAVOTRAObjects;
@@ -12,7 +11,6 @@ using System;
 using System.Collections.Generic;
 using System.Drawing;
 using System.Linq;
-using static GardaVik.Initiation;
 using ObjectUtils = NSVLibUtils.ObjectsUtils;
 
 namespace GardaVik.Objects
@@ -85,7 +83,7 @@ namespace GardaVik.Objects
                 // Recomputed on the snapped shape, so a successful snap suppresses the warning.
                 if (!IsDiffuserOnWall(obstaclePl) && !IsDiffuserOnSoffit(obstaclePl, out _) && !HasShownOnWallError)
                 {
-                    System.Windows.MessageBox.Show("selected " + objectType.ToString() + " not located on any defined wall or soffit\n");
+                    System.Windows.Forms.MessageBox.Show("selected " + objectType.ToString() + " not located on any defined wall or soffit\n");
                     HasShownOnWallError = true;
                 }
             }
@@ -350,7 +348,7 @@ namespace GardaVik.Objects
 
             var tvs = new TypedValue[2];
             tvs[0] = new TypedValue((int)DxfCode.Start, "CIRCLE,LWPOLYLINE");
-            tvs[1] = new TypedValue((int)DxfCode.LayerName, PelnoFen.Enums.NSVLayers.Objects);
+            tvs[1] = new TypedValue((int)DxfCode.LayerName, PelnoFen.Enums.NSVLayers.Objects.ToString());
             SelectionFilter filter = new SelectionFilter(tvs);
             var psr = ed.SelectAll(filter);
             if (psr.Status != Autodesk.AutoCAD.EditorInput.PromptStatus.OK)

@@ -1,9 +1,7 @@
 using Autodesk.AutoCAD.Geometry;
-using GardaVik.Standards;
 using PelnoFen.Enums;
 using PelnoFen.Enums.BRAVOTRAObjects;
 using StandardUtils.NSVObjects;
-using static GardaVik.Initiation;
 
 namespace GardaVik.Objects
 {

@@ -2,7 +2,6 @@ using Autodesk.AutoCAD.Geometry;
 using Autodesk.AutoCAD.Colors;
 using Autodesk.AutoCAD.DatabaseServices;
 using Gile.AutoCAD.R20.Geometry;
-using GardaVik.Standards;
 using NSVLibUtils;
 using System;
 using System.Collections.Generic;
@@ -18,7 +17,7 @@ namespace GardaVik.Objects
     /// Lazily created singleton. Entries come from the hidden obstacles on the Objects layer whose
     /// centre lies inside the wall.
     /// </summary>
-    class NSVObjectCollection
+    public class NSVObjectCollection
     {
         protected static NSVObjectCollection _instacne;
 
@@ -43,7 +42,7 @@ namespace GardaVik.Objects
             // Cleared before the wall check, so with no wall the collection ends up empty.
             NSVObjectsInternal = new List<INSVObject>();
 
-            if (Initiation.Structures.Wall == null)
+            if (Structures.Wall == null)
                 return;
 
             using (var trans = db.TransactionManager.StartTransaction())
@@ -66,10 +65,10 @@ namespace GardaVik.Objects
                     {
                         var plObs = entity as Polyline;
                         position = plObs.Centroid();
-                        if (!Check.IsPointInside(Initiation.Structures.Wall, position))
+                        if (!Check.IsPointInside(Structures.Wall, position))
                             continue;
 
-                        zone = new Zone(Initiation.InputData.Unit, objType, plObs, StandardEdition.Iranian21, StandardName.Standard082);
+                        zone = new Zone(InputData.Unit, objType, plObs, StandardEdition.Iranian21, StandardName.Standard082);
 
                         
                     }
@@ -77,10 +76,10 @@ namespace GardaVik.Objects
                     {
                         var circleObs = entity as Circle;
                         position = circleObs.Center;
-                        if (!Check.IsPointInside(Initiation.Structures.Wall, position))
+                        if (!Check.IsPointInside(Structures.Wall, position))
                             continue;
 
-                        zone = new Zone(Initiation.InputData.Unit, objType, circleObs, StandardEdition.Iranian21, StandardName.Standard082);
+                        zone = new Zone(InputData.Unit, objType, circleObs, StandardEdition.Iranian21, StandardName.Standard082);
                     }
 
                     var nsvObj = new NSVObject(position, zone, objType, StandardEdition.Iranian21, StandardName.Standard082);
@@ -110,7 +109,7 @@ namespace GardaVik.Objects
 
             var tvs = new TypedValue[2];
             tvs[0] = new TypedValue((int)DxfCode.Start, "CIRCLE,LWPOLYLINE");
-            tvs[1] = new TypedValue((int)DxfCode.LayerName, PelnoFen.Enums.NSVLayers.Objects);
+            tvs[1] = new TypedValue((int)DxfCode.LayerName, PelnoFen.Enums.NSVLayers.Objects.ToString());
             SelectionFilter filter = new SelectionFilter(tvs);
             
             var psr = ed.SelectAll(filter);

@@ -297,8 +297,6 @@ namespace GardaVik.Objects
                     break;
                 case ObjectType.CABLE_TRAY:
                 case ObjectType.PIPE:
-                // These kinds never come from DetermineObjectType as shown, since it has no joist
-                // or truss branch. Their radio buttons therefore give UNDEFINED.
                 case ObjectType.TEE_JOIST:
                 case ObjectType.TEE_TRUSS:
                     var shape = PromptCableTray();
@@ -611,6 +609,14 @@ namespace GardaVik.Objects
             else if (PipeButtonRadio.Checked)
             {
                 type = ObjectType.PIPE;
+            }
+            else if (rdn_Joist.Checked)
+            {
+                type = ObjectType.TEE_JOIST;
+            }
+            else if (rdn_truss.Checked)
+            {
+                type = ObjectType.TEE_TRUSS;
             }
 
             return type;

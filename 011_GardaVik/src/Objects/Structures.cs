@@ -1,5 +1,4 @@
 using Autodesk.AutoCAD.DatabaseServices;
-using GardaVik.Forms;
 using System.Collections.Generic;
 
 namespace GardaVik.Objects

@@ -90,10 +90,9 @@ namespace GardaVik.Objects
                 // Trapezoids need a wall; without one the zone keeps empty regions and no hatches.
                 if(wallPl==null)
                     return;
-                // Height and base are passed into the parameter slots in swapped order: height
-                // goes to baseLength and base to heightLength.
-                IntermediateRegion = TrapizoidCreator.CreateTrapezoid((entity.Clone() as Polyline), geometrics.TrapizoidIntermediate.Length, geometrics.TrapizoidIntermediate.Width, InputData.Unit);
-                RestrictedRegion = TrapizoidCreator.CreateTrapezoid((entity.Clone() as Polyline), geometrics.TrapizoidRestricted.Length, geometrics.TrapizoidRestricted.Width, InputData.Unit);
+                // The geometrics give (height, base); CreateTrapezoid takes base, then height.
+                IntermediateRegion = TrapizoidCreator.CreateTrapezoid((entity.Clone() as Polyline), geometrics.TrapizoidIntermediate.Width, geometrics.TrapizoidIntermediate.Length, InputData.Unit);
+                RestrictedRegion = TrapizoidCreator.CreateTrapezoid((entity.Clone() as Polyline), geometrics.TrapizoidRestricted.Width, geometrics.TrapizoidRestricted.Length, InputData.Unit);
             }
             else if (geometrics.OffsetShape == Enums.BRAVOTRAObjects.OffsetShape.Circular)
             {

@@ -4,6 +4,7 @@ using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.Geometry;
 using System;
 using TalsaNix;
+using Design_Assistant;
 using NSVLibUtils;
 using NSVLibUtils.Welmebex;
 
@@ -35,6 +36,7 @@ namespace GardaVik.WallSoffit
 			_db = _doc.Database;
 			_soffitFace = soffitPolyline;
 			_wallPl = wallPL;
+			_soffiPl = null;
 			FindWallSegment();
 		}
 
@@ -145,9 +147,8 @@ namespace GardaVik.WallSoffit
 					_wallSegment = polyline2;
 					_completePolyline = polyline3;
 				}
-				// On the rejection path _completePolyline is null here, so this call throws and
-				// the catch reports it as a side-detection error.
-				_region = _completePolyline.ToRegion();
+				// On the rejection path _completePolyline is null here, and so is the region.
+				_region = _completePolyline?.ToRegion();
 			}
 			catch (System.Exception)
 			{
