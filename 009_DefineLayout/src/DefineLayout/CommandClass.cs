@@ -16,6 +16,8 @@ using System.Windows.Forms;
 using GardaVik.Objects;
 using Application = Autodesk.AutoCAD.ApplicationServices.Core.Application;
 
+[assembly: CommandClass(typeof(DefineLayout.CommandClass))]
+
 namespace DefineLayout
 {
     /// <summary>

@@ -9,7 +9,6 @@ using NSVLibUtils.Welmebex;
 using PelnoFen.Enums.BRAVOTRAObjects;
 using System;
 using System.Collections.Generic;
-using System.Drawing;
 using System.Linq;
 using ObjectUtils = NSVLibUtils.ObjectsUtils;
 

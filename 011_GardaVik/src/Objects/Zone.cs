@@ -66,12 +66,12 @@ namespace GardaVik.Objects
         /// Wall-aware version: it sets Structures from clones of the inputs and clips both zones
         /// against the wall.
         /// </summary>
-        public Zone(Enums.Unit unit, Enums.BRAVOTRAObjects.ObjectType type, Entity entity, StandardEdition standardEdition, StandardName standardName, Polyline wallPl, System.Collections.Generic.List<Polyline> soffitStructures)
+        public Zone(Enums.Unit unit, Enums.BRAVOTRAObjects.ObjectType type, Entity entity, StandardEdition standardEdition, StandardName standardName, Polyline wallPl, System.Collections.Generic.IEnumerable<Polyline> soffitStructures)
         {
 
             // Clones keep Structures apart from the caller's database objects.
             Structures.Wall = (Polyline)wallPl.Clone();
-            Structures.SoffitStructutes = soffitStructures.ConvertAll<Polyline>(item => { return (Polyline)item.Clone(); });
+            Structures.SoffitStructutes = soffitStructures.Select(item => (Polyline)item.Clone()).ToList();
             InputData.Unit = unit;
             var db = Application.DocumentManager.MdiActiveDocument.Database;
             BRAVOTRAObjectGeometrics geometrics;
@@ -105,12 +105,12 @@ namespace GardaVik.Objects
                 RestrictedRegion = OffsetCreator.Rectangular((entity.Clone() as Polyline), geometrics.RestricedOffset);
             }
 
-            // The wall region is subtracted in place, so only the parts of each zone outside the
-            // wall region are kept.
+            // Each zone is clipped in place to the wall region, so only its part inside the room is
+            // kept.
             if (IntermediateRegion != null && wallPl != null)
-                IntermediateRegion.BooleanOperation(BooleanOperationType.BoolSubtract, wallPl.ToRegion());
+                IntermediateRegion.BooleanOperation(BooleanOperationType.BoolIntersect, wallPl.ToRegion());
             if (RestrictedRegion != null && wallPl != null)
-                RestrictedRegion.BooleanOperation(BooleanOperationType.BoolSubtract, wallPl.ToRegion());
+                RestrictedRegion.BooleanOperation(BooleanOperationType.BoolIntersect, wallPl.ToRegion());
 
 
             if (IntermediateRegion != null && IntermediateRegion.Area > 0)

@@ -4,7 +4,7 @@ using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.Geometry;
 using System;
 using TalsaNix;
-using Design_Assistant;
+using Inscribed = Design_Assistant.Inscribed;
 using NSVLibUtils;
 using NSVLibUtils.Welmebex;
 

@@ -111,7 +111,7 @@ namespace GardaVik.WallSoffit
 					wallPl.AddVertexAt(2, p2, 0, 0, 0);
 					wallPl.AddVertexAt(3, new Point2d(p1.X, p2.Y), 0, 0, 0);
 					wallPl.Closed = true;
-					wallPl.Layer = BRAVOTRALayers.General.ToString();
+					wallPl.Layer = BRAVOTRALayers.BRAVOTRAWall.ToString();
 					wallPl.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(ColorMethod.ByLayer, 256);
 					wallPl.LineWeight = LineWeight.ByLayer;
 					using (Transaction t = db.TransactionManager.StartTransaction())
