@@ -72,6 +72,18 @@ public class DefineLayoutTests
         else Assert.EndsWith($"xapp=\"Layout App\" x1000=\"{side}\"", Entity(output, "BRAVOTRASoffit"));
     }
 
+    // A ceiling diffuser drawn 1 mm off the wall of a room without soffits is moved onto the wall.
+    [Fact]
+    public void ADiffuserByTheWallOfARoomWithoutSoffitsSnapsToIt()
+    {
+        var output = HostSession.Run("DIALOG click okButton\nDIALOG click closeButton\nNLD\nDIALOG rdnMetric 1\nDIALOG click btnWallsAndSoffit\n" +
+            "Rectangle\n0,0\n10000,7000\nNext\nShow\nDIALOG click btnSelectObjects\n2000,2000\n" +
+            "DIALOG rdnDefuser 1\nDIALOG rdnRectangular 1\nDIALOG click btnDraw\n1,100\n600,700\nDIALOG close\nDIALOG key Escape\nDUMP\n");
+
+        Assert.Contains("layer=\"BRAVOTRAWall\" closed v=0,0 v=10000,0 v=10000,7000 v=0,7000", output);
+        Assert.Contains("layer=\"Objects\" hidden lineweight=60 closed v=0,100 v=599,100 v=599,700 v=0,700 xapp=\"NSV_XDATA_3\"", output);
+    }
+
     // A low-wattage light of radius 300 mm: restricted within 75 mm of it, intermediate within 150 mm.
     [Fact]
     public void ACircularObjectsZonesAreRingsRoundIt()

@@ -66,7 +66,7 @@ namespace GardaVik.Objects
         public void CreateObjects(Polyline wallPl)
         {
             Structures.Wall = wallPl;
-            // Null when the crossing selection finds no soffit polylines.
+            // Empty when the crossing selection finds no soffit polylines.
             Structures.SoffitStructutes = RoomWallsFinder.GetSoffitsWithinWallPolyline(Structures.Wall);
             new ObjectCreatorForm(_unit, true).ShowDialog();
         }

@@ -83,10 +83,10 @@ namespace GardaVik.Objects
             });
             var doc = Application.DocumentManager.MdiActiveDocument;
             var selected = doc.Editor.SelectCrossingPolygon(verticeCollection, selectionFilter);
-            // No soffit in the polygon gives null, not an empty list.
+            // No soffit in the polygon gives an empty list, which the diffuser checks go through.
             if (selected.Status != Autodesk.AutoCAD.EditorInput.PromptStatus.OK)
             {
-                return null;
+                return new List<Polyline>();
             }
             var ids = selected.Value.GetObjectIds();
 
