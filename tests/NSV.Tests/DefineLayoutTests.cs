@@ -54,22 +54,24 @@ public class DefineLayoutTests
     }
 
     // "Accept soffit?" shows the smaller side first; Invert offers the other side; the choice is kept on the soffit.
-    // No erases the soffit and the command asks for the next step.
+    // No erases the soffit and the command asks for the next step. A soffit inside the room is closed by the keyword.
     [Theory]
-    [InlineData("Yes", "smaller area")]
-    [InlineData("Invert\nYes", "larger area")]
-    [InlineData("No", null)]
-    public void TheSoffitSideChosenIsKeptOnTheSoffit(string answers, string side)
+    [InlineData(Soffit, "Yes", "v=3000,0 v=3000,2000 v=0,2000 xapp=\"Layout App\" x1000=\"smaller area\"")]
+    [InlineData(Soffit, "Invert\nYes", "v=3000,0 v=3000,2000 v=0,2000 xapp=\"Layout App\" x1000=\"larger area\"")]
+    [InlineData(Soffit, "No", null)]
+    [InlineData("Add\n4000,3000\n6000,3000\n6000,5000\n4000,5000\nClose\n", "Yes",
+        "closed v=4000,3000 v=6000,3000 v=6000,5000 v=4000,5000 xapp=\"Layout App\" x1000=\"smaller area\"")]
+    public void TheSoffitSideChosenIsKeptOnTheSoffit(string soffit, string answers, string kept)
     {
-        var output = HostSession.Run(Room + Soffit + answers + "\n*Cancel*\nDUMP\n").Replace("\r", "");
+        var output = HostSession.Run(Room + soffit + answers + "\n*Cancel*\nDUMP\n").Replace("\r", "");
 
         Assert.DoesNotContain("Unhandled exception", output);
         Assert.DoesNotContain("error while defining which side is soffit", output);
         Assert.Contains(answers.Split('\n').Last() + "\n\nChoose option", output);
         // The hatch shown while asking is gone.
         Assert.DoesNotContain("HATCH", output.Substring(output.IndexOf("Command: DUMP")));
-        if (side == null) Assert.Null(Entity(output, "BRAVOTRASoffit"));
-        else Assert.EndsWith($"xapp=\"Layout App\" x1000=\"{side}\"", Entity(output, "BRAVOTRASoffit"));
+        if (kept == null) Assert.Null(Entity(output, "BRAVOTRASoffit"));
+        else Assert.EndsWith(kept, Entity(output, "BRAVOTRASoffit"));
     }
 
     // A ceiling diffuser drawn 1 mm off the wall of a room without soffits is moved onto the wall.

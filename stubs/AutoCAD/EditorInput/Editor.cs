@@ -325,9 +325,13 @@ public class Editor
 
     // ---- jigs and boundaries ----
     /// <summary>Runs a jig on the next answer: its sampler takes the answer, then it updates (or draws) once — also when
-    /// the sampler finds the point unchanged, as the moves before a click would have left the jig there.</summary>
+    /// the sampler finds the point unchanged, as the moves before a click would have left the jig there. Before that,
+    /// as AutoCAD's jig loop does before any input, the jig samples and updates once at the cursor, which rests at the
+    /// last point taken; so the prompt it then shows is the one for the jig as it stands there.</summary>
     public PromptResult Drag(Jig jig)
     {
+        var rest = new JigPrompts { Asked = true, Answer = $"{Session.LastPoint.X.ToString(CultureInfo.InvariantCulture)},{Session.LastPoint.Y.ToString(CultureInfo.InvariantCulture)}" };
+        if (jig.RunSampler(rest) == SamplerStatus.OK) jig.Refresh(new WorldDraw());
         var prompts = new JigPrompts();
         var status = jig.RunSampler(prompts);
         if (!prompts.Asked) prompts.AcquirePoint(new JigPromptPointOptions("Drag: "));
