@@ -40,6 +40,10 @@ public static class HostSession
             UseShellExecute = false, WorkingDirectory = folder,
         };
         psi.EnvironmentVariables["MONO_IOMAP"] = "all";
+        // The session's user settings and registry stay in the test's folder, apart from other sessions run at the same time.
+        psi.EnvironmentVariables["HOME"] = Directory.CreateDirectory(Path.Combine(folder, "home")).FullName;
+        psi.EnvironmentVariables.Remove("XDG_CONFIG_HOME");
+        psi.EnvironmentVariables.Remove("XDG_DATA_HOME");
         var output = new System.Text.StringBuilder();
         var errors = new System.Text.StringBuilder();
         using var p = new Process { StartInfo = psi };

@@ -1,5 +1,4 @@
 using System.Diagnostics;
-using Microsoft.Win32;
 using Xunit;
 
 namespace NSV.Tests;
@@ -51,11 +50,13 @@ public class NorbeDorTests
 
             var newest = $"2.3.{Environment.TickCount & 0xffff}";
             File.WriteAllText(versionFile, newest + "\n");
-            var newer = HostSession.Run(RefusedOnLoad + "BRAVOTRAUpdate\nDIALOG click okButton\n");
+            var newer = HostSession.Run(RefusedOnLoad + "BRAVOTRAUpdate\nDIALOG click okButton\n", folder: folder);
             Assert.DoesNotContain("up to date", newer);
             Assert.DoesNotContain("Unhandled exception", newer);
             AssertEveryDialogLineFoundItsForm(newer);
-            Assert.Equal(newest, Registry.GetValue(@"HKEY_CURRENT_USER\SOFTWARE\SmKMS", "lastVersionNotify", null));
+            // The session's registry (Mono keeps it under the session's home folder) holds the version it was told of.
+            var values = Directory.GetFiles(Path.Combine(folder, "home"), "values.xml", SearchOption.AllDirectories).Select(File.ReadAllText);
+            Assert.Contains(values, v => v.Contains("lastVersionNotify") && v.Contains(newest));
         }
     }
 
