@@ -49,10 +49,13 @@ namespace sprinklerArrange
                     {
                         BlockReference blockReference = new BlockReference(startPoint, blkRecId);                      
                         blockReference.Layer = BRAVOTRALayers.Pendents.ToString();
-                        if (sprinkler.Unit ==   Unit.Feet)
+                        if (sprinkler.Scale != 0)
                         {
-                            // In feet drawings the block is scaled to 0.04 regardless of
-                            // sprinkler.Scale.
+                            blockReference.ScaleFactors = new Scale3d(sprinkler.Scale);
+                        }
+                        else if (sprinkler.Unit ==   Unit.Feet)
+                        {
+                            // Without a scale, feet drawings scale the block to 0.04.
                             blockReference.ScaleFactors = new Scale3d(0.04);
                         }
                         // The entity has to be appended and added to the transaction before its

@@ -1,5 +1,4 @@
 using Autodesk.AutoCAD.Geometry;
-using sprinklerArrange.Enums;
 using System.Collections.Generic;
 using System.Linq;
 
@@ -51,8 +50,7 @@ namespace sprinklerArrange
             foreach (LayoutOptions item in removeOptList)
             {
                 bool wantRemove = true;
-                // The first match in the list is kept; every later match adds the representative
-                // again, and Remove then deletes one equal entry per addition.
+                // The first match in the list is kept; every later match is queued for removal.
                 for (int i = 0; i < layoutOptions.Count; i++)
                 {
                     if (layoutOptions[i].sprDistInXAxis == item.sprDistInXAxis
@@ -65,14 +63,14 @@ namespace sprinklerArrange
                         }
                         else
                         {
-                            tobeRemoved.Add(item);
+                            tobeRemoved.Add(layoutOptions[i]);
                         }
                     }
                 }
             }
             foreach (LayoutOptions item in tobeRemoved)
             {
-                // List.Remove uses the default equality of LayoutOptions, which is not shown here.
+                // List.Remove uses the default (reference) equality of LayoutOptions.
                 layoutOptions.Remove(item);
             }
 

@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using System.Collections.Immutable;
 using System.Linq;
 using System.Text.RegularExpressions;
 using Autodesk.AutoCAD.Geometry;
@@ -117,7 +116,8 @@ namespace sprinklerArrange
             // 21,000,000 mm² = 2.57, so 3 are needed.
             double NeededSprinkler = Math.Ceiling((lenghtInYAxis * lenghtInXAxis / layoutCriteria.Coverage));
             // allowedArea / allowedSpacing is the X spacing at which Y would reach allowedSpacing.
-            // The search stops at or below it, after at least one pass.
+            // The search stops at or below it, or below MinSpacing (in drawing units), after at
+            // least one pass.
             do
             {
                 double ySpacing = allowedArea / xSpacing;
@@ -230,7 +230,7 @@ namespace sprinklerArrange
                     xSpacing -= unitPlus;
 
                 }
-            } while (xSpacing > allowedArea / allowedSpacing && xSpacing > layoutCriteria.MinSpacing);
+            } while (xSpacing > allowedArea / allowedSpacing && xSpacing * (sprinkler.Unit == Unit.m_mm ? 1000 : 12) > layoutCriteria.MinSpacing);
             return layoutOptions;
         }
         /// <summary>

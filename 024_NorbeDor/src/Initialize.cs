@@ -30,6 +30,8 @@ public static class Initialize
         [AppsNames.PlanPrep] = ([], []),
         // 005 NLOM selects pipes on the wet and dry pipe layers.
         [AppsNames.GruddNivLibV2] = ([BRAVOTRALayers.WetPipe.ToString(), BRAVOTRALayers.DryPipe.ToString()], []),
+        // 017 NSLG draws its pendent grids on Pendents.
+        [AppsNames.Other] = ([BRAVOTRALayers.Pendents.ToString()], []),
         // 007 NIS, NRSB, NID place sprinklers and valves on BRAVOTRALayout.
         [AppsNames.BRAVOTRALuid] = ([BRAVOTRALayers.BRAVOTRALayout.ToString()], []),
         // 008 NIN places nodes on "NSVLayout" and hides the pretty pipes on "NSVPrettyPipe" while it runs. 014 NPS
