@@ -4,20 +4,6 @@ using System.Collections.Generic;
 
 namespace Design_Assistant
 {
-    internal interface IKeyword
-    {
-        /// <summary>
-        /// Is used for adding property keywords to get input data.
-        /// </summary>
-        string KeywordString { get; }
-    }
-    internal interface IMessage
-    {
-        /// <summary>
-        /// Is used for adding property message to get input data.
-        /// </summary>
-        string MessageString { get; }
-    }
     /// <summary>
     /// None is the first member, so it is the default value of this enum.
     /// </summary>
@@ -47,6 +33,33 @@ namespace Design_Assistant
         Point3d GetAlignment(Point3d currentPosition);
 
         Point3d? FixedSprinklerPosition { get; }
+    }
+
+    /// <summary>
+    /// The colour indexes that mark a region: red for what is left uncovered or shadowed beyond the
+    /// limit, green for what is covered (the mesh colours of SoffitStructure).
+    /// </summary>
+    public enum BASE_COLORS
+    {
+        RED = 240,
+        GREEN = 150
+    }
+
+    /// <summary>
+    /// One edge of a mesh cell and what it lies on (a wall, a soffit face, or neither).
+    /// </summary>
+    public class Bound
+    {
+        public Line Line { get; set; }
+        public Enums.MeshComponent Type { get; set; }
+    }
+
+    /// <summary>
+    /// Keeps the last region the pendent jig could not draw, for inspection in a debugger.
+    /// </summary>
+    internal static class Debugger
+    {
+        public static Region ShitRegion { get; set; }
     }
 
 }

@@ -2,7 +2,6 @@ using NSVLibUtils;
 using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;
-using InsertBlock;
 using System;
 using System.Collections.Generic;
 using System.Drawing;

@@ -19,6 +19,10 @@ using GardaVik.Objects;
 using PelnoFen.Enums;
 using NorbeDor;
 using Exception = System.Exception;
+using Design_Assistant.CheckDALBENIAStuff;
+using NSVObjectCollection = Design_Assistant.NSVObjects.NSVObjectCollection;
+
+[assembly: CommandClass(typeof(Design_Assistant.CommandClass))]
 
 namespace Design_Assistant;
 

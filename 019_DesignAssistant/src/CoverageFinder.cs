@@ -3,6 +3,7 @@ using Autodesk.AutoCAD.Geometry;
 using Design_Assistant.CheckNSLStuff;
 using Design_Assistant.Sprinkler;
 using PelnoFen.Enums;
+using Design_Assistant.CheckDALBENIAStuff;
 
 namespace Design_Assistant
 {

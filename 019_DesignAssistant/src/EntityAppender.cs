@@ -12,6 +12,7 @@ using System.Collections.Generic;
 using System.Linq;
 using PelnoFen.Enums;
 using GardaVik;
+using Application = Autodesk.AutoCAD.ApplicationServices.Core.Application;
 
 namespace Design_Assistant
 {

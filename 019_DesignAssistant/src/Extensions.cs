@@ -16,6 +16,8 @@ namespace Design_Assistant
 {
     public static class Extensions
     {
+        /// <summary>Degrees to radians: 90.0.ToRadians() is π/2.</summary>
+        public static double ToRadians(this double degrees) => degrees * Math.PI / 180;
 
         /// <summary>
         /// Dynamic block references point at an anonymous block definition. The definition behind

@@ -1,24 +1,8 @@
 using System;
 
-using NSL_Test.Form_v2;
 
 namespace Design_Assistant
 {
-    /// <summary>
-    /// One value per add-in command whose settings form can be shown; None means no command has run
-    /// yet.
-    /// </summary>
-    enum CommandName
-    {
-        NSL,
-        NPC,
-        CheckNSL,
-        NSHR,
-        NSIT,
-        NCP,
-        None
-    }
-
     internal static class FormLoader
     {
         private static CommandName _activeCommand = CommandName.None;

@@ -1,4 +1,4 @@
-using CompleteInfoForm;
+using static Design_Assistant.CompleteInfoForm;
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;

@@ -7,7 +7,7 @@ using Autodesk.AutoCAD.Runtime;
 using Design_Assistant.Pendent;
 using Design_Assistant.Properties;
 using Design_Assistant.Sprinkler;
-using InsertBlock;
+using Design_Assistant.ShadowRuleApp;
 using GardaVik.Objects;
 using PelnoFen.Enums;
 using StandardUtils.NSVObjects;
@@ -58,6 +58,23 @@ public class JigSidewallSprinkler:DrawJig
 	private JigOptionCreator jigOptions;
 
 	protected Document _doc;
+
+	/// <summary>
+	/// A sidewall on the base line the room last set (SetSprinkler), with the room's earlier
+	/// coverage, and the soffit hatches that Shift and Alt show.
+	/// </summary>
+	public JigSidewallSprinkler(WallsAndSoffits wallsAndSoffit)
+	{
+		_doc = Application.DocumentManager.MdiActiveDocument;
+		_wallsAndSoffit = wallsAndSoffit;
+		Sprinkler = new SidewallSprinkler(_wallsAndSoffit.SprinklerRotation, _wallsAndSoffit.RoomWalls.Polyline, _wallsAndSoffit.SoffitStructures, _wallsAndSoffit.BaseLine.Item1);
+		Sprinkler.SetPreviouslyCoveredArea();
+		Sprinkler.UseModifiedBaseSoffit = _wallsAndSoffit.UseModifiedBasePCA;
+		jigOptions = new JigOptionCreator(_wallsAndSoffit);
+		_adjacentSoffits = HatchSoffit(ObstructionType.AdjacentSoffit);
+		_frontSoffits = HatchSoffit(ObstructionType.FrontSoffit);
+		_baseSoffit = HatchSoffit(ObstructionType.BaseSoffit);
+	}
 
 	/// <summary>
 	/// Runs the placement loop until the user picks O or S, or a cancel is confirmed, or the

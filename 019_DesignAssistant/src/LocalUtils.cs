@@ -12,6 +12,23 @@ namespace Design_Assistant
         public LoadLineType()
         {
         }
+
+        /// <summary>
+        /// Loads the named linetype from acad.lin into the active drawing when it lacks it, and
+        /// returns the name for an entity's Linetype.
+        /// </summary>
+        public static string LineType(string lineTypeName)
+        {
+            Database db = Application.DocumentManager.MdiActiveDocument.Database;
+            using (Transaction tr = db.TransactionManager.StartTransaction())
+            {
+                var lineTypes = (LinetypeTable)tr.GetObject(db.LinetypeTableId, OpenMode.ForRead);
+                if (!lineTypes.Has(lineTypeName))
+                    db.LoadLineTypeFile(lineTypeName, "acad.lin");
+                tr.Commit();
+            }
+            return lineTypeName;
+        }
     }
     public static class LocalUtils
     {

@@ -7,7 +7,6 @@ using PelnoFen.Enums;
 
 using System;
 using System.Collections.Generic;
-using System.Windows.Documents;
 
 namespace Design_Assistant
 {

@@ -10,6 +10,8 @@ namespace Design_Assistant
 {
     public static class PolylineExtension
     {
+        /// <summary>Adds a straight vertex (no bulge, no width) at the index.</summary>
+        public static void AddVertexAt(this Polyline polyline, int index, Point2d point) => polyline.AddVertexAt(index, point, 0, 0, 0);
         /// <summary>
         /// The sign of the distance is dropped and both offset directions are computed, because
         /// which sign lands inside depends on the winding of the polyline. The side with the

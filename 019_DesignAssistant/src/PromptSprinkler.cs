@@ -3,17 +3,10 @@ using System.Windows.Forms;
 using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.Geometry;
 
-using NS02_BRAVOTRA_Layout_Definition;
 
 namespace Design_Assistant{
 
     #region Interface
-
-    public interface IPromptSprinkler{
-        MessageKeyword NoDim1();
-        MessageKeyword Fixing();
-        MessageKeyword NoDim2();
-    }
 
     public interface IResultForm{
         bool OK{ get; set; }

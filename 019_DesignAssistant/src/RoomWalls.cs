@@ -5,7 +5,6 @@ using Design_Assistant;
 using GardaVik.WallSoffit;
 using System;
 using System.Linq;
-using WallV2;
 
 namespace Design_Assistant
 {

@@ -6,7 +6,6 @@ using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.Geometry;
 using Autodesk.AutoCAD.Runtime;
-using static LayoutManager.Utils;
 using Gile.AutoCAD.R20.Geometry;
 
 namespace Design_Assistant

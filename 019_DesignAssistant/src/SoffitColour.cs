@@ -1,5 +1,4 @@
 using System.Collections.Generic;
-using WallV2;
 using Design_Assistant.Sprinkler;
 
 namespace Design_Assistant

@@ -7,7 +7,6 @@ using Autodesk.AutoCAD.Colors;
 using Autodesk.AutoCAD.ApplicationServices.Core;
 using Application = Autodesk.AutoCAD.ApplicationServices.Core.Application;
 using Document = Autodesk.AutoCAD.ApplicationServices.Document;
-using Helpers;
 using static System.Windows.Forms.VisualStyles.VisualStyleElement;
 using Polyline = Autodesk.AutoCAD.DatabaseServices.Polyline;
 

@@ -4,7 +4,6 @@ using static System.Windows.Forms.VisualStyles.VisualStyleElement;
 using static Autodesk.AutoCAD.DatabaseServices.TransactionManager;
 using Autodesk.AutoCAD.ApplicationServices.Core;
 using Autodesk.AutoCAD.Geometry;
-using Helpers;
 using Autodesk.AutoCAD.Colors;
 
 namespace Design_Assistant

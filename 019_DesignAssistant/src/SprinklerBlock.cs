@@ -1,5 +1,4 @@
 using Autodesk.AutoCAD.DatabaseServices;
-using SprinklerLayout.Sprinklers;
 
 namespace Design_Assistant
 {

@@ -1,4 +1,3 @@
-using SprinklerLayout.Sprinklers;
 using System;
 using System.Collections.Generic;
 using PelnoFen.Enums;

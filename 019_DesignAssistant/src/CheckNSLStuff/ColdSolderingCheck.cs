@@ -10,7 +10,6 @@ using Autodesk.AutoCAD.ApplicationServices.Core;
 using PelnoFen.Enums;
 using Autodesk.AutoCAD.EditorInput;
 using System.Xml.Linq;
-using Autodesk.AutoCAD.Internal;
 
 namespace Design_Assistant.CheckNSLStuff
 {

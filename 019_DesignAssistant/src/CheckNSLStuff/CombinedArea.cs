@@ -4,6 +4,7 @@ using PelnoFen.Enums;
 using Autodesk.AutoCAD.ApplicationServices.Core;
 using Autodesk.AutoCAD.Runtime;
 using Design_Assistant.Sprinkler;
+using Design_Assistant.CheckDALBENIAStuff;
 
 namespace Design_Assistant.CheckNSLStuff
 {

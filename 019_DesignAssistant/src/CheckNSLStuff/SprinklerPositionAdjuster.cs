@@ -1,7 +1,6 @@
 using Autodesk.AutoCAD.ApplicationServices.Core;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
-using Autodesk.AutoCAD.Internal;
 using Design_Assistant.Sprinkler;
 
 namespace Design_Assistant.CheckNSLStuff

@@ -86,13 +86,13 @@ namespace Design_Assistant.NSVObjects
               // The containment test uses the shape's centroid, so a boundary whose centroid lies
               // outside the wall region is skipped even if it overlaps the wall.
               if (!Check.IsPointInside(Structures.Wall.Region, center)) break;
-              zone = new(InputData.Unit, objectType1, polyline.Clone() as Polyline, InputData.StandardEdition, InputData.StandardName,Structures.Wall.Polyline.Clone() as Polyline,(IEnumerable<Polyline>)soffitPolylines);
+              zone = new(InputData.Unit, objectType1, polyline.Clone() as Polyline, InputData.StandardEdition, InputData.StandardName,Structures.Wall.Polyline.Clone() as Polyline,soffitPolylines);
               }
             else
               {
               center = (entity as Circle).Center;
               if (!Check.IsPointInside(Structures.Wall.Region, center)) break;
-              zone = new(InputData.Unit, objectType1, entity as Circle, InputData.StandardEdition, InputData.StandardName,Structures.Wall.Polyline.Clone() as Polyline,(IEnumerable<Polyline>)soffitPolylines);
+              zone = new(InputData.Unit, objectType1, entity as Circle, InputData.StandardEdition, InputData.StandardName,Structures.Wall.Polyline.Clone() as Polyline,soffitPolylines);
               }
             INSVObject nsvObject = new NSVObject(center, zone, objectType1, InputData.StandardEdition, InputData.StandardName,null,null);
             // The message is read only to force its evaluation; the value is discarded.

@@ -139,7 +139,7 @@ namespace Design_Assistant.NSVObjects
                  if (per.StringResult== "Select")  
               {
               // The most recently picked entity is the reference for the similar search.
-              var currentEntity = tran.GetObject(resultEntities[^1].ObjectId, OpenMode.ForWrite) as Curve;
+              var currentEntity = tran.GetObject(resultEntities[resultEntities.Count - 1].ObjectId, OpenMode.ForWrite) as Curve;
               var currentEntityReadXdata= XDataUtil.ReadXData(tran,currentEntity.ObjectId,NSVRegAppNames.NSV_XDATA_3.ToString(),"type");
               var predicate =ed.SelectAll(selectionFilter);
               if (predicate.Status!=PromptStatus.OK)

@@ -10,6 +10,7 @@ using Design_Assistant.Properties;
 using Design_Assistant.Sprinkler;
 using GardaVik.Objects;
 using StandardUtils.BRAVOTRAObjects;
+using StandardUtils.NSVObjects;
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -197,7 +198,7 @@ namespace Design_Assistant.Pendent
     private void GetMeshInfo()
     {
       this._meshInfo = (new Dictionary<string, string>(), new List<DBText>());
-      foreach (INSVObject bravotraObject in this.Sprinkler.BRAVOTRAObjects)
+      foreach (INSVObject bravotraObject in this.Sprinkler.NSVObjects)
       {
         if (bravotraObject != null)
         {
@@ -423,7 +424,7 @@ namespace Design_Assistant.Pendent
 
         restrictToCenter = true;
       }
-      foreach (INSVObject bravotraObject in this.Sprinkler.BRAVOTRAObjects)
+      foreach (INSVObject bravotraObject in this.Sprinkler.NSVObjects)
       {
         if (bravotraObject != null)
         {

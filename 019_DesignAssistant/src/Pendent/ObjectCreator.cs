@@ -2,7 +2,6 @@
 using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;
-using Design_Assistant.BRAVOTRAObjects;
 using GardaVik.Objects;
 using System.Collections.Generic;
 using System.Linq;
@@ -24,7 +23,7 @@ namespace Design_Assistant.Pendent
       List<Polyline> soffitStructuresPolylines = source.ToList<Polyline>().ConvertAll<Polyline>((pl) => pl.Clone() as Polyline);
       ObjectsDefiner objectsDefiner = new ObjectsDefiner(InputData.Unit, Structures.Wall.Polyline.Clone() as Polyline, soffitStructuresPolylines);
       objectsDefiner.CreateObjects();
-      BRAVOTRAObjectCollection.GetInstance().Populate();
+      NSVObjects.NSVObjectCollection.GetInstance().Populate();
     }
   }
 }

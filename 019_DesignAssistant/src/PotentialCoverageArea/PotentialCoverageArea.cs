@@ -1,6 +1,7 @@
 using Autodesk.AutoCAD.Geometry;
 using AcMgdLib.EditorInput;
 using Autodesk.AutoCAD.Runtime;
+using Exception = System.Exception;
 using System;
 using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.GraphicsInterface;
@@ -8,7 +9,6 @@ using Autodesk.AutoCAD.Colors;
 using Autodesk.AutoCAD.DatabaseServices;
 using System.Drawing;
 using Color = Autodesk.AutoCAD.Colors.Color;
-using SprinklerLayout.DataJson;
 using PelnoFen.Enums;
 
 namespace PotentialCoverageArea

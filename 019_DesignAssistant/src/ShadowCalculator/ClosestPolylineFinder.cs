@@ -1,10 +1,8 @@
-using ACAD_Plugin.Logics;
 using Autodesk.AutoCAD.Colors;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
 using Autodesk.AutoCAD.Runtime;
 using PelnoFen;
-using NorbeDor;
 
 namespace ShadowCalculator
 {

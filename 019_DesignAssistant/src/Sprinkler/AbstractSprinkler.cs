@@ -4,8 +4,6 @@ using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.Geometry;
-using Design_Assistant.BRAVOTRAObjects;
-using Design_Assistant.SprinklerBlock;
 using Gile.AutoCAD.R20.Geometry;
 using GardaVik.Objects;
 
@@ -38,7 +36,7 @@ namespace Design_Assistant.Sprinkler
         //Others
 
         public DBText ShadowInfo { get; protected set; } = new DBText();
-        public List<INSVObject> BRAVOTRAObjects { get; protected set; } = new List<INSVObject>();
+        public List<INSVObject> NSVObjects { get; protected set; } = new List<INSVObject>();
 
 
         #endregion
@@ -389,12 +387,12 @@ namespace Design_Assistant.Sprinkler
 
             IsInIntermediate = false;
             IsInRestricted = false;
-            BRAVOTRAObjects = new List<INSVObject>();
+            NSVObjects = new List<INSVObject>();
             // BlockRef is reset to the ordinary block before the zones are checked, so a previous
             // intermediate state never carries over.
             BlockRef = OrdinaryBlockRef;
             bool IsDrawn = false;
-            var allObjects = BRAVOTRAObjectCollection.GetInstance().TotalBRAVOTRAObjects;
+            var allObjects = Design_Assistant.NSVObjects.NSVObjectCollection.GetInstance().TotalNSVObjects;
             if (allObjects is not null)
             {
                 foreach (var item in allObjects)
@@ -406,13 +404,13 @@ namespace Design_Assistant.Sprinkler
                     if (item.Zone.RestrictedRegion.Area > 0 && Check.IsPointInside(item.Zone.RestrictedRegion, position))
                     {
                         IsInRestricted = true;
-                        BRAVOTRAObjects.Add(item);
+                        NSVObjects.Add(item);
                         IsDrawn = true;
                     }
                     if (item.Zone.IntermediateRegion is not null && item.Zone.IntermediateRegion.Area > 0 && Check.IsPointInside(item.Zone.IntermediateRegion, position))
                     {
                         IsInIntermediate = true;
-                        BRAVOTRAObjects.Add(item);
+                        NSVObjects.Add(item);
                     }
 
 

@@ -4,8 +4,6 @@ using System.Collections.Generic;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
 using PelnoFen.Enums;
-using static Design_Assistant.ShadowRuleApp.SprinklerPCAExtensions;
-using Design_Assistant.MyCommands;
 using GardaVik;
 using Design_Assistant.ShadowRuleApp;
 using static Design_Assistant.ShadowRuleApp.DeterminePolylineBounds;

@@ -1,6 +1,7 @@
 using Autodesk.AutoCAD.DatabaseServices;
 using Design_Assistant.ShadowRuleApp;
 using PelnoFen.Enums;
+using NSVLibUtils;
 using System;
 using System.Collections.Generic;
 

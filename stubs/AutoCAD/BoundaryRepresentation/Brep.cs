@@ -52,6 +52,7 @@ public class Brep : BrepEntity
     public IEnumerable<Complex> Complexes =>
         [new Complex { Shell = new Shell { FacesOf = Enumerable.Range(0, area.NumGeometries).Select(area.GetGeometryN).OfType<NetTopologySuite.Geometries.Polygon>().Select(p => new Face { Polygon = p }).ToList() } }];
     public IEnumerable<Face> Faces => Complexes.SelectMany(c => c.Shells).SelectMany(s => s.Faces);
+    public IEnumerable<Edge> Edges => Faces.SelectMany(f => f.Loops).SelectMany(l => l.Edges);
     public Brep(Entity entity) { area = Shapes.Of(entity) ?? throw new Runtime.Exception(Runtime.ErrorStatus.InvalidInput); }
     /// <summary>The face a point lies in, the edge it lies on, or null outside (XY plane).</summary>
     public BrepEntity GetPointContainment(Point3d point, out PointContainment containment)

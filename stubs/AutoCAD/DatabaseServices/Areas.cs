@@ -15,7 +15,7 @@ public enum HatchStyle { Normal = 0, Outer = 1, Ignore = 2 }
 public enum HatchObjectType { HatchObject = 0, GradientObject = 1 }
 public enum GradientPatternType { PreDefinedGradient = 0, UserDefinedGradient = 1 }
 public enum HatchEdgeType { Line = 1, CircularArc = 2, EllipticalArc = 3, Spline = 4 }
-public enum BooleanOperationType { BoolUnite = 0, BoolIntersect = 1, BoolSubtract = 2 }
+public enum BooleanOperationType { BoolUnite = 0, BoolIntersect = 1, BoolSubtract = 2, BoolOperUnite = BoolUnite, BoolOperIntersect = BoolIntersect, BoolOperSubtract = BoolSubtract }
 
 public class BulgeVertex
 {

@@ -82,6 +82,10 @@ public class BlockTableRecord : SymbolTableRecord, IEnumerable<ObjectId>
         return id;
     }
     internal void Remove(ObjectId id) => Entities.Remove(id);
+    private ObjectId drawOrderTableId;
+    /// <summary>The block's draw order table, made on first use.</summary>
+    public ObjectId DrawOrderTableId =>
+        drawOrderTableId.IsNull && Database != null ? drawOrderTableId = Database.AddObject(new DrawOrderTable { BlockId = ObjectId }, ObjectId) : drawOrderTableId;
     public IEnumerator<ObjectId> GetEnumerator() => Entities.Where(e => IncludingErased || !e.IsErased).ToList().GetEnumerator();
     System.Collections.IEnumerator System.Collections.IEnumerable.GetEnumerator() => GetEnumerator();
     /// <summary>The references to this block in its database.</summary>
@@ -244,3 +248,19 @@ public class TableStyle : DBObject
 }
 
 public enum RowType { DataRow = 1, TitleRow = 2, HeaderRow = 4 }
+
+/// <summary>The draw order of a block's entities: the order of its entity list, the last drawn on top.</summary>
+public class DrawOrderTable : DBObject
+{
+    internal ObjectId BlockId;
+    private void Move(ObjectIdCollection objectIds, bool toTop)
+    {
+        var block = (BlockTableRecord)BlockId.Target;
+        Database.TransactionManager.TopTransaction?.Touch(block);
+        var moved = block.Entities.Where(objectIds.Contains).ToList();
+        block.Entities.RemoveAll(objectIds.Contains);
+        if (toTop) block.Entities.AddRange(moved); else block.Entities.InsertRange(0, moved);
+    }
+    public void MoveToTop(ObjectIdCollection objectIds) => Move(objectIds, true);
+    public void MoveToBottom(ObjectIdCollection objectIds) => Move(objectIds, false);
+}

@@ -151,6 +151,9 @@ public class ExternalCurve3d : Curve3d
     public ExternalCurve3d(Curve3d curve) { NativeCurve = curve; }
     public Curve3d NativeCurve { get; }
     public bool IsNativeCurve => true;
+    public bool IsLineSegment => NativeCurve is LineSegment3d;
+    public bool IsLine => NativeCurve is Line3d;
+    public bool IsCircularArc => NativeCurve is CircularArc3d;
     public override Point3d StartPoint => NativeCurve.StartPoint;
     public override Point3d EndPoint => NativeCurve.EndPoint;
     public override Point3d EvaluatePoint(double p) => NativeCurve.EvaluatePoint(p);

@@ -60,6 +60,11 @@ public abstract class DisposableWrapper : IDisposable
     public IntPtr UnmanagedObject => IntPtr.Zero;
     public virtual void Dispose() { Dispose(true); IsDisposed = true; GC.SuppressFinalize(this); }
     protected virtual void Dispose(bool disposing) { }
+    /// <summary>Two wrappers are equal when they wrap the same object (here: are the same object).</summary>
+    public static bool operator ==(DisposableWrapper a, DisposableWrapper b) => ReferenceEquals(a, b);
+    public static bool operator !=(DisposableWrapper a, DisposableWrapper b) => !ReferenceEquals(a, b);
+    public override bool Equals(object obj) => ReferenceEquals(this, obj);
+    public override int GetHashCode() => System.Runtime.CompilerServices.RuntimeHelpers.GetHashCode(this);
 }
 
 public abstract class RXObject : DisposableWrapper, ICloneable
