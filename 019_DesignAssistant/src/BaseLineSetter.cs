@@ -35,9 +35,9 @@ namespace Design_Assistant
         /// </summary>
         public (Line, bool, Region) FindBaseline(Point3d insertionPoint)
         {
-            // With horizontal orientation the point is ignored and the first room segment is
+            // A pendent hangs from no wall: the point is ignored and the first room segment is
             // always used.
-            if (InputData.SprinklerOrientation == SprinklerOrientation.Horizontal)
+            if (InputData.SprinklerOrientation == SprinklerOrientation.Pendent)
             {
                 var ls = _roomWalls.Polyline.GetLineSegmentAt(0);
                 return( new Line(ls.StartPoint, ls.EndPoint), false, null);
@@ -82,7 +82,7 @@ namespace Design_Assistant
         {
             (Line line, bool? isSoffits, Region soffitRegion) baseLine= (null, null,null);
 
-            if (orientation == SprinklerOrientation.Horizontal)
+            if (orientation == SprinklerOrientation.Pendent)
             {
                 var ls = _roomWalls.Polyline.GetLineSegmentAt(0);
                 baseLine= (new Line(ls.StartPoint, ls.EndPoint), false,null);

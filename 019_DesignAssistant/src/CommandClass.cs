@@ -145,9 +145,8 @@ public class CommandClass
 
         try
         {
-            // Only the local copy is set to 34. finally writes it back into db.Pdmode, so that
-            // value stays in the drawing after the command.
-            PDMODE = 34;
+            // Points show as a circled cross while the command runs; finally puts the saved value back.
+            db.Pdmode = 34;
             if (!FormLoader.LoadActiveCommandForm()) return;
 
             if (InputData.UseLineWeight)

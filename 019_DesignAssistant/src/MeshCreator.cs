@@ -57,9 +57,9 @@ namespace Design_Assistant
         #endregion
         public MeshCreator(SoffitStructure soffitStructure, List<Soffit> totalSoffits, (Line socket, bool existence, Region region) baseLine)
         {
-            // Each soffit that is not a FirstSoffit is intersected with every FirstSoffit, and
+            // Each soffit that is not an orthogonal one is intersected with every orthogonal one, and
             // each overlap with positive area becomes one cell, so the cells are the parts of the
-            // other soffits that lie under a first soffit.
+            // other soffits that lie under an orthogonal soffit.
             TotalMesh = CreateTotalMesh(totalSoffits);
             SetMeshParentNames(soffitStructure.Name);
             // Parent lookup must come before the true/false pass, because that pass decides False
@@ -575,7 +575,7 @@ namespace Design_Assistant
             return  MeshComponent.HasSideOnBoth;
         }
         /// <summary>
-        /// Creates a mesh from each overlap of a first soffit with the other soffits
+        /// Creates a mesh from each overlap of an orthogonal soffit (the first pass) with the other soffits
         /// </summary>
         /// <param name="totalSoffits"></param>
         /// <returns></returns>
@@ -585,11 +585,11 @@ namespace Design_Assistant
             int i = 0;
             foreach (var mainSoffit in totalSoffits)
             {
-                if (mainSoffit.Type == ObstructionType.FirstSoffit)
+                if (mainSoffit.Type == ObstructionType.OrthogonalNeighbourDependentSoffit)
                 {
                     foreach (var subSoffit in totalSoffits)
                     {
-                        if (subSoffit.Type != ObstructionType.FirstSoffit)
+                        if (subSoffit.Type != ObstructionType.OrthogonalNeighbourDependentSoffit)
                         {
                             var n = subSoffit.Region.Clone() as Autodesk.AutoCAD.DatabaseServices.Region;
                             using (var clip = mainSoffit.Region.Clone() as Autodesk.AutoCAD.DatabaseServices.Region)

@@ -52,9 +52,9 @@ public class PendentSprinkler : AbstractSprinkler
             if (pKeyRes.Status != PromptStatus.OK)
                 return false;
 
-            // The user can pick the keyword "under Soffit", but this compares against "Soffit". If
-            // the returned string differs, the else branch runs and gives free movement.
-            if (pKeyRes.StringResult == "Soffit")
+            // A keyword of several words answers with its first word, as "Create soffit polyline"
+            // answers "Create".
+            if (pKeyRes.StringResult == "under")
                 (_allowedMovementBoundaries, Position) = ForCeilingPocket(wallsAndSoffit);
             else
                 (_allowedMovementBoundaries, Position) = ForPendent(wallsAndSoffit);
@@ -114,18 +114,13 @@ public class PendentSprinkler : AbstractSprinkler
 
     public void RotateExtendedPCAforSmallRoom(string direction)
     {
-        // Any direction other than "R" turns the head +90°. Both the block and the coverage area
-        // turn together so that the symbol matches the area.
+        // Any direction other than "R" turns the head +90°. The coverage area turns by the quarter
+        // turn and the block takes its total, so that the symbol matches the area.
         if (direction == "R")
-        {
             PCA.Rotation = -Math.PI / 2;
-            BlockRef.Rotation = -Math.PI / 2;
-        }
         else
-        {
-            BlockRef.Rotation = Math.PI / 2;
             PCA.Rotation = Math.PI / 2;
-        }
+        BlockRef.Rotation = PCA.Rotation;
     }
 
     /// <summary>

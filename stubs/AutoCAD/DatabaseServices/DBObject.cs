@@ -110,6 +110,8 @@ public abstract class DBObject : Drawable
 public abstract class Entity : DBObject
 {
     private string layer = "0";
+    /// <summary>Whether the layer was given; one that was not is the current layer when the entity is appended.</summary>
+    internal bool layerSet;
     private Color color = Color.FromColorIndex(ColorMethod.ByLayer, 256);
     private string linetype = "ByLayer";
     private Transparency transparency;
@@ -121,12 +123,13 @@ public abstract class Entity : DBObject
             var layers = (db ?? HostApplicationServices.WorkingDatabase)?.Layers;
             if (layers != null && !layers.Has(value)) throw new Runtime.Exception(ErrorStatus.KeyNotFound, $"eKeyNotFound: no layer {value}");
             layer = layers == null ? value : ((LayerTableRecord)layers[value].Target).Name;
+            layerSet = true;
         }
     }
     public ObjectId LayerId
     {
         get { var layers = (db ?? HostApplicationServices.WorkingDatabase)?.Layers; return layers != null && layers.Has(layer) ? layers[layer] : ObjectId.Null; }
-        set => layer = ((LayerTableRecord)value.Target).Name;
+        set { layer = ((LayerTableRecord)value.Target).Name; layerSet = true; }
     }
     public Color Color { get => color; set => color = value; }
     public int ColorIndex { get => color.ColorIndex; set => color = Color.FromColorIndex(value == 256 ? ColorMethod.ByLayer : value == 0 ? ColorMethod.ByBlock : ColorMethod.ByAci, (short)value); }
@@ -175,10 +178,11 @@ public abstract class Entity : DBObject
     {
         if (database == null) return;
         layer = database.ClayerName;
+        layerSet = true;
     }
     public void SetPropertiesFrom(Entity other)
     {
-        layer = other.layer; color = other.color; linetype = other.linetype; LineWeight = other.LineWeight;
+        layer = other.layer; layerSet = true; color = other.color; linetype = other.linetype; LineWeight = other.LineWeight;
         LinetypeScale = other.LinetypeScale; Visible = other.Visible; transparency = other.transparency;
     }
     public void Highlight() { }

@@ -77,6 +77,7 @@ public class BlockTableRecord : SymbolTableRecord, IEnumerable<ObjectId>
         if (Database == null) { (pending ??= []).Add(entity); return ObjectId.Null; }
         var owner = Database;
         owner.TransactionManager.TopTransaction?.Touch(this);
+        if (!entity.layerSet && IsLayout) entity.SetDatabaseDefaults(owner);
         var id = owner.AddObject(entity, ObjectId);
         Entities.Add(id);
         return id;
