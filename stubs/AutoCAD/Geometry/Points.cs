@@ -34,10 +34,11 @@ public struct Point3d : IEquatable<Point3d>
     public static Point3d operator *(double f, Point3d p) => p.MultiplyBy(f);
     public static Point3d operator *(Point3d p, double f) => p.MultiplyBy(f);
     public static Point3d operator /(Point3d p, double f) => p.DivideBy(f);
-    public static bool operator ==(Point3d a, Point3d b) => a.X == b.X && a.Y == b.Y && a.Z == b.Z;
+    /// <summary>Equal within the global tolerance, as the host compares points.</summary>
+    public static bool operator ==(Point3d a, Point3d b) => a.IsEqualTo(b);
     public static bool operator !=(Point3d a, Point3d b) => !(a == b);
-    public bool Equals(Point3d p) => this == p;
-    public override bool Equals(object o) => o is Point3d p && this == p;
+    public bool Equals(Point3d p) => X == p.X && Y == p.Y && Z == p.Z;
+    public override bool Equals(object o) => o is Point3d p && Equals(p);
     public override int GetHashCode() => X.GetHashCode() ^ (Y.GetHashCode() * 397) ^ (Z.GetHashCode() * 7919);
     public override string ToString() => $"({Fmt(X)},{Fmt(Y)},{Fmt(Z)})";
     internal static string Fmt(double d) => d.ToString("0.##########", System.Globalization.CultureInfo.InvariantCulture);
@@ -73,10 +74,10 @@ public struct Point2d : IEquatable<Point2d>
     public static Point2d operator *(double f, Point2d p) => p.MultiplyBy(f);
     public static Point2d operator *(Matrix2d m, Point2d p) => m.Apply(p);
     public static Point2d operator /(Point2d p, double f) => p.DivideBy(f);
-    public static bool operator ==(Point2d a, Point2d b) => a.X == b.X && a.Y == b.Y;
+    public static bool operator ==(Point2d a, Point2d b) => a.IsEqualTo(b);
     public static bool operator !=(Point2d a, Point2d b) => !(a == b);
-    public bool Equals(Point2d p) => this == p;
-    public override bool Equals(object o) => o is Point2d p && this == p;
+    public bool Equals(Point2d p) => X == p.X && Y == p.Y;
+    public override bool Equals(object o) => o is Point2d p && Equals(p);
     public override int GetHashCode() => X.GetHashCode() ^ (Y.GetHashCode() * 397);
     public override string ToString() => $"({Point3d.Fmt(X)},{Point3d.Fmt(Y)})";
 }
@@ -133,10 +134,11 @@ public struct Vector3d : IEquatable<Vector3d>
     public static Vector3d operator *(double f, Vector3d a) => a * f;
     public static Vector3d operator *(Matrix3d m, Vector3d v) => m.Apply(v);
     public static Vector3d operator /(Vector3d a, double f) => new(a.X / f, a.Y / f, a.Z / f);
-    public static bool operator ==(Vector3d a, Vector3d b) => a.X == b.X && a.Y == b.Y && a.Z == b.Z;
+    /// <summary>Equal within the global tolerance, as the host compares vectors.</summary>
+    public static bool operator ==(Vector3d a, Vector3d b) => a.IsEqualTo(b);
     public static bool operator !=(Vector3d a, Vector3d b) => !(a == b);
-    public bool Equals(Vector3d v) => this == v;
-    public override bool Equals(object o) => o is Vector3d v && this == v;
+    public bool Equals(Vector3d v) => X == v.X && Y == v.Y && Z == v.Z;
+    public override bool Equals(object o) => o is Vector3d v && Equals(v);
     public override int GetHashCode() => X.GetHashCode() ^ (Y.GetHashCode() * 397) ^ (Z.GetHashCode() * 7919);
     public override string ToString() => $"({Point3d.Fmt(X)},{Point3d.Fmt(Y)},{Point3d.Fmt(Z)})";
 }
@@ -183,10 +185,10 @@ public struct Vector2d : IEquatable<Vector2d>
     public static Vector2d operator *(Vector2d a, double f) => new(a.X * f, a.Y * f);
     public static Vector2d operator *(double f, Vector2d a) => a * f;
     public static Vector2d operator /(Vector2d a, double f) => new(a.X / f, a.Y / f);
-    public static bool operator ==(Vector2d a, Vector2d b) => a.X == b.X && a.Y == b.Y;
+    public static bool operator ==(Vector2d a, Vector2d b) => a.IsEqualTo(b);
     public static bool operator !=(Vector2d a, Vector2d b) => !(a == b);
-    public bool Equals(Vector2d v) => this == v;
-    public override bool Equals(object o) => o is Vector2d v && this == v;
+    public bool Equals(Vector2d v) => X == v.X && Y == v.Y;
+    public override bool Equals(object o) => o is Vector2d v && Equals(v);
     public override int GetHashCode() => X.GetHashCode() ^ (Y.GetHashCode() * 397);
     public override string ToString() => $"({Point3d.Fmt(X)},{Point3d.Fmt(Y)})";
 }
