@@ -71,7 +71,9 @@ namespace Design_Assistant
 			}
 			int GapCount = WordsList.Capacity - 1;
 			int TotalWordWidth = TextRenderer.MeasureText(text.Replace(" ", ""), font).Width;
-			int SpaceCharWidth = TextRenderer.MeasureText(WordsList[0] + SpaceChar, font).Width - TextRenderer.MeasureText(WordsList[0], font).Width;
+			// At least one pixel: a text renderer that leaves trailing white space out of the measure
+			// (Mono's) gives the hair space no width.
+			int SpaceCharWidth = Math.Max(1, TextRenderer.MeasureText(WordsList[0] + SpaceChar, font).Width - TextRenderer.MeasureText(WordsList[0], font).Width);
 			int AverageSpace = (width - TotalWordWidth) / GapCount / SpaceCharWidth;
 			float AdjustSpace = width - (TotalWordWidth + (AverageSpace * GapCount * SpaceCharWidth));
 			return new Func<string>(() =>
