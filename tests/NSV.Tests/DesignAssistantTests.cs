@@ -1,0 +1,119 @@
+using System.Globalization;
+using System.Text.RegularExpressions;
+using Xunit;
+
+namespace NSV.Tests;
+
+/// <summary>019_DesignAssistant: NSL places pendent and sidewall sprinklers with their coverage, NPC draws
+/// coverage areas, NSIT snaps pendents to tile centres; the small-room rule and the wall shadow they rest on.</summary>
+public class DesignAssistantTests
+{
+    private const string Blocks = """
+        LAYER "BRAVOTRAWall" color=1
+        LAYER "BRAVOTRASoffit" color=3
+        REGAPP "Layout App"
+        BLOCK "NSVPENDENTTEMPSPRINKLER" origin=0,0,0
+          CIRCLE #B1 layer="0" center=0,0,0 radius=100
+          ATTDEF #B2 layer="0" at=0,0,0 height=50 tag="TYPE" prompt="type" text="P"
+        ENDBLOCK
+        BLOCK "NSVSIDETEMPSPRINKLER" origin=0,0,0
+          CIRCLE #B3 layer="0" center=0,0,0 radius=80
+        ENDBLOCK
+
+        """;
+
+    private const string Room = Blocks + """LWPOLYLINE #10 layer="BRAVOTRAWall" closed v=0,0 v=12000,0 v=12000,9000 v=0,9000""" + "\n";
+
+    /// <summary>The layout form's answers: metric NFPA 13 (2019), residential 4.9 x 4.9, the temporary blocks.</summary>
+    private static string Form(string type = "rdnResidential", string spacing = "4.9 x 4.9", string coverage = null, string maxShadow = "1") =>
+        $"DIALOG rdnMetric true\nDIALOG rdnNFPA13 true\nDIALOG edition 2019\nDIALOG {type} true\nDIALOG pendentSpacing {spacing}\n" +
+        (coverage == null ? "" : $"DIALOG pendentCoverage {coverage}\n") +
+        "DIALOG sideWallSpacing 4.9 x 4.9\nDIALOG txtCeilingHeight 3000\nDIALOG txtSoffitHeight 2600\n" +
+        "DIALOG txtPendentBlock NSVPENDENTTEMPSPRINKLER\nDIALOG txtSidewallBlock NSVSIDETEMPSPRINKLER\n" +
+        $"DIALOG txtBlockScale 1\nDIALOG txtMaxShadow {maxShadow}\nDIALOG txtDimStyle Standard\n";
+
+    /// <summary>Runs the commands after closing the licence forms shown on load, and returns what DUMP printed.</summary>
+    private static string Run(string drawing, string session)
+    {
+        var output = HostSession.Run("DIALOG click okButton\nDIALOG click closeButton\n" + session + "DUMP\n", drawing);
+        int dump = output.LastIndexOf("Command: DUMP", StringComparison.Ordinal);
+        Assert.True(dump >= 0, output);
+        return output.Substring(dump);
+    }
+
+    private static List<string> Lines(string dump, string kind) =>
+        dump.Split('\n').Where(l => l.StartsWith(kind + " ", StringComparison.Ordinal)).ToList();
+
+    private static double Area(string hatch) =>
+        double.Parse(Regex.Match(hatch, @" area=([-0-9.E]+)").Groups[1].Value, CultureInfo.InvariantCulture);
+
+    [Fact]
+    public void NslPlacesAPendentAndASidewallInARoomWithASoffit()
+    {
+        var drawing = Room + """LWPOLYLINE #11 layer="BRAVOTRASoffit" v=0,1500 v=12000,1500 xapp="Layout App" x1000="smaller area" """ + "\n";
+        // The room is picked inside; no soffit is drawn; the pendent moves freely and is placed; "S" shows the
+        // form again for a sidewall, put on the right wall; Esc at the next wall prompt ends the command.
+        var dump = Run(drawing, "NSL\n" + Form() + "DIALOG rdnPendent true\nDIALOG click btnInsert\n6000,5000\n\nFree\n4000,5000\nFree\nS\n" +
+            Form() + "DIALOG rdnSideWall true\nDIALOG click btnInsert\n12000,6000\n12000,6000\n*Cancel*\n");
+
+        var inserts = Lines(dump, "INSERT");
+        Assert.Equal(2, inserts.Count);
+        Assert.Contains("block=\"NSVPENDENTTEMPSPRINKLER\" at=4000,5000,0 rotation=0", inserts[0]);
+        Assert.Contains("layer=\"BRAVOTRALayout\"", inserts[0]);
+        Assert.Contains("xapp=\"Layout App\" x1000=\"rotation:0\"", inserts[0]);
+        Assert.Contains("x1000=\"spacing:4.9 x 4.9\" x1000=\"undersoffit:False\"", inserts[0]);
+        Assert.Contains("tag=\"TYPE\"", dump);
+        // The sidewall sits on the right wall, turned a quarter to face into the room.
+        Assert.Contains("block=\"NSVSIDETEMPSPRINKLER\" at=12000,6000,0 rotation=1.5707963268", inserts[1]);
+        Assert.Contains("x1000=\"orientation:Sidewall\"", inserts[1]);
+
+        var hatches = Lines(dump, "HATCH");
+        Assert.Equal(2, hatches.Count);
+        Assert.All(hatches, h => Assert.Contains("layer=\"BRAVOTRALayout\" color=150", h));
+        Assert.Contains("loop=1550,2550;1550,7450;6450,7450;6450,2550", hatches[0]);
+        // The sidewall's coverage reaches 4900 into the room from the wall, 4900 wide.
+        Assert.Contains("loop=12000,8450;12000,6000;12000,3550;7100,3550;7100,8450", hatches[1]);
+        Assert.Equal(4900 * 4900, Area(hatches[1]), 0);
+    }
+
+    [Fact]
+    public void NpcDrawsACoverageAreaWithTheWallLineWeight()
+    {
+        var output = HostSession.Run("DIALOG click okButton\nDIALOG click closeButton\nNPC\n" + Form() +
+            "DIALOG rdnPendent true\nDIALOG chkUseLineWeight true\nDIALOG lineWeight LineWeight050\nDIALOG click btnInsert\n6000,4500\n3000,3000\n*Cancel*\nDUMP ALL\n", Room);
+
+        Assert.Contains("LAYER \"BRAVOTRAWall\" color=1 lineweight=50", output);
+        Assert.Contains("HATCH", output);
+        Assert.Contains("area=24010000 loop=550,550;550,5450;5450,5450;5450,550", output);
+        Assert.Contains("block=\"NSVPENDENTTEMPSPRINKLER\" at=3000,3000,0", output);
+    }
+
+    [Fact]
+    public void NsitSnapsThePendentToTheNearestTileCentre()
+    {
+        // A 1200 tile from the corner: its centres lie at 600, 1800, 3000 ... on both axes, and the
+        // template tile is erased.
+        var dump = Run(Room, "NSIT\n" + Form() + "DIALOG rdnPendent true\nDIALOG click btnInsert\n6000,4500\n0,0\n1200,0\n1200,1200\n3100,2900\n*Cancel*\n");
+
+        Assert.Contains("block=\"NSVPENDENTTEMPSPRINKLER\" at=3000,3000,0", dump);
+        Assert.Single(Lines(dump, "LWPOLYLINE"));
+    }
+
+    [Fact]
+    public void SmallRoomRuleExtendsThePendentCoverageAndTurnsBlockAndCoverageTogether()
+    {
+        var smallRoom = Blocks + """LWPOLYLINE #10 layer="BRAVOTRAWall" closed v=0,0 v=8000,0 v=8000,6000 v=0,6000""" + "\n";
+        // Standard spray 4.6 / 20.9 in a 48 m² room: the rule applies and is accepted; two left turns.
+        var dump = Run(smallRoom, "NSL\n" + Form("rdnStandardSpray", "4.6", "20.9") +
+            "DIALOG rdnPendent true\nDIALOG click btnInsert\n4000,3000\n\nDIALOG click btnApply\nL\nL\n4000,3000\n*Cancel*\n");
+
+        var insert = Assert.Single(Lines(dump, "INSERT"));
+        Assert.Contains("rotation=3.1415926536", insert);
+        Assert.Contains("x1000=\"rotation:3.14159265358979\"", insert);
+        // The coverage is 4600 wide and 400 longer on the side turned away (here upwards): 700 to 5700.
+        var hatch = Assert.Single(Lines(dump, "HATCH"));
+        var ys = Regex.Match(hatch, "loop=(.*)$").Groups[1].Value.Split(';').Select(p => double.Parse(p.Split(',')[1], CultureInfo.InvariantCulture)).ToList();
+        Assert.Equal(700, ys.Min(), 3);
+        Assert.Equal(5700, ys.Max(), 3);
+    }
+}
