@@ -103,12 +103,13 @@ public class DesignAssistantTests
     public void SmallRoomRuleExtendsThePendentCoverageAndTurnsBlockAndCoverageTogether()
     {
         var smallRoom = Blocks + """LWPOLYLINE #10 layer="BRAVOTRAWall" closed v=0,0 v=8000,0 v=8000,6000 v=0,6000""" + "\n";
-        // Standard spray 4.6 / 20.9 in a 48 m² room: the rule applies and is accepted; two left turns.
+        // Standard spray 4.6 / 20.9 in a 48 m² room: the rule applies and is accepted; two left turns, then the
+        // head is moved and placed.
         var dump = Run(smallRoom, "NSL\n" + Form("rdnStandardSpray", "4.6", "20.9") +
-            "DIALOG rdnPendent true\nDIALOG click btnInsert\n4000,3000\n\nDIALOG click btnApply\nL\nL\n4000,3000\n*Cancel*\n");
+            "DIALOG rdnPendent true\nDIALOG click btnInsert\n4000,3000\n\nDIALOG click btnApply\nL\nL\n3900,3000\n*Cancel*\n");
 
         var insert = Assert.Single(Lines(dump, "INSERT"));
-        Assert.Contains("rotation=3.1415926536", insert);
+        Assert.Contains("at=3900,3000,0 rotation=3.1415926536", insert);
         Assert.Contains("x1000=\"rotation:3.14159265358979\"", insert);
         // The coverage is 4600 wide and 400 longer on the side turned away (here upwards): 700 to 5700.
         var hatch = Assert.Single(Lines(dump, "HATCH"));
