@@ -7,6 +7,8 @@ using Autodesk.AutoCAD.Colors;
 using NSVLibUtils;
 using PelnoFen.Enums;
 using NorbeDor;
+using GeneralEngineering;
+using PlanPrep.Properties;
 using System.Linq;
 using System;
 using System.Collections.Generic;
@@ -632,10 +634,10 @@ namespace PlanPrep
             op.LowerLimit = 0;
             op.DefaultValue = 90;
             PromptIntegerResult result = ed.GetInteger(op);
-            // Cancelling here or at the keyword prompt returns before the lock at the end, so
-            // layers stay unlocked.
+            // Cancelling here or at the keyword prompt locks the layers again before returning.
             if (result.Status != PromptStatus.OK)
             {
+                layerclass.LockLayers();
                 return;
             }
             int value = result.Value;
@@ -644,17 +646,19 @@ namespace PlanPrep
             byte transValue = Convert.ToByte(255 - (value * 2.55));
 
             PromptKeywordOptions options = new PromptKeywordOptions("\nApply to:");
-            options.Keywords.Add("Solid pattern");
-            options.Keywords.Add("All patterns");
-            options.Keywords.Default = "Solid pattern";
+            // A keyword is one word: each is the first word of the name it shows.
+            options.Keywords.Add("Solid", "Solid", "Solid pattern");
+            options.Keywords.Add("All", "All", "All patterns");
+            options.Keywords.Default = "Solid";
 
             PromptResult result1 = ed.GetKeywords(options);
             if (result1.Status != PromptStatus.OK)
             {
+                layerclass.LockLayers();
                 return;
             }
 
-            bool solid = (result1.StringResult == "Solid pattern") ? true : false;
+            bool solid = (result1.StringResult == "Solid") ? true : false;
 
             HatchTransparency.AssignNewValue(transValue, solid);
 

@@ -78,9 +78,7 @@ namespace PlanPrep
                         break;
 
                     case Polyline2d polyline2D:
-                        // The elevation is negated here and negated again by the final move, so an
-                        // elevation of 5 ends as a move of +5, not -5.
-                        height = -1 * polyline2D.Elevation;
+                        height = polyline2D.Elevation;
                         break;
 
                     case RotatedDimension rotatedDimension:

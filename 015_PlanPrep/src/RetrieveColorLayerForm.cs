@@ -58,6 +58,7 @@ namespace PlanPrep
             lbl.Visible = true;
             colorPanel.BackColor = Color.Transparent;
             lbl.Text = "By Layer";
+            EntityColorIndex = 256;
         }
 
         private void checkBoxColor_CheckedChanged(object sender, EventArgs e)
@@ -93,12 +94,14 @@ namespace PlanPrep
                     lbl.Visible = true;
                     colorPanel.BackColor = Color.Transparent;
                     lbl.Text = "By Layer";
+                    EntityColorIndex = 256;
                 }
                 else if (colorDialog.Color.ColorMethod == ColorMethod.ByBlock)
                 {
                     lbl.Visible = true;
                     colorPanel.BackColor = Color.Transparent;
                     lbl.Text = "By Block";
+                    EntityColorIndex = 0;
                 }
                 else
                 {

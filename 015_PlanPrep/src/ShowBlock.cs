@@ -159,6 +159,7 @@ namespace PlanPrep
                                         using (BlockReference reference = tr.GetObject(item, OpenMode.ForWrite) as BlockReference)
                                         {
                                             string oldLayer = OldLayer(tr, userD, reference.Handle);
+                                            if (oldLayer == null) continue;
                                             reference.Layer = oldLayer;
                                             count += 1;
                                         }
@@ -166,6 +167,8 @@ namespace PlanPrep
                                     continue;
                                 }
                                 string oldLayer2 = OldLayer(tr, userD, ent.Handle);
+                                // A reference that was never hidden has no record and keeps its layer.
+                                if (oldLayer2 == null) continue;
                                 ent.Layer = oldLayer2;
                                 count += 1;
                             }

@@ -147,4 +147,32 @@ namespace Autodesk.AutoCAD.Windows
         public System.Drawing.Point DeviceIndependentLocation { get; set; }
         public System.Drawing.Size DeviceIndependentSize { get; set; } = new(1280, 800);
     }
+
+    /// <summary>
+    /// AutoCAD's colour picker, as a plain form: the colour is typed in `colorName` (an index 0-256, ByLayer,
+    /// ByBlock or r,g,b) and taken by `OK`; Color stays null when the dialog is cancelled.
+    /// </summary>
+    public class ColorDialog : System.Windows.Forms.Form
+    {
+        private readonly System.Windows.Forms.TextBox colorName = new() { Name = "colorName", Location = new(12, 12), Width = 160 };
+        public ColorDialog()
+        {
+            Name = "ColorDialog"; Text = "Select Color"; ClientSize = new System.Drawing.Size(260, 48);
+            var ok = new System.Windows.Forms.Button { Name = "OK", Text = "OK", Location = new(180, 10), Width = 70 };
+            ok.Click += (_, _) =>
+            {
+                string c = colorName.Text.Trim();
+                try
+                {
+                    Color = c.Equals("ByLayer", StringComparison.OrdinalIgnoreCase) ? Colors.Color.FromColorIndex(Colors.ColorMethod.ByLayer, 256)
+                        : c.Equals("ByBlock", StringComparison.OrdinalIgnoreCase) ? Colors.Color.FromColorIndex(Colors.ColorMethod.ByBlock, 0)
+                        : DatabaseServices.DrawingFile.ParseColor(c);
+                }
+                catch (System.Exception) { System.Windows.Forms.MessageBox.Show("Invalid color: " + c, "Select Color"); return; }
+                DialogResult = System.Windows.Forms.DialogResult.OK;
+            };
+            Controls.Add(colorName); Controls.Add(ok); AcceptButton = ok;
+        }
+        public Colors.Color Color { get; set; }
+    }
 }

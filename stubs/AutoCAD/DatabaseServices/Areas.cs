@@ -258,7 +258,6 @@ public class Region : Entity
         foreach (var ring in RingSegs())
             foreach (LineSeg s in ring) { var l = new Line(s.A, s.B); l.SetPropertiesFrom(this); entitySet.Add(l); }
     }
-    public Plane GetPlane() => new(new Point3d(0, 0, Elevation), Vector3d.ZAxis);
     /// <summary>Area, perimeter and centroid, the centroid in the coordinates that origin and the axes set.</summary>
     public RegionAreaProperties AreaProperties(ref Point3d origin, ref Vector3d xAxis, ref Vector3d yAxis)
     {

@@ -399,6 +399,8 @@ public class Spline : Curve
     public int NumFitPoints => points.Count;
     public Point3d GetControlPointAt(int index) => points[index];
     public Point3d GetFitPointAt(int index) => points[index];
+    public void SetControlPointAt(int index, Point3d point) => points[index] = point;
+    public void SetFitPointAt(int index, Point3d point) => points[index] = point;
     public override bool Closed => points.Count > 2 && points[0].IsEqualTo(points[points.Count - 1]);
     public NurbsData NurbsData => new(points);
     internal override IList<Seg> Segs => points.Zip(points.Skip(1), (a, b) => (Seg)new LineSeg(a, b)).ToList();
@@ -584,9 +586,11 @@ public class Polyline2d : Curve, IEnumerable<ObjectId>
         for (int i = 0; i < vertices.Count; i++) verts.Add((vertices[i], bulges != null && i < bulges.Count ? bulges[i] : 0));
         this.closed = closed; Elevation = elevation;
     }
+    /// <summary>The height of the vertices (all at one height).</summary>
+    public double Elevation { get => verts.Count > 0 ? verts[0].Pt.Z : 0; set => verts = verts.Select(x => (new Point3d(x.Pt.X, x.Pt.Y, value), x.Bulge)).ToList(); }
+    public double ConstantWidth { get; set; }
     internal void SetFrom(Polyline p) { verts = Enumerable.Range(0, p.NumberOfVertices).Select(i => (p.GetPoint3dAt(i), p.GetBulgeAt(i))).ToList(); closed = p.Closed; SetPropertiesFrom(p); }
     public override bool Closed { get => closed; set => closed = value; }
-    public double Elevation { get; set; }
     public Poly2dType PolyType { get; set; }
     public double DefaultStartWidth { get; set; }
     public double DefaultEndWidth { get; set; }

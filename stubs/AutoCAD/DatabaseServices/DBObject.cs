@@ -170,6 +170,11 @@ public abstract class Entity : DBObject
     internal abstract IEnumerable<Point3d> ExtentPoints();
 
     public abstract void TransformBy(Matrix3d transform);
+    /// <summary>The plane the entity lies in: through its first point, square to its normal.</summary>
+    public Plane GetPlane() => new(this is Region r ? new Point3d(0, 0, r.Elevation) : ExtentPoints().FirstOrDefault(), this switch
+    {
+        Curve c => c.Normal, DBText t => t.Normal, MText m => m.Normal, BlockReference b => b.Normal, Hatch h => h.Normal, DBPoint p => p.Normal, _ => Vector3d.ZAxis,
+    });
     public virtual Entity GetTransformedCopy(Matrix3d transform) { var c = (Entity)Clone(); c.TransformBy(transform); return c; }
     public virtual void Explode(DBObjectCollection entitySet) => throw new Runtime.Exception(ErrorStatus.NotApplicable, "eNotApplicable");
 
@@ -212,6 +217,7 @@ public enum CollisionType { None = 0, Box = 1 }
 public class FullSubentityPath
 {
     public FullSubentityPath(ObjectId[] objectIds, SubentityId subentId) { ObjectIds = objectIds; SubentId = subentId; }
+    public static FullSubentityPath Null { get; } = new([], SubentityId.Null);
     public ObjectId[] GetObjectIds() => ObjectIds;
     public ObjectId[] ObjectIds { get; }
     public SubentityId SubentId { get; }
@@ -239,7 +245,7 @@ internal static class DxfNames
         [typeof(DBPoint)] = "POINT", [typeof(Xline)] = "XLINE", [typeof(Ray)] = "RAY", [typeof(Ellipse)] = "ELLIPSE",
         [typeof(Spline)] = "SPLINE", [typeof(AttributeDefinition)] = "ATTDEF", [typeof(AttributeReference)] = "ATTRIB",
         [typeof(Leader)] = "LEADER", [typeof(MLeader)] = "MULTILEADER", [typeof(Solid)] = "SOLID", [typeof(Face)] = "3DFACE",
-        [typeof(Viewport)] = "VIEWPORT",
+        [typeof(Viewport)] = "VIEWPORT", [typeof(OrdinateDimension)] = "DIMENSION", [typeof(Mline)] = "MLINE", [typeof(RasterImage)] = "IMAGE",
     };
     public static string Of(Type t)
     {

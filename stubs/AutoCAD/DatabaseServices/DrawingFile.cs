@@ -295,7 +295,7 @@ internal static class DrawingFile
                 {
                     var pts = new Point3dCollection(); var bulges = new DoubleCollection();
                     foreach (var v in All("v")) { var n = v.Split(',').Select(x => D(x)).ToArray(); pts.Add(new Point3d(n[0], n[1], n[2])); bulges.Add(n.Length > 3 ? n[3] : 0); }
-                    return new Polyline2d(Poly2dType.SimplePoly, pts, 0, has("closed"), 0, 0, bulges);
+                    return new Polyline2d(Poly2dType.SimplePoly, pts, pts.Count > 0 ? pts[0].Z : 0, has("closed"), 0, 0, bulges);
                 }
             case "POLYLINE3D": return new Polyline3d(Poly3dType.SimplePoly, new Point3dCollection(All("v").Select(Pt).ToArray()), has("closed"));
             case "SPLINE": return new Spline(All("v").Select(Pt).ToArray());

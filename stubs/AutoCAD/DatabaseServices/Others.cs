@@ -91,6 +91,38 @@ public class RotatedDimension : Dimension
     public override void TransformBy(Matrix3d m) { XLine1Point = m * XLine1Point; XLine2Point = m * XLine2Point; DimLinePoint = m * DimLinePoint; TextPosition = m * TextPosition; }
 }
 
+public class OrdinateDimension : Dimension
+{
+    public Point3d Origin { get; set; }
+    public Point3d DefiningPoint { get; set; }
+    public Point3d LeaderEndPoint { get; set; }
+    public bool UsingXAxis { get; set; } = true;
+    public override double Measurement => Math.Abs(UsingXAxis ? DefiningPoint.X - Origin.X : DefiningPoint.Y - Origin.Y);
+    internal override IEnumerable<Point3d> ExtentPoints() => [DefiningPoint, LeaderEndPoint];
+    public override void TransformBy(Matrix3d m) { Origin = m * Origin; DefiningPoint = m * DefiningPoint; LeaderEndPoint = m * LeaderEndPoint; TextPosition = m * TextPosition; }
+}
+
+/// <summary>A multiline, kept as its vertices.</summary>
+public class Mline : Entity
+{
+    private List<Point3d> vertices = [];
+    public void AppendSegment(Point3d newVertex) => vertices.Add(newVertex);
+    public Point3d VertexAt(int index) => vertices[index];
+    internal override IEnumerable<Point3d> ExtentPoints() => vertices;
+    public override void TransformBy(Matrix3d m) => vertices = vertices.Select(p => m * p).ToList();
+    protected override void Deepen() { vertices = [.. vertices]; }
+}
+
+/// <summary>An attached picture, kept as its insertion point and size.</summary>
+public class RasterImage : Entity
+{
+    public Point3d Position { get; set; }
+    public double Width { get; set; } = 1;
+    public double Height { get; set; } = 1;
+    internal override IEnumerable<Point3d> ExtentPoints() => [Position, Position + new Vector3d(Width, Height, 0)];
+    public override void TransformBy(Matrix3d m) => Position = m * Position;
+}
+
 public class Leader : Curve
 {
     private List<Point3d> vertices = [];
@@ -99,6 +131,7 @@ public class Leader : Curve
     public Point3d VertexAt(int index) => vertices[index];
     public void SetVertexAt(int index, Point3d vertex) => vertices[index] = vertex;
     public bool HasArrowHead { get; set; } = true;
+    public Colors.Color Dimclrd { get; set; } = Colors.Color.FromColorIndex(Colors.ColorMethod.ByBlock, 0);
     public ObjectId Annotation { get; set; }
     public ObjectId DimensionStyle { get; set; }
     internal override IList<Seg> Segs => vertices.Zip(vertices.Skip(1), (a, b) => (Seg)new LineSeg(a, b)).ToList();
@@ -112,6 +145,10 @@ public class MLeader : Entity
     public MText MText { get; set; }
     public ContentType ContentType { get; set; } = ContentType.MTextContent;
     public double ArrowSize { get; set; } = 2.5;
+    public Colors.Color LeaderLineColor { get; set; } = Colors.Color.FromColorIndex(Colors.ColorMethod.ByBlock, 0);
+    public Colors.Color BlockColor { get; set; } = Colors.Color.FromColorIndex(Colors.ColorMethod.ByBlock, 0);
+    public Colors.Color TextColor { get; set; } = Colors.Color.FromColorIndex(Colors.ColorMethod.ByBlock, 0);
+    public Point3d GetFirstVertex(int leaderLineIndex) => points.Count > 0 ? points[0] : throw new Runtime.Exception(ErrorStatus.InvalidIndex);
     public int AddLeader() => 0;
     public int AddLeaderLine(int leaderIndex) => 0;
     public void AddFirstVertex(int leaderLineIndex, Point3d point) => points.Insert(0, point);

@@ -42,8 +42,10 @@ public class Editor
     public void UpdateScreen() { }
     public void UpdateTiledViewportsFromDatabase() { }
     public void UpdateTiledViewportsInDatabase() { }
-    public void TurnForcedPickOn() { }
-    public void TurnForcedPickOff() { }
+    private int forcedPick;
+    /// <summary>Forced picking is counted: each On adds one, each Off takes one away; both give the count.</summary>
+    public int TurnForcedPickOn() => ++forcedPick;
+    public int TurnForcedPickOff() => forcedPick = Math.Max(0, forcedPick - 1);
     public void SwitchToModelSpace() { }
     public ViewTableRecord GetCurrentView() => (ViewTableRecord)Session.View.Clone();
     public void SetCurrentView(ViewTableRecord value) => Session.View = (ViewTableRecord)value.Clone();

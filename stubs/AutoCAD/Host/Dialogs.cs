@@ -4,6 +4,7 @@
 // closes the form (as Cancel) and goes on to the command. Message boxes print their text and take
 // `DIALOG click <button text>`, or their first button. A file dialog (Open/Save) takes `DIALOG file <name>`:
 // the name is typed as its file name (relative to the folder it shows) and its Open/Save button pressed.
+// A checked list or a tree takes an item's text to select and tick it (`!text` unticks it).
 // `DIALOG show <control>` prints what a control shows (a grid's header and rows, one line each, cells
 // between " | ").
 using System.Reflection;
@@ -166,6 +167,14 @@ internal static class Dialogs
                     clb.SelectedIndex = i; clb.SetItemChecked(i, on);
                     break;
                 }
+            case TreeView tree:
+                {
+                    bool on = !value.StartsWith("!"); var text = on ? value : value.Substring(1);
+                    var node = Nodes(tree.Nodes).FirstOrDefault(n => n.Text == text);
+                    if (node == null) { Session.Out.WriteLine($"(no node {text})"); break; }
+                    tree.SelectedNode = node; node.Checked = on;
+                    break;
+                }
             case ListBox lb: { int i = Index(lb.Items, value); if (i >= 0) lb.SelectedIndex = i; else Session.Out.WriteLine($"(no item {value})"); break; }
             case ListView lv: { var it = lv.Items.Cast<ListViewItem>().FirstOrDefault(x => string.Equals(x.Text, value, StringComparison.OrdinalIgnoreCase)); if (it != null) it.Selected = true; else Session.Out.WriteLine($"(no item {value})"); break; }
             case ComboBox combo:
@@ -182,6 +191,7 @@ internal static class Dialogs
             default: c.Text = value; break;
         }
     }
+    private static IEnumerable<TreeNode> Nodes(TreeNodeCollection nodes) => nodes.Cast<TreeNode>().SelectMany(n => Nodes(n.Nodes).Prepend(n));
     private static bool Bool(string v) => v.Trim().ToLowerInvariant() is "1" or "true" or "yes" or "on" or "checked";
     private static int Index(System.Collections.IList items, string text)
     {

@@ -97,3 +97,13 @@ public abstract class Overrule : RXObject
     public static void RemoveOverrule(RXClass rxClass, Overrule overrule) => Registered.RemoveAll(r => r.Class == rxClass && r.Rule == overrule);
     public void SetCustomFilter() { }
 }
+
+/// <summary>The status-bar progress meter: Start shows its message, MeterProgress steps it up to the limit.</summary>
+public class ProgressMeter : DisposableWrapper
+{
+    private int limit, position;
+    public void SetLimit(int max) => limit = max;
+    public void Start(string displayString) { position = 0; Host.Session.Out.WriteLine(displayString); }
+    public void MeterProgress() => position = Math.Min(limit, position + 1);
+    public void Stop() => position = limit;
+}
