@@ -507,12 +507,15 @@ namespace PlanPrep
 
             RetrieveColorLayerForm form = new RetrieveColorLayerForm(layerclass.TotalActiveLayers, offLayers, frozenLayers);
 
+            // The form opens every reference for write, so locked layers are unlocked while it is open.
+            layerclass.UnlockLayers();
             // The document is locked because the form changes the drawing from outside a plain
             // command context.
             using (DocumentLock acLckDoc = doc.LockDocument())
             {
                 form.ShowDialog();
             }
+            layerclass.LockLayers();
         }
 
         [CommandMethod("NZR")]
