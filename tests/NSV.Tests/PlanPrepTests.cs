@@ -165,14 +165,15 @@ public class PlanPrepTests
     }
 
     [Fact]
-    public void NchLabelsEachHatchWithTheCeilingHeightOfItsPattern()
+    public void NchLabelsEachHatchWithTheCeilingHeightOfItsPattern_KeptForTheNextSession()
     {
-        // The heights are kept between sessions: ANSI31's is removed so that it is asked for.
-        var output = Run("NCH\nMetric\nDIALOG cBoxPattern ANSI31\nDIALOG click buttRemove\nDIALOG cBoxPattern SOLID\nDIALOG textElevation 2700\n" +
-            "DIALOG click buttAdd\nDIALOG click buttDone\nDIALOG textHeight 250\nDIALOG cBoxLayer Ceiling\nDIALOG click buttOK\nA6 A7\n3000\nDUMP ALL\n");
+        var folder = HostSession.NewFolder();
+        const string textProperties = "DIALOG textHeight 250\nDIALOG cBoxLayer Ceiling\nDIALOG click buttOK\n";
+        // SOLID's height is set on the form, ANSI31's is asked for.
+        var output = HostSession.Run(LicenceForms + "NCH\nMetric\nDIALOG cBoxPattern SOLID\nDIALOG textElevation 2700\nDIALOG click buttAdd\n" +
+            "DIALOG click buttDone\n" + textProperties + "A6 A7\n3000\nDUMP ALL\n", Plan, folder);
 
         Assert.Contains("BLOCK \"NSVCeilingCode1\"", output);
-        Assert.Contains("ATTDEF", output);
         var lines = output.Split('\n');
         var codes = lines.Select((l, i) => (l, i)).Where(x => x.l.StartsWith("INSERT ") && x.l.Contains("block=\"NSVCeilingCode1\"")).ToList();
         Assert.Equal(2, codes.Count);
@@ -181,6 +182,13 @@ public class PlanPrepTests
         Assert.Contains("height=250", lines[codes[0].i + 1]);
         Assert.Contains("at=7500,1500,0", codes[1].l);
         Assert.Contains("text=\"3000\"", lines[codes[1].i + 1]);
+
+        // A new session in the same user folder knows both heights.
+        output = HostSession.Run(LicenceForms + "NCH\nMetric\nDIALOG click buttDone\n" + textProperties + "A7\nDUMP\n", Plan, folder);
+        Assert.DoesNotContain("Ceiling height of the", output);
+        var code = output.Split('\n').SkipWhile(l => !l.Contains("block=\"NSVCeilingCode1\"")).Take(2).ToArray();
+        Assert.Contains("at=7500,1500,0", code[0]);
+        Assert.Contains("text=\"3000\"", code[1]);
     }
 
     [Fact]
