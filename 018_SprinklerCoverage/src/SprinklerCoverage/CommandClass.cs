@@ -3,12 +3,12 @@ using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;
 using System;
-using Autodesk.AutoCAD.DatabaseServices.Filters;
 using Autodesk.AutoCAD.Geometry;
 using AcAp = Autodesk.AutoCAD.ApplicationServices.Application;
 using AcMgdLib.Diagnostics;
 using NSVLibUtils;
 
+[assembly: CommandClass(typeof(SprinklerCoverage.CommandClass))]
 
 namespace SprinklerCoverage;
 
@@ -184,9 +184,9 @@ public class CommandClass
 
         // Set the toggle keyword to control the visibility of bounding boxes, sprinkler share, coverage area, and size
         PromptKeywordOptions pko = new PromptKeywordOptions("\nToggle what?");
-        pko.Keywords.Add("Bounding box");
-        pko.Keywords.Add("Sprinkler share");
-        pko.Keywords.Add("Covered area");
+        pko.Keywords.Add("Bounding", "Bounding", "Bounding box");
+        pko.Keywords.Add("Sprinkler", "Sprinkler", "Sprinkler share");
+        pko.Keywords.Add("Covered", "Covered", "Covered area");
         pko.Keywords.Add("Info");
 
         // Get user input for the toggle keyword

@@ -166,7 +166,7 @@ public class EntityAppender
 
         SelectionFilter filter = new SelectionFilter(new TypedValue[] {
                                                     new TypedValue((int)DxfCode.Start,"LWPOLYLINE"),
-                                                    new TypedValue((int)DxfCode.LayerName, Enums.BRAVOTRALayers.BRAVOTRAWall) });
+                                                    new TypedValue((int)DxfCode.LayerName, Enums.BRAVOTRALayers.BRAVOTRAWall.ToString()) });
 
         PromptSelectionResult result = _doc.Editor.SelectAll(filter);
         Point3dCollection a = new Point3dCollection();

@@ -29,7 +29,7 @@ class ToggleInfo : IToggle
         var filter = new SelectionFilter(new TypedValue[]{
                 new TypedValue((int)DxfCode.Start, "MTEXT"),
                 new TypedValue(1001, "FindACA"),
-                new TypedValue((int)DxfCode.LayerName, BRAVOTRALayers.BRAVOTRALayout) });
+                new TypedValue((int)DxfCode.LayerName, BRAVOTRALayers.BRAVOTRALayout.ToString()) });
 
         PromptSelectionResult result = _ed.SelectAll(filter);
         if (result.Status == Autodesk.AutoCAD.EditorInput.PromptStatus.OK)
@@ -62,7 +62,7 @@ class ToggleSprinklerShare : IToggle
                 new TypedValue((int)DxfCode.Start, "HATCH"),
                 new TypedValue(1001, "FindACA"),
                 new TypedValue(1000,"type:ActualArea"),
-                new TypedValue((int)DxfCode.LayerName, BRAVOTRALayers.BRAVOTRAResults) });
+                new TypedValue((int)DxfCode.LayerName, BRAVOTRALayers.BRAVOTRAResults.ToString()) });
 
         PromptSelectionResult result = _ed.SelectAll(filter);
         if (result.Status == Autodesk.AutoCAD.EditorInput.PromptStatus.OK)
@@ -93,7 +93,7 @@ class ToggleBoundingBox : IToggle
                 new TypedValue((int)DxfCode.Start,"LWPOLYLINE"),
                 new TypedValue(1000, "type:BBox"),
                 new TypedValue(1001, "FindACA"),
-                new TypedValue((int)DxfCode.LayerName, BRAVOTRALayers.BRAVOTRAResults) });
+                new TypedValue((int)DxfCode.LayerName, BRAVOTRALayers.BRAVOTRAResults.ToString()) });
 
         PromptSelectionResult result = _ed.SelectAll(filter);
         if (result.Status == Autodesk.AutoCAD.EditorInput.PromptStatus.OK)
@@ -122,7 +122,7 @@ class ToggleCoveredHatch : IToggle
                 new TypedValue((int)DxfCode.Start, "HATCH"),
                 new TypedValue(1000, "type:CoveredHatch"),
                 new TypedValue(1001, "FindACA"),
-                new TypedValue((int)DxfCode.LayerName, BRAVOTRALayers.BRAVOTRAResults) });
+                new TypedValue((int)DxfCode.LayerName, BRAVOTRALayers.BRAVOTRAResults.ToString()) });
 
         PromptSelectionResult result = _ed.SelectAll(filter);
         if (result.Status == Autodesk.AutoCAD.EditorInput.PromptStatus.OK)

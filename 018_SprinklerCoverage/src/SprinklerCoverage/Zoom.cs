@@ -16,10 +16,8 @@ public class Zoom
         var view = new ViewTableRecord();
         // Center is the box midpoint; for min (0,0) and max (10,4) it is (5,2).
         view.CenterPoint = clickl + (clickr - clickl) / 2.0;
-        // Height and width are doubled, so the window shows twice the box size; 10 by 4 gives a 20
-        // by 8 view.
-        view.Height = (clickr.Y - clickl.Y) * 2.0;
-        view.Width = (clickr.X - clickl.X) * 2.0;
+        view.Height = clickr.Y - clickl.Y;
+        view.Width = clickr.X - clickl.X;
         Document dwg = Application.DocumentManager.MdiActiveDocument;
         Editor ed = dwg.Editor;
         ed.SetCurrentView(view);

@@ -349,11 +349,13 @@ public class Editor
     }
     public PromptResult Drag(PromptDragOptions options) => new(PromptStatus.Cancel);
 
-    /// <summary>The smallest area that the visible curves close round a point (islands as more polylines).</summary>
+    /// <summary>The smallest area that the visible curves close round a point (islands as more polylines). As in
+    /// AutoCAD, curves on layers that are off count; those on frozen layers do not.</summary>
     public DBObjectCollection TraceBoundary(Point3d seedPoint, bool detectIslands)
     {
         var result = new DBObjectCollection();
-        var lines = Selectable().Select(i => Shapes.Outline((Entity)i.Target)).Where(g => g != null && !g.IsEmpty).ToList();
+        var lines = Db.ModelSpace.Cast<ObjectId>().Where(i => i.Target is Entity e && e.Visible && !(e.LayerId.Target is LayerTableRecord l && l.IsFrozen))
+            .Select(i => Shapes.Outline((Entity)i.Target)).Where(g => g != null && !g.IsEmpty).ToList();
         if (lines.Count == 0) return result;
         var noded = SegMath.Factory.BuildGeometry(lines).Union();
         var polygonizer = new NetTopologySuite.Operation.Polygonize.Polygonizer();

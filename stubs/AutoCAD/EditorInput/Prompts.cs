@@ -341,6 +341,7 @@ public class SelectionFilter
             62 => e.ColorIndex == Convert.ToInt16(tv.Value),
             6 => Wild(e.Linetype, text),
             1001 => e.GetXDataForApplication(text) != null || (text.Contains('*') && e.XData != null),
+            1000 => e.XData?.AsArray().Any(x => x.TypeCode == 1000 && Wild(Convert.ToString(x.Value), text)) == true,
             67 => Convert.ToInt32(tv.Value) == 0,
             410 => Wild("Model", text),
             _ => true,

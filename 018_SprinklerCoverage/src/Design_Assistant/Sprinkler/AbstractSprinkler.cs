@@ -3,14 +3,14 @@ using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.Geometry;
 using Autodesk.AutoCAD.Runtime;
-using Design_Assistant.PotentialCoverageArea;
+using PotentialCoverageArea;
 using Gile.AutoCAD.R20.Geometry;
 using NSVLibUtils;
 using NSVLibUtils.Welmebex;
 using PelnoFen;
 using System;
 
-namespace Design_Assistant.Sprinkler;
+namespace SprinklerCoverage.Sprinkler;
 
 /// <summary>
 /// Base for sprinkler coverage calculations. Owns the regions and entities it holds and disposes

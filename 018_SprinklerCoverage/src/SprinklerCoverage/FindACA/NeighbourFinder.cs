@@ -1,6 +1,5 @@
 using Autodesk.AutoCAD.DatabaseServices;
 using SprinklerCoverage.Sprinkler;
-using SprinklerCoverage.FindACA.DrawedObject;
 using System;
 using System.Collections.Generic;
 

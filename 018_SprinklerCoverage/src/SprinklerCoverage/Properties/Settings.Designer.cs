@@ -132,5 +132,17 @@ namespace SprinklerCoverage.Properties {
                 this["ShowSxL"] = value;
             }
         }
+        
+        [global::System.Configuration.UserScopedSettingAttribute()]
+        [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+        [global::System.Configuration.DefaultSettingValueAttribute("False")]
+        public bool MergeHatches {
+            get {
+                return ((bool)(this["MergeHatches"]));
+            }
+            set {
+                this["MergeHatches"] = value;
+            }
+        }
     }
 }

@@ -1,11 +1,9 @@
 using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
-using Design_Assistant.Sprinkler;
 using PelnoFen.Enums;
 using NSVLibUtils;
 using NSVLibUtils.Welmebex;
-using SprinklerCoverage.FindACA.DrawedObject;
 using System;
 using System.Collections.Generic;
 using System.Linq;
