@@ -77,7 +77,7 @@ public class ExeLoaderTests
     }
 
     [Fact]
-    public void ATickedOccupancysTabShowsItsOwnTableRows()
+    public void ATickedOccupancysTabShowsItsOwnTableRows() => UiThread.Run(() =>
     {
         // Master Bedroom first: Bedroom's panels must go to its own tab, not to the tab whose name holds it.
         using var form = Tick("Master Bedroom", "Bedroom");
@@ -91,10 +91,10 @@ public class ExeLoaderTests
         Assert.Equal(3, tab.Controls.OfType<Panel>().Count());
         Assert.Equal(3, Tab(form, "Master Bedroom- NFPA 13 (2013)").Controls.OfType<Panel>().Count());
         Assert.Contains("Table 8.6.2.2.1(a)", tab.Controls.OfType<RichTextBox>().First().Text);
-    }
+    });
 
     [Fact]
-    public void ANoteIsKeptUnderItsTabsOccupancyAcrossAnOrientationSwitch()
+    public void ANoteIsKeptUnderItsTabsOccupancyAcrossAnOrientationSwitch() => UiThread.Run(() =>
     {
         string note = "Keep clear " + Guid.NewGuid();
         using (var form = Tick("W/D (Washer & Dryer)", "Office"))
@@ -114,5 +114,5 @@ public class ExeLoaderTests
             Assert.Equal(note, boxes.Last().Text);
             Assert.NotEqual(note, Tab(form, "Office- NFPA 13 (2013)").Controls.OfType<RichTextBox>().Last().Text);
         }
-    }
+    });
 }
