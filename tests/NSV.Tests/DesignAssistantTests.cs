@@ -117,4 +117,19 @@ public class DesignAssistantTests
         Assert.Equal(700, ys.Min(), 3);
         Assert.Equal(5700, ys.Max(), 3);
     }
+
+    [Fact]
+    public void NslTakesFromTheCoverageOnlyTheCornerHiddenFromThePendent()
+    {
+        // An L-shaped room whose inner corner is at 6000,5000; the pendent at 7000,3000 (standard spray 4.6 x 4.6,
+        // max shadow 0) covers 4700..9300 x 700..5300. The line of sight over the corner meets the coverage's top at
+        // 5850,5300, so the triangle 6000,5000 / 6000,5300 / 5850,5300 (22500 mm²) is hidden behind the wall.
+        var lRoom = Blocks + """LWPOLYLINE #10 layer="BRAVOTRAWall" closed v=0,0 v=12000,0 v=12000,5000 v=6000,5000 v=6000,9000 v=0,9000""" + "\n";
+        var dump = Run(lRoom, "NSL\n" + Form("rdnStandardSpray", "4.6", "20.9", "0") + "DIALOG rdnPendent true\nDIALOG click btnInsert\n3000,3000\n\n7000,3000\n*Cancel*\n");
+
+        var hatch = Assert.Single(Lines(dump, "HATCH"));
+        Assert.Contains("5850,5300;6000,5000", hatch);
+        // The 4.6 m square with rounded corners, less what lies outside the room (3300 x 300) and the hidden triangle.
+        Assert.Equal(20146298, Area(hatch), 0);
+    }
 }

@@ -214,8 +214,10 @@ internal static class Intersections
                     for (int j = 0; j < segsB.Count; j++)
                     {
                         bool ea = ExtendEnd(extA || unboundedA == 2, unboundedA, i, segsA.Count), eb = ExtendEnd(extB || unboundedB == 2, unboundedB, j, segsB.Count);
-                        foreach (var (ta, _) in SegMath.Cross(segsA[i], segsB[j], ea, eb))
+                        foreach (var (ta, tb) in SegMath.Cross(segsA[i], segsB[j], ea, eb))
                         {
+                            // A ray runs one way only, from its base point.
+                            if ((a is Ray && ta < -1e-9) || (b is Ray && tb < -1e-9)) continue;
                             var p = segsA[i].At(ta);
                             if (!points.Cast<Point3d>().Any(q => q.DistanceTo(p) < 1e-9)) points.Add(p);
                         }
@@ -223,7 +225,7 @@ internal static class Intersections
     }
     /// <summary>A line or arc extends as a whole; a polyline at its first and last pieces; an xline always.</summary>
     private static bool ExtendEnd(bool extend, int unbounded, int index, int count) => extend && unbounded > 0 && (unbounded == 2 || count == 1 || index == 0 || index == count - 1);
-    /// <summary>The entity's pieces: 0 bounded, 1 extendable, 2 infinite (xlines, rays).</summary>
+    /// <summary>The entity's pieces: 0 bounded, 1 extendable, 2 infinite (xlines, rays forward).</summary>
     private static IEnumerable<(List<Seg>, int)> Pieces(Entity e)
     {
         switch (e)
