@@ -26,22 +26,23 @@ public class KeywordCollection : IEnumerable<Keyword>
     public void Add(string globalName) => Add(globalName, globalName, globalName, true, true);
     public void Add(string globalName, string localName) => Add(globalName, localName, localName, true, true);
     public void Add(string globalName, string localName, string displayName) => Add(globalName, localName, displayName, true, true);
-    public void Add(string globalName, string localName, string displayName, bool visible, bool enabled)
-    {
-        foreach (var g in (globalName ?? "").Split([' '], StringSplitOptions.RemoveEmptyEntries).Length > 1 && localName == globalName ? globalName.Split(' ') : [globalName])
-            items.Add(new Keyword(g, localName == globalName ? g : localName, displayName == globalName ? g : displayName, visible, enabled));
-    }
+    public void Add(string globalName, string localName, string displayName, bool visible, bool enabled) =>
+        items.Add(new Keyword(globalName, localName, displayName, visible, enabled));
     public void Clear() => items.Clear();
     public int Count => items.Count;
     public Keyword this[int index] => items[index];
     public string Default { get; set; } = "";
-    public string GetDisplayString(bool showNoDefault) => items.Count == 0 ? "" : "[" + string.Join("/", items.Where(k => k.Visible).Select(k => k.DisplayName)) + "]";
+    public string GetDisplayString(bool showNoDefault) => !items.Any(k => k.Visible) ? "" : "[" + string.Join("/", items.Where(k => k.Visible).Select(k => k.DisplayName)) + "]";
     public IEnumerator<Keyword> GetEnumerator() => items.GetEnumerator();
     System.Collections.IEnumerator System.Collections.IEnumerable.GetEnumerator() => GetEnumerator();
     /// <summary>The keyword an answer names: a whole name, or a prefix that only one keyword has.</summary>
     internal Keyword Match(string answer)
     {
         if (string.IsNullOrEmpty(answer)) return null;
+        // The prompt gets the names as one list split at spaces, so each word of a name of several words is a
+        // keyword of its own, and the word typed comes back.
+        var items = this.items.Where(k => k.Enabled).SelectMany(k => k.LocalName == k.GlobalName && k.GlobalName.Contains(' ')
+            ? k.GlobalName.Split([' '], StringSplitOptions.RemoveEmptyEntries).Select(w => new Keyword(w, w, w, k.Visible, true)) : [k]).ToList();
         var exact = items.FirstOrDefault(k => k.Enabled && (string.Equals(k.LocalName, answer, StringComparison.OrdinalIgnoreCase) || string.Equals(k.GlobalName, answer, StringComparison.OrdinalIgnoreCase)));
         if (exact != null) return exact;
         var prefixed = items.Where(k => k.Enabled && k.LocalName.StartsWith(answer, StringComparison.OrdinalIgnoreCase)).ToList();
