@@ -151,16 +151,16 @@ namespace Design_Assistant
 
             // Installation
             if (rdnExtendedCoverage.Checked)
-                InputData.SprinklerType = SprinklerType.Sidewall;
+                InputData.SprinklerType = SprinklerType.Extended;
             else if (rdnStandardSpray.Checked)
-                InputData.SprinklerType = SprinklerType.Horizontal;
+                InputData.SprinklerType = SprinklerType.Standard;
             else
-                InputData.SprinklerType = SprinklerType.Pendent;
+                InputData.SprinklerType = SprinklerType.Residential;
 
             // Set soffit and ceiling heights
             InputData.SoffitHeight = ConvertToFeet(txtCeilingHeight.Text) - 
                                      ConvertToFeet(txtSoffitHeight.Text);
-            InputData.CeilingHeight = ConvertToFeet(txtSoffitHeight.Text);
+            InputData.CeilingHeight = ConvertToFeet(txtCeilingHeight.Text);
             // Imperial: from feet to inches
             if (InputData.Unit == Unit.Imperial)
             {
@@ -411,12 +411,10 @@ namespace Design_Assistant
 
         #region Active Form Button
         /// <summary>
-        /// OK is set to true before validation. It stays true even when the empty-field check
-        /// returns early.
+        /// OK is set to true only after the empty-field check has passed and the input is stored.
         /// </summary>
         private void btnInsert_Click(object sender, EventArgs e)
         {
-            OK = true;
             // Validation
             // Here, only empty input is checked
             if (string.IsNullOrEmpty(txtCeilingHeight.Text) ||
@@ -465,6 +463,7 @@ namespace Design_Assistant
             // Store information
             Properties.Settings.Default.Save();
             SetInputData();
+            OK = true;
             // Hide keeps the form alive, so the caller can still read OK and the results after
             // ShowDialog returns.
             this.Hide();

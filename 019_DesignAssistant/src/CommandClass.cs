@@ -524,9 +524,9 @@ public class CommandClass
                 pca.Position = sprinkler.Position;
 
                 var shadowRegion = ShadowUtils.Calculate(structures.RoomWalls.Polyline, sprinkler.Position, pca.Polyline, false);
-                // A null shadow means nothing blocks this sprinkler, so nothing is drawn and the
+                // An empty shadow means nothing blocks this sprinkler, so nothing is drawn and the
                 // transaction is not committed.
-                if (shadowRegion == null)
+                if (shadowRegion.Area == 0)
                 {
                     ed.WriteMessage("\nNo shadow defined for the selected sprinkler");
                     return;

@@ -127,7 +127,7 @@ namespace Design_Assistant
 
                 if (isChecking)
                 {
-                    return new WallsAndSoffits(roomWalls, considerSoffit, false, soffitPolylines);
+                    return new WallsAndSoffits(roomWalls, considerSoffit, true, soffitPolylines);
                 }
                 else
                 {

@@ -15,9 +15,8 @@ namespace PelnoFen.Enums
         // Kinds of their own, each a separate case where it is used.
         Custom, ORC, ECSR, Upright, Chandelier, OpenShower, OpenSprinkler, ELO, TY3226B, TY3226E,
 
-        // Other spellings of the five kinds. Sidewall, Pendent and Horizontal are how 019's
-        // ceiling-pocket form stores Extended Coverage, Residential and Standard Spray (its stored
-        // indexes are 0, 1, 2); the EC_/Quartz_/SSU_ names give 019's spacing tables the same lists
+        // Other spellings of the five kinds. Sidewall, Pendent and Horizontal are Extended
+        // Coverage, Residential and Standard Spray named by their orientations; the EC_/Quartz_/SSU_ names give 019's spacing tables the same lists
         // that SprinklerData gives Extended, Residential, Standard, ESFR and CMSA; X5, CoveredArea,
         // Mandarin and Quantum are the five cases of 019's cold-soldering check (Mandarin and
         // Quantum both take 8 ft, so which of ESFR and CMSA each is does not change a result).

@@ -94,8 +94,8 @@ namespace Design_Assistant.NSVObjects
       }
 
     /// <summary>
-    /// Builds the erase set by picking: picking a chosen entity again unselects it, Enter with
-    /// nothing picked clears the set, and the keyword adds matching boundaries.
+    /// Builds the erase set by picking: picking a chosen entity again unselects it, Esc clears the
+    /// set, and the keyword adds matching boundaries.
     /// </summary>
     private static List<Entity> PromptEntitiesToRemove()
       {
@@ -180,8 +180,8 @@ namespace Design_Assistant.NSVObjects
                 }
               }
 
-            // Enter with no pick clears the whole set, so nothing is erased.
-            if (per.Status == PromptStatus.None) resultEntities.Clear();
+            // Esc clears the whole set, so nothing is erased; Enter ends with the set as picked.
+            if (per.Status == PromptStatus.Cancel) resultEntities.Clear();
 
             if (per.Status != PromptStatus.OK && per.Status != PromptStatus.Keyword) break;
             }
