@@ -5,7 +5,8 @@ using Xunit;
 namespace NSV.Tests;
 
 /// <summary>019_DesignAssistant: NSL places pendent and sidewall sprinklers with their coverage, NPC draws
-/// coverage areas, NSIT snaps pendents to tile centres; the small-room rule and the wall shadow they rest on.</summary>
+/// coverage areas, NSIT snaps pendents to tile centres; the small-room rule and the wall shadow they rest on;
+/// CheckNSL, NSHR, NCP and DeleteNSVObjects check a placed layout.</summary>
 public class DesignAssistantTests
 {
     private const string Blocks = """
@@ -31,6 +32,11 @@ public class DesignAssistantTests
         "DIALOG sideWallSpacing 4.9 x 4.9\nDIALOG txtCeilingHeight 3000\nDIALOG txtSoffitHeight 2600\n" +
         "DIALOG txtPendentBlock NSVPENDENTTEMPSPRINKLER\nDIALOG txtSidewallBlock NSVSIDETEMPSPRINKLER\n" +
         $"DIALOG txtBlockScale 1\nDIALOG txtMaxShadow {maxShadow}\nDIALOG txtDimStyle Standard\n";
+
+    /// <summary>A residential pendent as NSL places it, with its "Layout App" XData.</summary>
+    private static string Pendent(string handle, string at) =>
+        $"""INSERT #{handle} layer="BRAVOTRALayout" block="NSVPENDENTTEMPSPRINKLER" at={at},0 rotation=0 scale=1,1,1 xapp="Layout App" x1000="rotation:0" """ +
+        """x1000="type:Residential" x1000="orientation:Pendent" x1000="deflector:3000" x1000="coverage:" x1000="spacing:4.9 x 4.9" x1000="undersoffit:False" """ + "\n";
 
     /// <summary>Runs the commands after closing the licence forms shown on load, and returns what DUMP printed.</summary>
     private static string Run(string drawing, string session)
@@ -131,5 +137,83 @@ public class DesignAssistantTests
         Assert.Contains("5850,5300;6000,5000", hatch);
         // The 4.6 m square with rounded corners, less what lies outside the room (3300 x 300) and the hidden triangle.
         Assert.Equal(20146298, Area(hatch), 0);
+    }
+
+    [Fact]
+    public void CheckNslRedrawsThePlacedCoveragesAndMarksTheColdSolderingPair()
+    {
+        // Three residential pendents: the first two 2000 apart (within the 8 ft of cold soldering), the third 4500
+        // from them. One is picked; "Select similar" takes every one of its block in the room.
+        var drawing = Room + Pendent("20", "3000,4500") + Pendent("21", "5000,4500") + Pendent("22", "9500,4500");
+        var dump = Run(drawing, "CheckNSL\n" + Form() + "DIALOG rdnPendent true\nDIALOG click btnInsert\n20\nSelect\n");
+
+        var hatches = Lines(dump, "HATCH");
+        Assert.Equal(3, hatches.Count);
+        Assert.All(hatches, h => Assert.Contains("layer=\"Debug\" color=150", h));
+        Assert.Contains(hatches, h => h.Contains("loop=550,2050;550,6950;5450,6950;5450,2050"));
+        Assert.Contains(hatches, h => h.Contains("loop=7050,2050;7050,6950;11950,6950;11950,2050"));
+        var marked = Lines(dump, "CIRCLE").Select(c => Regex.Match(c, "center=[^ ]+").Value).OrderBy(c => c);
+        Assert.Equal(["center=3000,4500,0", "center=5000,4500,0"], marked);
+        Assert.Equal(2, Lines(dump, "TEXT").Count(t => t.Contains("text=\"CS\"")));
+    }
+
+    [Fact]
+    public void NshrPrintsAndHatchesTheShadowBehindTheInnerCornerAndNoneInASquareRoom()
+    {
+        // An L-shaped room with a soffit; the pendent at 7000,3000 covers 4550..9450 x 550..5450. Over the inner corner
+        // at 6000,4500 the line of sight meets the coverage's top at 5366.67,5450: the hidden triangle is 0.3 m².
+        // Beside it a square room whose pendent's coverage stays inside its walls casts no shadow.
+        var drawing = Blocks + """LWPOLYLINE #10 layer="BRAVOTRAWall" closed v=0,0 v=12000,0 v=12000,4500 v=6000,4500 v=6000,9000 v=0,9000""" + "\n" +
+            """LWPOLYLINE #11 layer="BRAVOTRASoffit" v=0,1000 v=12000,1000 xapp="Layout App" x1000="smaller area" """ + "\n" + Pendent("20", "7000,3000") +
+            """LWPOLYLINE #12 layer="BRAVOTRAWall" closed v=20000,0 v=30000,0 v=30000,9000 v=20000,9000""" + "\n" + Pendent("21", "25000,4500");
+        var output = HostSession.Run("DIALOG click okButton\nDIALOG click closeButton\nNSHR\n" + Form() + "DIALOG click btnInsert\n20\nNSHR\n21\nDUMP\n", drawing);
+
+        Assert.Contains("shadow area is: 0.3 m²", output);
+        Assert.Contains("No shadow defined for the selected sprinkler", output);
+        Assert.Contains("text=\"Shadow: 0.3 m²\" at=7000,3000,0 height=90", output);
+        // The hatch is the coverage inside the room less the hidden triangle.
+        var hatch = Assert.Single(Lines(output, "HATCH"));
+        Assert.Contains("5366.6666666667,5450;6000,4500", hatch);
+        Assert.Equal(4900 * 4900 - 3450 * 950 - 633.3333333 * 950 / 2, Area(hatch), 0);
+    }
+
+    [Fact]
+    public void NcpPlacesTheTagOnlyWhereTheCeilingPocketRuleApplies()
+    {
+        // Standard spray, soffits 400 deep: the pocket of the 8 x 6 m room (36 m², 14.4 m³) is within the 28 m³ of
+        // the rule, that of the 12 x 9 m room (90 m², 36 m³) is not.
+        var drawing = Blocks +
+            """LWPOLYLINE #10 layer="BRAVOTRAWall" closed v=0,0 v=8000,0 v=8000,6000 v=0,6000""" + "\n" +
+            """LWPOLYLINE #11 layer="BRAVOTRASoffit" v=0,1500 v=8000,1500 xapp="Layout App" x1000="smaller area" """ + "\n" +
+            """LWPOLYLINE #12 layer="BRAVOTRAWall" closed v=10000,0 v=22000,0 v=22000,9000 v=10000,9000""" + "\n" +
+            """LWPOLYLINE #13 layer="BRAVOTRASoffit" v=10000,1500 v=22000,1500 xapp="Layout App" x1000="smaller area" """ + "\n";
+        const string form = "DIALOG rdnMetric true\nDIALOG rdnNFPA13 true\nDIALOG edition 2019\nDIALOG rdnStandardSpray true\n" +
+            "DIALOG txtCeilingHeight 3000\nDIALOG txtSoffitHeight 2600\nDIALOG click btnInsert\n";
+        var dump = Run(drawing, "NCP\n" + form + "16000,5000\n\nNCP\n" + form + "4000,4000\n\nDIALOG click btnApply\n4000,4000\n");
+
+        var tag = Assert.Single(Lines(dump, "TEXT"));
+        Assert.Contains("text=\"C.P.\" at=4000,4000,0 height=180", tag);
+    }
+
+    [Fact]
+    public void DeleteNsvObjectsErasesThePickedObstacleAndHidesTheOthersAgain()
+    {
+        var drawing = """
+            LAYER "BRAVOTRAWall" color=1
+            LAYER "Objects" color=4
+            REGAPP "NSV_XDATA_3"
+            LWPOLYLINE #10 layer="BRAVOTRAWall" closed v=0,0 v=12000,0 v=12000,9000 v=0,9000
+            LWPOLYLINE #30 layer="Objects" hidden closed v=1000,1000 v=2000,1000 v=2000,2000 v=1000,2000 xapp="NSV_XDATA_3" x1000="type:Oven"
+            LWPOLYLINE #31 layer="Objects" hidden closed v=5000,1000 v=6000,1000 v=6000,2000 v=5000,2000 xapp="NSV_XDATA_3" x1000="type:Oven"
+            CIRCLE #32 layer="Objects" hidden center=8000,5000,0 radius=300 xapp="NSV_XDATA_3" x1000="type:CeilingFan"
+
+            """;
+        // The first obstacle is picked and Enter ends the picks.
+        var dump = Run(drawing, "DeleteNSVObjects\n30\n\n");
+
+        Assert.DoesNotContain("v=1000,1000", dump);
+        Assert.Contains("LWPOLYLINE #31 layer=\"Objects\" hidden", dump);
+        Assert.Contains("CIRCLE #32 layer=\"Objects\" hidden", dump);
+        Assert.Empty(Lines(dump, "TEXT"));
     }
 }
