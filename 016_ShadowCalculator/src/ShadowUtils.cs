@@ -128,6 +128,18 @@ namespace ShadowCalculator
         }
 
         /// <summary>
+        /// The shadow of the straight chord between two points, such as the tangent points of a
+        /// round obstruction seen from the sprinkler; null when nothing is blocked.
+        /// </summary>
+        public static Region Calculate(Point3d chordStart, Point3d chordEnd, Point3d sprinklerPosition, Polyline pcaPolyline)
+        {
+            using Polyline chord = new();
+            chord.AddVertexAt(0, chordStart.Convert2d(), 0, 0, 0);
+            chord.AddVertexAt(1, chordEnd.Convert2d(), 0, 0, 0);
+            return Calculate(chord, sprinklerPosition, pcaPolyline);
+        }
+
+        /// <summary>
         /// How an obstruction segment sits relative to the coverage boundary. This decides which
         /// endpoints form the shadow outline.
         /// </summary>

@@ -5,7 +5,6 @@ using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.Geometry;
 using Autodesk.AutoCAD.Runtime;
 using AutomaticBeamRule.Models;
-using AutomaticBeamRule.NSVObjects;
 using AutomaticBeamRule.ObstructionObjects;
 using Design_Assistant;
 using PelnoFen;
@@ -16,6 +15,8 @@ using GardaVik.Objects;
 using System;
 using System.Collections.Generic;
 using System.Linq;
+
+[assembly: CommandClass(typeof(AutomaticBeamRule.CommandClass))]
 
 namespace AutomaticBeamRule
 {

@@ -71,19 +71,19 @@ namespace AutomaticBeamRule
                 // hatches and replaces them with a single merged hatch.
                 if (InputData.MergeHatches)
                 {
-                    TypedValue[] filterType = new TypedValue[2];
-                    filterType.SetValue(new TypedValue((int)DxfCode.Start, "HATCH"), 0);
-                    filterType.SetValue(new TypedValue((int)DxfCode.LayerName, "BRAVOTRALayout"), 1);
+                    TypedValue[] hatchFilterType = new TypedValue[2];
+                    hatchFilterType.SetValue(new TypedValue((int)DxfCode.Start, "HATCH"), 0);
+                    hatchFilterType.SetValue(new TypedValue((int)DxfCode.LayerName, "BRAVOTRALayout"), 1);
                     // To apply the filter when selecting the geometry we assign a SelectionFilter object to an SelectionSet object. 
-                    SelectionFilter filterX = new SelectionFilter(filterType);
+                    SelectionFilter filterX = new SelectionFilter(hatchFilterType);
                     // When the PromptSelectionResult object is generated we will loop through the qualifying geometry.
                     // Store he result in a PromptSelectionResult object
-                    PromptSelectionResult selRes = ed.SelectAll(filterX);
-                    if (selRes.Status == PromptStatus.OK)
+                    PromptSelectionResult hatchSelRes = ed.SelectAll(filterX);
+                    if (hatchSelRes.Status == PromptStatus.OK)
                     {
                         Region boundaryReg = new Region();
 
-                        foreach (ObjectId item in selRes.Value.GetObjectIds())
+                        foreach (ObjectId item in hatchSelRes.Value.GetObjectIds())
                         {
                             Hatch h = tr.GetObject(item, OpenMode.ForRead) as Hatch;
                             if (h != null)
@@ -112,7 +112,7 @@ namespace AutomaticBeamRule
                         // their boundaries are no longer needed.
                         reg.BooleanOperation(BooleanOperationType.BoolUnite, boundaryReg);
 
-                        foreach (ObjectId item in selRes.Value.GetObjectIds())
+                        foreach (ObjectId item in hatchSelRes.Value.GetObjectIds())
                         {
                             Hatch h = tr.GetObject(item, OpenMode.ForWrite) as Hatch;
                             if (h != null)

@@ -1,5 +1,6 @@
 using NSVLibUtils;
 using NSVLibUtils.Bahrani;
+using ShadowCalculator;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
 using System;

@@ -13,10 +13,10 @@ using NSVLibUtils.Welmebex;
 using GardaVik.Objects;
 using System.Collections.Generic;
 using System.Windows.Forms;
-using AutomaticBeamRule.NSVObjects;
 using AutomaticBeamRule.ObstructionObjects;
+using static Design_Assistant.Extensions;
 
-namespace Design_Assistant
+namespace AutomaticBeamRule
 {
     /// <summary>
     /// Drag jig for placing a pendant sprinkler. Each sample moves a cloned sprinkler and redraws
@@ -167,7 +167,7 @@ namespace Design_Assistant
                     _sprinkler.BeamInfo.Add(m.Title, m.Content);
                 }
 
-                new InformationForm("More Info", _sprinkler.BeamInfo, AutomaticBeamRule.Properties.Resources.Beam_And_Column_L, _sprinkler.NFPARef).ShowDialog();
+                new Design_Assistant.InformationForm("More Info", _sprinkler.BeamInfo, AutomaticBeamRule.Properties.Resources.Beam_And_Column_L, _sprinkler.NFPARef).ShowDialog();
                 _showInfoForm = false;
             }
 

@@ -107,3 +107,27 @@ public class ProgressMeter : DisposableWrapper
     public void MeterProgress() => position = Math.Min(limit, position + 1);
     public void Stop() => position = limit;
 }
+
+public enum DistanceUnitFormat { Current = -1, Scientific = 1, Decimal = 2, Engineering = 3, Architectural = 4, Fractional = 5 }
+
+/// <summary>Distances to and from text, as the command line shows them (architectural: feet and inches).</summary>
+public static class Converter
+{
+    public static string DistanceToString(double value, DistanceUnitFormat format, int precision)
+    {
+        if (format != DistanceUnitFormat.Architectural && format != DistanceUnitFormat.Engineering)
+            return value.ToString("F" + Math.Max(precision, 0), System.Globalization.CultureInfo.InvariantCulture);
+        double inches = Math.Round(Math.Abs(value), Math.Max(precision, 0));
+        int feet = (int)(inches / 12);
+        return (value < 0 ? "-" : "") + $"{feet}'-{(inches - feet * 12).ToString(System.Globalization.CultureInfo.InvariantCulture)}\"";
+    }
+    /// <summary>A number (in drawing units, inches for feet-and-inch formats), or feet and inches as 5'-6", 5' or 6".</summary>
+    public static double StringToDistance(string value, DistanceUnitFormat format)
+    {
+        var inv = System.Globalization.CultureInfo.InvariantCulture;
+        if (double.TryParse(value, System.Globalization.NumberStyles.Float, inv, out double number)) return number;
+        var m = System.Text.RegularExpressions.Regex.Match(value.Trim(), "^(?:([0-9.]+)')?-?(?:([0-9.]+)\"?)?$");
+        if (!m.Success || m.Length == 0) throw new Exception(ErrorStatus.InvalidInput);
+        return (m.Groups[1].Success ? double.Parse(m.Groups[1].Value, inv) * 12 : 0) + (m.Groups[2].Success ? double.Parse(m.Groups[2].Value, inv) : 0);
+    }
+}

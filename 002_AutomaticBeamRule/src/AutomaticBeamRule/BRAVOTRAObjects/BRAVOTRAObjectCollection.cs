@@ -79,10 +79,10 @@ namespace AutomaticBeamRule.BRAVOTRAObjects
                             zone = new Zone(InputData.Unit, objectType, circleEntity, InputData.StandardEdition, InputData.StandardName);
                         }
 
-                        BRAVOTRAObject bravotraObject = new BRAVOTRAObject(centerPosition, zone, objectType, InputData.StandardEdition, InputData.StandardName, null, null);
+                        NSVObject bravotraObject = new NSVObject(centerPosition, zone, objectType, InputData.StandardEdition, InputData.StandardName, null, null);
 
                         // The getter is called and its value discarded.
-                        string _ = bravotraObject.Message;
+                        var _ = bravotraObject.Message;
                         if (!Contains(bravotraObject))
                         {
                             BRAVOTRAObjectsInternal.Add(bravotraObject);

@@ -11,6 +11,7 @@ using Check = NSVLibUtils.Check;
 using Welmebex = NSVLibUtils.Welmebex;
 using Autodesk.AutoCAD.Runtime;
 using PelnoFen.Enums;
+using ShadowCalculator;
 namespace AutomaticBeamRule.Models
 {
     /// <summary>

@@ -1,9 +1,7 @@
 using Autodesk.AutoCAD.ApplicationServices.Core;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
-using AutomaticBeamRule.NSVObjects;
 using AutomaticBeamRule.ObstructionObjects;
-using InsertBlock;
 using GardaVik;
 using GardaVik.Objects;
 using PelnoFen.Enums;

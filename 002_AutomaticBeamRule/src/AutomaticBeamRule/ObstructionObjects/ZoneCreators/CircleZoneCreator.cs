@@ -1,6 +1,5 @@
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
-using AutomaticBeamRule.Obstructions;
 using NSVLibUtils.Welmebex;
 using System;
 using System.Linq;

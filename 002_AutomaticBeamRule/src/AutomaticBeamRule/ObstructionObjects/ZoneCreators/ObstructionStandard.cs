@@ -1,5 +1,3 @@
-using FilePathNamespace;
-using InsertBlockDwgs;
 using PelnoFen.Enums;
 using GardaVik.Objects;
 

@@ -1,5 +1,4 @@
 using Autodesk.AutoCAD.DatabaseServices;
-using AutomaticBeamRule.Obstructions;
 using NSVLibUtils.Welmebex;
 using System;
 using System.Linq;

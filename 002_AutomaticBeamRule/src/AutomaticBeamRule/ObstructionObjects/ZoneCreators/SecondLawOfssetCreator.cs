@@ -1,7 +1,7 @@
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
 using NSVLibUtils;
-using BRAVOTRAShitFinder;
+using static AutomaticBeamRule.NSVShitFinder;
 using System;
 using System.Collections.Generic;
 using System.Linq;
