@@ -8,8 +8,8 @@ namespace AutomaticBeamRule
     public class BeamFixer
     {
         /// <summary>
-        /// Restores ConstantWidth from the stored "width" on every tagged polyline whose "type" is
-        /// "Beam", e.g. after the drawn width was changed by hand.
+        /// Restores ConstantWidth from the stored "width" on every tagged polyline whose "type" names a
+        /// beam (StandardBeam, WideBeam, BeamOverWall), e.g. after the drawn width was changed by hand.
         /// </summary>
         public static void FixVisualWidth(Document doc)
         {
@@ -37,7 +37,7 @@ namespace AutomaticBeamRule
                     try
                     {
                         // Polylines tagged with any other type are left unchanged.
-                        if (XDataUtil.ReadXData(tr, pl.ObjectId, app, "type") != "Beam") continue;
+                        if (!XDataUtil.ReadXData(tr, pl.ObjectId, app, "type").Contains("Beam")) continue;
                         if (double.TryParse(XDataUtil.ReadXData(tr, pl.ObjectId, app, "width"), out double width))
                         {
                             // Re-open for write to set the visual constant width

@@ -271,6 +271,13 @@ namespace AutomaticBeamRule
 
                             Sprinkler sprinkler = new Sprinkler();
                             sprinkler.Position = ent.Position;
+                            // The setter refuses a point in an object's restricted zone: for such a
+                            // sprinkler only that zone is drawn (after the loop), no coverage.
+                            if (sprinkler.Position != ent.Position)
+                            {
+                                sprinklers.Add(sprinkler);
+                                continue;
+                            }
                             var hatch = sprinkler.CoveredHatch;
                             if (hatch != null && hatch.Area > 0)
                                 ObjectsUtils.DrawObjects(new Entity[] { hatch });
@@ -374,8 +381,7 @@ namespace AutomaticBeamRule
         {
             Editor ed = Application.DocumentManager.MdiActiveDocument.Editor;
             ObjectsDefiner objDef = new ObjectsDefiner(InputData.Unit);
-            // The keyword string is passed as one array item containing both words.
-            PromptResult res = ed.GetKeywords("\nCreate Objects?[Yes/No]", new string[] { "Yes No" });
+            PromptResult res = ed.GetKeywords("\nCreate Objects?[Yes/No]", new string[] { "Yes", "No" });
             if (res.Status != PromptStatus.OK)
                 return;
             else if (res.StringResult == "No")

@@ -68,9 +68,8 @@ public class PCA {
             case SprinklerOrientation.Pendent: Polyline = DrawPolyLinePendent(pcaGeomPendent); break;
             case SprinklerOrientation.Sidewall: Polyline = DrawPolyLineSidewall(pcaGeomPendent); break;
         }
-        // Position is a struct, so this rotates a copy and leaves the outline and region
-        // unrotated.
-        Position.TransformBy(Matrix3d.Rotation(Math.PI, Vector3d.ZAxis, Point3d.Origin));
+        // The outline is turned half a turn about the origin before the region is made from it.
+        Polyline.TransformBy(Matrix3d.Rotation(Math.PI, Vector3d.ZAxis, Point3d.Origin));
         Region = Polyline.ToRegion();
 
         // Position is set from the region centroid, so later moves are measured from the shape's

@@ -202,7 +202,8 @@ public class TransactionManager
     internal readonly List<Transaction> Stack = [];
     internal TransactionManager(Database db) { this.db = db; }
     public Transaction StartTransaction() { var t = new Transaction(this); Stack.Add(t); return t; }
-    public OpenCloseTransaction StartOpenCloseTransaction() { var t = new OpenCloseTransaction(this); Stack.Add(t); return t; }
+    /// <summary>Not on the stack of transactions, as in AutoCAD: the transactions started while it is open are not nested in it.</summary>
+    public OpenCloseTransaction StartOpenCloseTransaction() => new OpenCloseTransaction(this);
     public Transaction TopTransaction => Stack.Count == 0 ? null : Stack[Stack.Count - 1];
     public int NumberOfActiveTransactions => Stack.Count;
     public DBObject GetObject(ObjectId id, OpenMode mode) => GetObject(id, mode, false, false);
@@ -256,7 +257,7 @@ public class Transaction : DisposableWrapper
     {
         if (ended) return;
         End();
-        var parent = manager.TopTransaction;
+        var parent = this is OpenCloseTransaction ? null : manager.TopTransaction;
         if (parent == null) return;
         foreach (var kv in snapshots) if (!parent.snapshots.ContainsKey(kv.Key) && !parent.created.Contains(kv.Key)) parent.snapshots[kv.Key] = kv.Value;
         parent.created.AddRange(created);

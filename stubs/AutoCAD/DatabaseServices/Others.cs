@@ -214,8 +214,10 @@ internal static class Intersections
                     for (int j = 0; j < segsB.Count; j++)
                     {
                         bool ea = ExtendEnd(extA || unboundedA == 2, unboundedA, i, segsA.Count), eb = ExtendEnd(extB || unboundedB == 2, unboundedB, j, segsB.Count);
-                        foreach (var (ta, _) in SegMath.Cross(segsA[i], segsB[j], ea, eb))
+                        foreach (var (ta, tb) in SegMath.Cross(segsA[i], segsB[j], ea, eb))
                         {
+                            // A ray goes on from its base point only.
+                            if ((a is Ray && ta < -1e-9) || (b is Ray && tb < -1e-9)) continue;
                             var p = segsA[i].At(ta);
                             if (!points.Cast<Point3d>().Any(q => q.DistanceTo(p) < 1e-9)) points.Add(p);
                         }

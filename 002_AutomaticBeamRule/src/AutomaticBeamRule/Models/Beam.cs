@@ -98,10 +98,11 @@ namespace AutomaticBeamRule.Models
             using (Transaction tr = Application.DocumentManager.MdiActiveDocument.TransactionManager.StartTransaction())
             {
                 Type = ObstructionType.BeamOverWall;
-                // Halves the stored width before the rule lookup and before it is written to
-                // xdata, so both see half the drawn width.
+                // The rule is looked up for half the width. Width itself, and the width written to
+                // xdata, stay the drawn width, so a beam read back is not halved again.
                 Width /= 2;
                 NFPAResult = Standard.GetObstructionRule(this, false);
+                Width *= 2;
                 if (NFPAResult.RuleType != RuleType.OutOfRules)
                 {
                     string nfpaUnit = "mm";

@@ -34,9 +34,8 @@ internal class ObstructionObjectCollection
     {
         GetInstance();
 
-        // The predicate tests the given position, not each item, so the result is either every
-        // object or none.
-        return GetInstance().AllObjects.Where(item => Check.IsPointInside(wallPolyline, position));
+        // The objects whose position lies inside the window.
+        return GetInstance().AllObjects.Where(item => Check.IsPointInside(wallPolyline, item.Position));
 
 
     }
