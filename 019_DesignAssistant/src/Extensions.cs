@@ -62,7 +62,7 @@ namespace Design_Assistant
                             {
                                 if (i == j) { continue; }
                                 if (p.GetPoint3dAt(i) != p.GetPoint3dAt(j)) { continue; }
-                                p.RemoveVertexAt(j);
+                                p.RemoveVertexAt(j--);
                             }
                         }
                         p.Closed = true;

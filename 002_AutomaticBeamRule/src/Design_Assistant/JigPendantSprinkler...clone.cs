@@ -70,7 +70,7 @@ namespace AutomaticBeamRule
                         PromptResult res = _doc.Editor.Drag(this);
                         switch (res.Status)
                         {
-                            case PromptStatus.Other:
+                            case PromptStatus.Keyword:
                                 #region Check the input keywords
                                 try
                                 {
@@ -167,7 +167,7 @@ namespace AutomaticBeamRule
                     _sprinkler.BeamInfo.Add(m.Title, m.Content);
                 }
 
-                new Design_Assistant.InformationForm("More Info", _sprinkler.BeamInfo, AutomaticBeamRule.Properties.Resources.Beam_And_Column_L, _sprinkler.NFPARef).ShowDialog();
+                new Design_Assistant.InformationForm("More Info", _sprinkler.BeamInfo, AutomaticBeamRule.Properties.Resources.Beam_And_Column_L).ShowDialog();
                 _showInfoForm = false;
             }
 
