@@ -233,8 +233,23 @@ public class Region : Entity
     }
     internal static NtsGeometry Polygonal(NtsGeometry g)
     {
-        var polys = Enumerable.Range(0, g.NumGeometries).Select(g.GetGeometryN).OfType<Polygon>().Where(p => p.Area > 1e-12).ToArray();
+        var polys = Enumerable.Range(0, g.NumGeometries).Select(g.GetGeometryN).OfType<Polygon>().Where(p => p.Area > 1e-12)
+            .Select(p => SegMath.Factory.CreatePolygon(Despike(p.Shell), p.Holes.Select(Despike).ToArray())).ToArray();
         return polys.Length == 1 ? polys[0] : SegMath.Factory.CreateMultiPolygon(polys);
+    }
+    /// <summary>The ring without the spikes (a vertex that the ring goes out to and straight back from) that float
+    /// noise leaves where two regions share an edge; AutoCAD merges such edges within its tolerance.</summary>
+    private static LinearRing Despike(LinearRing ring)
+    {
+        var pts = ring.Coordinates.Take(ring.NumPoints - 1).ToList();
+        for (int i = 0; pts.Count > 3 && i < pts.Count;)
+        {
+            Coordinate a = pts[(i + pts.Count - 1) % pts.Count], b = pts[i], c = pts[(i + 1) % pts.Count];
+            double ux = b.X - a.X, uy = b.Y - a.Y, vx = c.X - b.X, vy = c.Y - b.Y;
+            if (ux * vx + uy * vy < 0 && Math.Abs(ux * vy - uy * vx) <= 1e-9 * (ux * ux + uy * uy + vx * vx + vy * vy)) { pts.RemoveAt(i); i = Math.Max(0, i - 1); }
+            else i++;
+        }
+        return pts.Count == ring.NumPoints - 1 ? ring : SegMath.Factory.CreateLinearRing([.. pts, pts[0]]);
     }
     internal IEnumerable<List<Seg>> RingSegs()
     {
