@@ -11,13 +11,15 @@ namespace NSV.Tests;
 public class AutomaticBeamRuleTests
 {
     // A 10 x 7 m room; a beam 800 wide and 600 deep down its middle (x = 5000), drawn 300 wide; a
-    // 400 mm column near the right wall; the sprinkler block.
+    // 400 mm column near the right wall; a light as NLD leaves it (hidden, on Objects), which casts no
+    // shadow here; the sprinkler block.
     private const string Drawing =
-        "LAYER \"BRAVOTRAWall\"\nLAYER \"Beam\"\nLAYER \"Column\"\nREGAPP \"BeamRuleApp\"\n" +
+        "LAYER \"BRAVOTRAWall\"\nLAYER \"Beam\"\nLAYER \"Column\"\nLAYER \"Objects\"\nREGAPP \"BeamRuleApp\"\nREGAPP \"NSV_XDATA_3\"\n" +
         "BLOCK \"SPK\" origin=0,0,0\n  CIRCLE #100 layer=\"0\" center=0,0,0 radius=100\nENDBLOCK\n" +
         "LWPOLYLINE #20 layer=\"BRAVOTRAWall\" closed v=0,0 v=10000,0 v=10000,7000 v=0,7000\n" +
         "LWPOLYLINE #21 layer=\"Beam\" width=300 v=5000,0 v=5000,7000 xapp=\"BeamRuleApp\" x1000=\"type:StandardBeam\" x1000=\"width:800\" x1000=\"depth:600\"\n" +
-        "LWPOLYLINE #22 layer=\"Column\" closed v=8000,5000 v=8400,5000 v=8400,5400 v=8000,5400 xapp=\"BeamRuleApp\" x1000=\"type:Column\"\n";
+        "LWPOLYLINE #22 layer=\"Column\" closed v=8000,5000 v=8400,5000 v=8400,5400 v=8000,5400 xapp=\"BeamRuleApp\" x1000=\"type:Column\"\n" +
+        "CIRCLE #23 layer=\"Objects\" hidden center=2000,5000,0 radius=300 xapp=\"NSV_XDATA_3\" x1000=\"type:LOW_WATTAGE_MED_EXHAUST\" x1000=\"ToCeiling:100\" x1000=\"Thickness:100\"\n";
 
     // The licence forms shown on load are closed first. Standard spray, 4.6 m spacing, 20.9 m²; the
     // deflector 100 mm below the ceiling.

@@ -98,10 +98,14 @@ internal class ObstructionObjectCollection
                             break;
 
                         default:
+                            // GardaVik's objects (lights, fans, diffusers...) share the layer; they
+                            // have no zone creator here, their zones come from NSVObjectCollection.
+                            try
                             {
                                 var obj = new ObstructionObject (tr, Type, myEntity);
                                 AllObjects.Add(obj);
                             }
+                            catch (NotSupportedException) { }
                             break;
                     }
                     
