@@ -34,9 +34,8 @@ internal class ObstructionObjectCollection
     {
         GetInstance();
 
-        // The predicate tests the given position, not each item, so the result is either every
-        // object or none.
-        return GetInstance().AllObjects.Where(item => Check.IsPointInside(wallPolyline, position));
+        // The objects whose position lies inside the window.
+        return GetInstance().AllObjects.Where(item => Check.IsPointInside(wallPolyline, item.Position));
 
 
     }
@@ -99,10 +98,14 @@ internal class ObstructionObjectCollection
                             break;
 
                         default:
+                            // GardaVik's objects (lights, fans, diffusers...) share the layer; they
+                            // have no zone creator here, their zones come from NSVObjectCollection.
+                            try
                             {
                                 var obj = new ObstructionObject (tr, Type, myEntity);
                                 AllObjects.Add(obj);
                             }
+                            catch (NotSupportedException) { }
                             break;
                     }
                     
