@@ -4,18 +4,24 @@ using System.Windows.Forms;
 namespace NorbeDor;
 
 /// <summary>
-/// A message box in the library's own look: a message, a caption and OK.
+/// A message box in the library's own look: a message, a caption and one button. The library's other
+/// message forms (update, licence response, installer) are this form with their own text.
 /// </summary>
 public class CustomMessageBoxForm : Form
 {
-    private readonly string message;
-    private Label messageLabel;
-    private Button okButton;
-
-    private CustomMessageBoxForm(string message, string caption)
+    protected CustomMessageBoxForm(string message, string caption, string buttonName = "okButton", string buttonText = "OK", DialogResult result = DialogResult.OK)
     {
-        this.message = message;
-        InitializeComponent();
+        var messageLabel = new Label { Name = "messageLabel", Location = new Point(12, 12), Size = new Size(360, 60), Text = message };
+        var button = new Button { Name = buttonName, Text = buttonText, Location = new Point(297, 80), Size = new Size(75, 23), DialogResult = result };
+        ClientSize = new Size(384, 115);
+        Controls.AddRange([messageLabel, button]);
+        AcceptButton = button;
+        if (result == DialogResult.Cancel) CancelButton = button;
+        FormBorderStyle = FormBorderStyle.FixedDialog;
+        MaximizeBox = false;
+        MinimizeBox = false;
+        Name = GetType().Name;
+        StartPosition = FormStartPosition.CenterScreen;
         Text = caption;
     }
 
@@ -23,19 +29,5 @@ public class CustomMessageBoxForm : Form
     {
         using var form = new CustomMessageBoxForm(message, caption);
         return form.ShowDialog();
-    }
-
-    private void InitializeComponent()
-    {
-        messageLabel = new Label { Name = "messageLabel", Location = new Point(12, 12), Size = new Size(300, 40), Text = message };
-        okButton = new Button { Name = "okButton", Text = "OK", Location = new Point(237, 60), Size = new Size(75, 23), DialogResult = DialogResult.OK };
-        ClientSize = new Size(324, 95);
-        Controls.AddRange([messageLabel, okButton]);
-        AcceptButton = okButton;
-        FormBorderStyle = FormBorderStyle.FixedDialog;
-        MaximizeBox = false;
-        MinimizeBox = false;
-        Name = "CustomMessageBoxForm";
-        StartPosition = FormStartPosition.CenterScreen;
     }
 }
