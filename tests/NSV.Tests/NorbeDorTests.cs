@@ -37,6 +37,17 @@ public class NorbeDorTests
         AssertEveryDialogLineFoundItsForm(output);
     }
 
+    // A part's command on a new drawing runs past INITIALIZE, which has made the layers and XData applications
+    // that the part draws on and reads (018's coverage visualizer here); INITIALIZE refuses nothing.
+    [Fact]
+    public void InitializePreparesANewDrawingForThePartsCommand()
+    {
+        var output = HostSession.Run(RefusedOnLoad + "NTSC\nDUMP ALL\n").Replace("\r", "");
+        Assert.Contains("Command: NTSC\nCommand: DUMP ALL", output);
+        foreach (var layer in new[] { "BRAVOTRAWall", "BRAVOTRALayout", "BRAVOTRAResults" }) Assert.Contains($"LAYER \"{layer}\"", output);
+        Assert.Contains("REGAPP \"FindACA\"", output);
+    }
+
     [Fact]
     public void UpdateReportsANewerVersionOrUpToDate()
     {
