@@ -57,7 +57,7 @@ namespace ExeLoader
             // both files have to stay in that relative layout.
             string assemblyDir = FindPath.GetParentDirectory(Assembly.GetExecutingAssembly().Location, 2);
             string currentUserDocumentFolder = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile);
-            string exePath = assemblyDir + @"\FoamDesignGuide.exe";
+            string exePath = assemblyDir + "FoamDesignGuide.exe";
             // Only a process that has a main window counts as running, so a copy that is still
             // starting up or has no window does not block a second launch.
             if (IsWindowOpen(ProcessNameNFDG))
@@ -100,7 +100,7 @@ namespace ExeLoader
             // Same launch sequence as NFDG, applied to the sprinkler guide.
             string assemblyDir = FindPath.GetParentDirectory(Assembly.GetExecutingAssembly().Location, 2);
             string currentUserDocumentFolder = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile);
-            string exePath = assemblyDir + @"\SprinklerDesignGuide.exe";
+            string exePath = assemblyDir + "SprinklerDesignGuide.exe";
             // A copy that is running but has no window does not block this launch.
             if (IsWindowOpen(ProcessNameNSDG))
             {

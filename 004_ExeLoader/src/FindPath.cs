@@ -5,8 +5,8 @@ namespace ExeLoader
     public class FindPath
     {
         /// <summary>
-        /// Walks up levelsUp parent folders and appends a trailing backslash. Zero levels returns
-        /// the input with a backslash added.
+        /// Walks up levelsUp parent folders and appends a trailing directory separator (a backslash on
+        /// Windows). Zero levels returns the input with a separator added.
         /// </summary>
         public static string GetParentDirectory(string path, int levelsUp)
         {
@@ -17,7 +17,7 @@ namespace ExeLoader
                 // throws here.
                 result = Directory.GetParent(result).FullName;
             }
-            return result + "\\";
+            return result + Path.DirectorySeparatorChar;
         }
     }
 }

@@ -15,12 +15,13 @@ public class ExeLoaderTests
 
     private static int Count(string text, string part) => (text.Length - text.Replace(part, "").Length) / part.Length;
 
-    /// <summary>Whether a runtime process still runs the program (the guides run under mono).</summary>
-    private static bool Runs(string exe) => Directory.GetDirectories("/proc").Any(d =>
+    /// <summary>The program's path as a runtime process that still runs it was given it (the guides run under mono), or null.</summary>
+    private static string Started(string exe) => Directory.GetDirectories("/proc").Select(d =>
     {
-        try { return File.ReadAllText(Path.Combine(d, "cmdline")).Split('\0').Any(a => a.EndsWith("\\" + exe) || a.EndsWith("/" + exe)); }
-        catch (Exception) { return false; }
-    });
+        try { return File.ReadAllText(Path.Combine(d, "cmdline")).Split('\0').FirstOrDefault(a => a.EndsWith("\\" + exe) || a.EndsWith("/" + exe)); }
+        catch (Exception) { return null; }
+    }).FirstOrDefault(a => a != null);
+    private static bool Runs(string exe) => Started(exe) != null;
 
     [Fact]
     public void NorShowsATabPerTickedOccupancyWithItsCategorysPanels()
@@ -41,7 +42,13 @@ public class ExeLoaderTests
     [Fact]
     public void NfdgStartsTheFoamGuideOnceAndEndsItWhenTheDrawingCloses()
     {
-        var output = HostSession.Run(LicenceForms + "NFDG\nNFDG\nSAVE closed.dwg\nOPEN closed.dwg\nNFDG\n").Replace("\r", "");
+        var session = Task.Run(() => HostSession.Run(LicenceForms + "NFDG\nNFDG\nSAVE closed.dwg\nOPEN closed.dwg\nNFDG\n"));
+        string started = null;
+        while (started == null && !session.IsCompleted) { started = Started("FoamDesignGuide.exe"); Thread.Sleep(5); }
+        var output = session.Result.Replace("\r", "");
+        // Mono takes the guide's own folder, where the case forms' resources find System.Resources.Extensions.dll,
+        // from the path that NFDG starts it with (up to its last '/').
+        Assert.Equal(Path.Combine(HostSession.Root, "bin", "FoamDesignGuide.exe"), started);
         int open = output.IndexOf("Command: OPEN");
         Assert.Equal(1, Count(output, AlreadyRunning));
         Assert.True(output.IndexOf(AlreadyRunning) < open, output);
