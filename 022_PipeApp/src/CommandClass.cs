@@ -48,7 +48,7 @@ namespace PipeApp
 
             Overrule.Overruling = true;
             using SprinklerSnap sprinklerSnap = new SprinklerSnap();
-            // The first riser nipple at a junction asks which pipe is on top; the later ones follow it.
+            // The first riser nipple at a junction asks which pipe is on top; the later ones take the side branch as top.
             bool isFirstTime = true;
             while (true)
             {

@@ -154,14 +154,16 @@ public class PipeTests
     }
 
     [Fact]
-    public void NbpPlacesTheTwoBreakMarksAtTheDistanceAndScaleGiven()
+    public void NbpPlacesTheTwoBreakMarksAtTheDistanceFittedToTheViewOrAtTheScaleGiven()
     {
         const string pipe = "LAYER \"NSVPrettyPipe\"\nLWPOLYLINE #A1 layer=\"NSVPrettyPipe\" width=2 v=-40,0 v=40,0\n";
-        var output = HostSession.Run(Load + "NBP\nA1\nDistance\n20\nScale\n3\n10,5\nDUMP\n", pipe);
+        var output = HostSession.Run(Load + "NBP\nA1\nDistance\n20\n10,5\nNBP\nA1\nDistance\n20\nScale\n3\n-20,5\nDUMP\n", pipe);
 
-        // Centred on the cursor's nearest point of the pipe (10,0), 20 apart along it.
-        Assert.Contains("block=\"Break Pipe\" at=20,0,0 rotation=0 scale=3,3,3", output);
-        Assert.Contains("block=\"Break Pipe\" at=0,0,0 rotation=0 scale=3,3,3", output);
+        // Centred on the cursor's nearest point of the pipe (10,0), 20 apart along it; with no Scale typed, the
+        // mark (1 wide) is a 40th of the view (160 wide).
+        Assert.Contains("block=\"Break Pipe\" at=20,0,0 rotation=0 scale=4,4,4", output);
+        Assert.Contains("block=\"Break Pipe\" at=0,0,0 rotation=0 scale=4,4,4", output);
+        Assert.Contains("block=\"Break Pipe\" at=-30,0,0 rotation=0 scale=3,3,3", output);
     }
 
     [Fact]
