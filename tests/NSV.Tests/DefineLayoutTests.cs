@@ -74,16 +74,28 @@ public class DefineLayoutTests
         else Assert.EndsWith(kept, Entity(output, "BRAVOTRASoffit"));
     }
 
+    // A room without soffits drawn as a rectangle, and the object form's rectangular ceiling diffuser about to be drawn.
+    private const string Diffuser = "DIALOG click okButton\nDIALOG click closeButton\nNLD\nDIALOG rdnMetric 1\nDIALOG click btnWallsAndSoffit\n" +
+        "Rectangle\n0,0\n10000,7000\nNext\nShow\nDIALOG click btnSelectObjects\n2000,2000\nDIALOG rdnDefuser 1\nDIALOG rdnRectangular 1\nDIALOG click btnDraw\n";
+
     // A ceiling diffuser drawn 1 mm off the wall of a room without soffits is moved onto the wall.
     [Fact]
     public void ADiffuserByTheWallOfARoomWithoutSoffitsSnapsToIt()
     {
-        var output = HostSession.Run("DIALOG click okButton\nDIALOG click closeButton\nNLD\nDIALOG rdnMetric 1\nDIALOG click btnWallsAndSoffit\n" +
-            "Rectangle\n0,0\n10000,7000\nNext\nShow\nDIALOG click btnSelectObjects\n2000,2000\n" +
-            "DIALOG rdnDefuser 1\nDIALOG rdnRectangular 1\nDIALOG click btnDraw\n1,100\n600,700\nDIALOG close\nDIALOG key Escape\nDUMP\n");
+        var output = HostSession.Run(Diffuser + "1,100\n600,700\nDIALOG close\nDIALOG key Escape\nDUMP\n");
 
         Assert.Contains("layer=\"BRAVOTRAWall\" closed v=0,0 v=10000,0 v=10000,7000 v=0,7000", output);
         Assert.Contains("layer=\"Objects\" hidden lineweight=60 closed v=0,100 v=599,100 v=599,700 v=0,700 xapp=\"NSV_XDATA_3\"", output);
+    }
+
+    // One away from the walls is drawn where picked, once the message that it is on no wall is answered.
+    [Fact]
+    public void ADiffuserAwayFromTheWallsIsDrawnAfterTheMessage()
+    {
+        var output = HostSession.Run(Diffuser + "3000,3000\n3600,3600\nDIALOG close\nDIALOG key Escape\nDUMP\n");
+
+        Assert.Contains("not located on any defined wall or soffit", output);
+        Assert.Contains("layer=\"Objects\" hidden lineweight=60 closed v=2999.9,2999.9 v=3600.1,2999.9 v=3600.1,3600.1 v=2999.9,3600.1", output);
     }
 
     // A low-wattage light of radius 300 mm: restricted within 75 mm of it, intermediate within 150 mm.

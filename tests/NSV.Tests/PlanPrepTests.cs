@@ -116,6 +116,16 @@ public class PlanPrepTests
     }
 
     [Fact]
+    public void NrbGivesThePickedBlockTheColourFromTheColourDialogAndTheLayer()
+    {
+        var output = Run("NRB\nDIALOG click buttSelect\n1800,4900\nDIALOG treeView1 Desk\nDIALOG click colorpickerButton\nDIALOG colorName 3\nDIALOG click OK\n" +
+            "DIALOG cBoxLayer Walls\nDIALOG click buttApply\nDIALOG close\nDUMP ALL\n");
+
+        Assert.Contains("layer=\"Walls\" color=3 block=\"Desk\"", Entity(output, "A4"));
+        Assert.Contains("layer=\"Walls\" color=3 closed", Entity(output, "D1"));
+    }
+
+    [Fact]
     public void NfblMovesEverythingToThePickedLayersHatchesToTheirOwn()
     {
         var output = Run("NFBL\nDIALOG listBoxLayers Walls\nDIALOG click buttDone\nYes\nDIALOG listBoxLayers Ceiling\nDIALOG click buttDone\nDUMP ALL\n");

@@ -34,7 +34,7 @@ internal static class Dialogs
     private static void Step()
     {
         var form = TopModal();
-        if (form == null || stepping || form.DialogResult != DialogResult.None || Closing()) return;
+        if (form == null || stepping || form.DialogResult != DialogResult.None || !IsMessageBox(form) && Closing()) return;
         if (!fed.Contains(form)) fed.Add(form);
         stepping = true;
         try
@@ -71,12 +71,13 @@ internal static class Dialogs
 
     /// <summary>The modal forms fed so far whose ShowDialog has not returned (it destroys the form's handle).</summary>
     private static readonly List<Form> fed = [];
-    /// <summary>True while a fed form is closed but its ShowDialog has not returned (a dialog opened from another one):
-    /// the form under it waits, or the input it would take keeps the closed one's loop from ending.</summary>
+    /// <summary>True while a fed form is closed (hidden, or its result set) but its ShowDialog has not returned (a dialog
+    /// opened from another one): the form under it waits, or the input it would take keeps the closed one's loop from ending.
+    /// A message box is answered all the same: it is the innermost, opened while its form is hidden.</summary>
     private static bool Closing()
     {
         fed.RemoveAll(f => f.IsDisposed || !f.IsHandleCreated);
-        return fed.Any(f => !f.Visible);
+        return fed.Any(f => !f.Visible || f.DialogResult != DialogResult.None);
     }
     private static bool IsMessageBox(Form f) => f.GetType().Name.Contains("MessageBox");
     private static void AnswerMessageBox(Form box)
