@@ -9,7 +9,7 @@ public class PlanPrepTests
     // The licence manager refuses on load: its two forms are closed first.
     private const string LicenceForms = "DIALOG click okButton\nDIALOG click closeButton\n";
     // Two rooms (a solid and an ANSI31 ceiling hatch), walls at 300, 500-700 and 200 above the floor, a desk
-    // block holding a chair block (twice), a chair of its own, a circle, a grid line with its bubble block, and a line on the
+    // block holding a chair block (twice), a chair of its own, a circle 100 high, a grid line with its bubble block, and a line on the
     // app's own layer Design. The grid layer is locked.
     private const string Plan = """
         LAYER "0" color=7
@@ -33,7 +33,7 @@ public class PlanPrepTests
         LWPOLYLINE #A0 layer="Walls" lineweight=50 closed elevation=300 width=20 v=0,0 v=10000,0 v=10000,7000 v=0,7000
         LINE #A1 layer="Walls" lineweight=35 from=5000,0,500 to=5000,7000,700
         POLYLINE2D #A2 layer="Walls" v=0,3500,200,0 v=4000,3500,200,0
-        CIRCLE #A3 layer="Furniture" center=8000,5000,50 radius=300
+        CIRCLE #A3 layer="Furniture" center=8000,5000,50 radius=300 thickness=100
         INSERT #A4 layer="Furniture" block="Desk" at=1000,4000,100
         INSERT #A5 layer="Furniture" block="Desk" at=6000,4000,0
         HATCH #A6 layer="Ceiling" pattern="SOLID" loop=0,0;5000,0;5000,3000;0,3000
@@ -65,9 +65,9 @@ public class PlanPrepTests
     }
 
     [Fact]
-    public void NcnbHidesANestedBlockAndNrnbShowsItAgain()
+    public void NcnbHidesANestedBlockAndNrnbShowsItAgain_AfterSaveAndOpen()
     {
-        var output = Run("NCNB\nDIALOG checkedListBox1 Chair\nDIALOG click buttHide\nDUMP ALL\n" +
+        var output = Run("NCNB\nDIALOG checkedListBox1 Chair\nDIALOG click buttHide\nDUMP ALL\nSAVE hidden.dwg\nOPEN hidden.dwg\n" +
             "NRNB\nDIALOG checkedListBox1 Chair\nDIALOG click buttShow\nDIALOG close\nDUMP ALL\n");
 
         var dumps = output.Split(["Command: DUMP ALL"], StringSplitOptions.None);
@@ -129,13 +129,14 @@ public class PlanPrepTests
     }
 
     [Fact]
-    public void NflZeroesLineWeightAndGlobalWidth()
+    public void NflZeroesLineWeightThicknessAndGlobalWidth()
     {
-        var output = Run("NFL\nDIALOG lwCheckBox 1\nDIALOG gwCheckBox 1\nDIALOG click doneButton\nDUMP\n");
+        var output = Run("NFL\nDIALOG lwCheckBox 1\nDIALOG tCheckBox 1\nDIALOG gwCheckBox 1\nDIALOG click doneButton\nDUMP\n");
 
-        Assert.Contains("The Line Weight & Global Width of all objects have been set to 0", output);
+        Assert.Contains("Global Width of all objects have been set to 0", output);
         Assert.Contains("lineweight=0 closed elevation=300 v=0,0", Entity(output, "A0"));
         Assert.Contains("lineweight=0", Entity(output, "A1"));
+        Assert.DoesNotContain("thickness=", Entity(output, "A3"));
     }
 
     [Fact]
@@ -194,7 +195,7 @@ public class PlanPrepTests
     [Fact]
     public void NtgKeepsTheLongestPieceOfWhatTheLineCrosses()
     {
-        var output = Run("NTG\n2000,7500\n3000,7500\nNTG\n2000,8300\n3000,8300\nDUMP\n");
+        var output = Run("NTG\n2000,7500\n3000,7500\nNTG\n2000,8300\n3000,8300\nNTG\n9500,-500\n9500,7500\nDUMP\n");
 
         var dump = output.Substring(output.LastIndexOf("Command: DUMP"));
         Assert.DoesNotContain("#A8 ", dump);
@@ -203,8 +204,11 @@ public class PlanPrepTests
         Assert.DoesNotContain("#A9 ", dump);
         Assert.Contains(dump.Split('\n'), l => l.StartsWith("CIRCLE ") && l.Contains("center=2500,9300,0"));
         Assert.Contains("from=2500,9000,0 to=2500,8300,0", dump);
+        // The closed wall, cut twice, keeps its long side with its width.
+        Assert.Contains("layer=\"Walls\" lineweight=50 elevation=300 width=20 v=9500,7000 v=0,7000 v=0,0 v=9500,0", dump);
         // The cutting lines are gone.
         Assert.DoesNotContain("to=3000,7500,0", dump);
         Assert.DoesNotContain("to=3000,8300,0", dump);
+        Assert.DoesNotContain("to=9500,7500,0", dump);
     }
 }

@@ -104,6 +104,24 @@ public class SprinklerCoverageTests
     }
 
     [Fact]
+    public void TheBisectorMeetsASlantedWall()
+    {
+        // The bisector between the heads ends on the slanted wall: the two shares part the 54 m² room.
+        const string slanted = """
+            LAYER "BRAVOTRAWall"
+            BLOCK "Pendent" origin=0,0,0
+              CIRCLE layer="0" center=0,0,0 radius=75
+            ENDBLOCK
+            LWPOLYLINE #A0 layer="BRAVOTRAWall" closed v=0,0 v=9000,0 v=9000,5000 v=0,7000
+            INSERT #A1 layer="0" block="Pendent" at=6700,2100,0
+            INSERT #A2 layer="0" block="Pendent" at=3000,5000,0
+            """;
+        var dump = Dumps(HostSession.Run(Nac(false, "A1") + "DUMP\n", slanted)).Single();
+
+        Assert.Equal([25724217, 28275783], Tagged(dump, "ActualArea").Select(h => Math.Round(Area(h))).OrderBy(a => a));
+    }
+
+    [Fact]
     public void ASprinklersShareEndsHalfwayToEachNeighbour()
     {
         // Heads at x = 2000, 6000 and 9000 in a 12 m by 4 m room: the middle one's share runs from 4000 to 7500,

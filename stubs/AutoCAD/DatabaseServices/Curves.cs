@@ -455,6 +455,20 @@ public class Polyline : Curve
         }
     }
     private Point3d P3(int i) => new(v[i].Pt.X, v[i].Pt.Y, Elevation);
+    /// <summary>A piece keeps the widths of the segments it comes from, a tapering one cut where it is cut.</summary>
+    internal override Curve MakePiece(List<Seg> segs)
+    {
+        var piece = base.MakePiece(segs);
+        var own = Segs;
+        if (piece is Polyline pl && HasWidth)
+            for (int k = 0; k < segs.Count; k++)
+            {
+                int i = Nearest(segs[k].At(0.5), false).Item1;
+                double W(Point3d p) => v[i].StartWidth + (v[i].EndWidth - v[i].StartWidth) * own[i].ClosestT(p, false);
+                pl.SetStartWidthAt(k, W(segs[k].Start)); pl.SetEndWidthAt(k, W(segs[k].End));
+            }
+        return piece;
+    }
 
     public void AddVertexAt(int index, Point2d pt, double bulge, double startWidth, double endWidth) => v.Insert(index, (pt, bulge, startWidth, endWidth));
     public void RemoveVertexAt(int index) => v.RemoveAt(index);

@@ -6,7 +6,10 @@
 // Entities are LINE, CIRCLE, ARC, LWPOLYLINE (v=x,y[,bulge]), POLYLINE2D, POLYLINE3D, POINT, TEXT, MTEXT,
 // ATTDEF, INSERT (followed by its ATTRIB lines), HATCH and MPOLYGON (loop=x,y,bulge;...), REGION (wkt=...),
 // DIMENSION, XLINE, RAY, ELLIPSE, SPLINE, LEADER, SOLID, TABLE (heights=, widths=, r0c0="cell text",
-// r2c0block="block name"). The DUMP command prints the same lines.
+// r2c0block="block name"). An entity's thickness, when it has one, follows its geometry (thickness=5). The
+// named-object dictionary's own dictionaries keep their Xrecords, after the entities:
+//   XRECORD "dictionary" "key" x1="text" x8="layer"
+// The DUMP command prints the same lines.
 using System.Globalization;
 using System.Text;
 using Autodesk.AutoCAD.Colors;
@@ -47,6 +50,11 @@ internal static class DrawingFile
             }
         }
         foreach (var id in db.ModelSpace) if (id.Target is Entity e) Entity(sb, e, "");
+        if (all)
+            foreach (var d in (DBDictionary)db.NamedObjectsDictionaryId.Target)
+                if (d.Value.Target is DBDictionary dict)
+                    foreach (var r in dict)
+                        if (r.Value.Target is Xrecord x) sb.AppendLine($"XRECORD {Q(d.Key)} {Q(r.Key)}{Values(x.Data?.AsArray() ?? [])}");
         return sb.ToString();
     }
 
@@ -102,14 +110,14 @@ internal static class DrawingFile
             case Solid so: s.Append($" p={P(so.GetPointAt(0))} p={P(so.GetPointAt(1))} p={P(so.GetPointAt(2))} p={P(so.GetPointAt(3))}"); break;
             default: if (Extra.TryGetValue(e.GetType(), out var w)) w(e, s); break;
         }
-        foreach (var (app, values) in e.xdata)
-        {
-            s.Append(" xapp=").Append(Q(app));
-            foreach (var tv in values) s.Append(" x").Append(tv.TypeCode).Append('=').Append(tv.Value is Point3d xp ? P(xp) : Q(Convert.ToString(tv.Value, Inv)));
-        }
+        var thickness = e switch { Curve c => c.Thickness, DBPoint pt => pt.Thickness, DBText t => t.Thickness, Solid so => so.Thickness, _ => 0 };
+        if (thickness != 0) s.Append(" thickness=").Append(N(thickness));
+        foreach (var (app, values) in e.xdata) s.Append(" xapp=").Append(Q(app)).Append(Values(values));
         sb.AppendLine(s.ToString());
         if (e is BlockReference b) foreach (var a in b.Attributes) if (a.Target is AttributeReference att && !att.IsErased) Entity(sb, att, indent + "  ");
     }
+    private static string Values(IEnumerable<TypedValue> values) =>
+        string.Concat(values.Select(tv => $" x{tv.TypeCode}={(tv.Value is Point3d xp ? P(xp) : Q(Convert.ToString(tv.Value, Inv)))}"));
     /// <summary>Writers of entity kinds added by other files of the stand-in (tables).</summary>
     internal static readonly Dictionary<Type, Action<Entity, StringBuilder>> Extra = new() { [typeof(Table)] = Table.Write };
 
@@ -208,6 +216,13 @@ internal static class DrawingFile
                     foreach (var (_, p) in props.Where(p => p.Key == "param")) target.Parameters[p.Split('=')[0]] = D(p.Split('=')[1]);
                     continue;
                 case "ENDBLOCK": target = db.ModelSpace; continue;
+                case "XRECORD":
+                    {
+                        var nod = (DBDictionary)db.NamedObjectsDictionaryId.Target;
+                        if (!nod.Contains(name)) nod.SetAt(name, new DBDictionary());
+                        ((DBDictionary)nod.GetAt(name).Target).SetAt(w[2].Key, new Xrecord { Data = new ResultBuffer([.. Values(props, db)]) });
+                        continue;
+                    }
             }
             var e = Make(db, kind, Get, Has, props);
             if (e == null) continue;
@@ -221,6 +236,8 @@ internal static class DrawingFile
             if (Get("linetype") is string elt) e.Linetype = elt;
             if (Get("lineweight") is string elw) e.LineWeight = (LineWeight)int.Parse(elw, Inv);
             if (Get("alpha") is string al) e.Transparency = new Transparency(byte.Parse(al, Inv));
+            if (Get("thickness") is string th)
+                switch (e) { case Curve c: c.Thickness = D(th); break; case DBPoint pt: pt.Thickness = D(th); break; case DBText t: t.Thickness = D(th); break; case Solid so: so.Thickness = D(th); break; }
             ReadXData(e, props, db);
             ObjectId id;
             if (e is AttributeReference ar && lastInsert != null) id = lastInsert.AttributeCollection.AppendAttribute(ar);
@@ -236,6 +253,12 @@ internal static class DrawingFile
         db.Objects.Remove(o.handle); o.handle = h; db.Objects[h] = o; db.ReserveHandle(h);
     }
     private static void ReadXData(Entity e, List<(string Key, string Value)> props, Database db)
+    {
+        var values = Values(props, db);
+        if (values.Count > 0) e.xdata = Group(values);
+    }
+    /// <summary>The typed values of a record's xapp= and xCODE= words.</summary>
+    private static List<TypedValue> Values(List<(string Key, string Value)> props, Database db)
     {
         var values = new List<TypedValue>();
         foreach (var (k, v) in props)
@@ -255,7 +278,7 @@ internal static class DrawingFile
                     _ => v,
                 }));
         }
-        if (values.Count > 0) e.xdata = Group(values);
+        return values;
     }
     private static List<(string, List<TypedValue>)> Group(List<TypedValue> values)
     {

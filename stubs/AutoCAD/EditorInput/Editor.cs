@@ -350,14 +350,15 @@ public class Editor
     public PromptResult Drag(PromptDragOptions options) => new(PromptStatus.Cancel);
 
     /// <summary>The smallest area that the visible curves close round a point (islands as more polylines). As in
-    /// AutoCAD, curves on layers that are off count; those on frozen layers do not.</summary>
+    /// AutoCAD, curves on layers that are off count; those on frozen layers do not, and ends within the global point
+    /// tolerance of another curve meet it.</summary>
     public DBObjectCollection TraceBoundary(Point3d seedPoint, bool detectIslands)
     {
         var result = new DBObjectCollection();
         var lines = Db.ModelSpace.Cast<ObjectId>().Where(i => i.Target is Entity e && e.Visible && !(e.LayerId.Target is LayerTableRecord l && l.IsFrozen))
             .Select(i => Shapes.Outline((Entity)i.Target)).Where(g => g != null && !g.IsEmpty).ToList();
         if (lines.Count == 0) return result;
-        var noded = SegMath.Factory.BuildGeometry(lines).Union();
+        var noded = new NetTopologySuite.Operation.Overlay.Snap.GeometrySnapper(SegMath.Factory.BuildGeometry(lines)).SnapToSelf(Tolerance.Global.EqualPoint, false).Union();
         var polygonizer = new NetTopologySuite.Operation.Polygonize.Polygonizer();
         polygonizer.Add(noded);
         var pt = new NetTopologySuite.Geometries.Point(seedPoint.X, seedPoint.Y);

@@ -152,7 +152,8 @@ internal static class Builtins
         }
     }
 
-    /// <summary>Draws model space (visible entities on shown layers), fitted to a 1000-pixel picture.</summary>
+    /// <summary>Draws model space (visible entities on shown layers; in blocks, none on frozen layers), fitted to a
+    /// 1000-pixel picture.</summary>
     private static void Png(string file)
     {
         var ents = Db.ModelSpace.Cast<ObjectId>().Select(i => i.Target).OfType<Entity>()
@@ -217,7 +218,7 @@ internal static class Builtins
                     break;
                 }
             case BlockReference br:
-                foreach (var part in br.Placed()) Draw(g, part, map, scale);
+                foreach (var part in br.Placed()) if (!(part.LayerId.Target is LayerTableRecord { IsFrozen: true })) Draw(g, part, map, scale);
                 foreach (var a in br.Attributes) if (a.Target is AttributeReference ar && !ar.IsErased) Draw(g, ar, map, scale);
                 break;
             case Table table: foreach (var part in table.Placed()) Draw(g, part, map, scale); break;
