@@ -1,5 +1,7 @@
 using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.DatabaseServices;
+using Autodesk.AutoCAD.Geometry;
+using PelnoFen;
 using PelnoFen.Enums;
 
 namespace NorbeDor;
@@ -7,7 +9,8 @@ namespace NorbeDor;
 /// <summary>
 /// The library's set-up of the active drawing for one app, called at the start of each of its commands: it
 /// adds the layers that the app's commands draw on, make current, change or select from, and registers the
-/// application names under which they write XData. What the drawing already has is left as it is.
+/// application names under which they write XData, and 019's temporary sprinkler blocks. What the drawing already
+/// has is left as it is.
 /// </summary>
 public static class Initialize
 {
@@ -18,6 +21,11 @@ public static class Initialize
     // GardaVik's walls (a rectangle goes on General), beams and columns (tagged BeamRuleApp), soffits ("Layout App").
     private static readonly string[] GardaVik = [.. GardaVikObjects, BRAVOTRALayers.General.ToString(), NSVLayers.Beam.ToString(), NSVLayers.Column.ToString()];
     private static readonly string[] GardaVikRegApps = [NSVRegAppNames.NSV_XDATA_3.ToString(), BRAVOTRARegAppNames.BeamRuleApp.ToString(), "Layout App"];
+
+    // The pendent and the sidewall that 019's forms fall back to when the user has chosen no block, and that 002's, 019's
+    // and 020's selections count as sprinklers: blank placeholders like the heads library's Pendent and Sidewall, with
+    // the same attributes (020's sprinkler table reads them).
+    private static readonly string[] TempSprinklers = ["NSVPENDENTTEMPSPRINKLER", "NSVSIDETEMPSPRINKLER"];
 
     /// <summary>For each app, the layers and the XData application names that its commands use and do not make.</summary>
     private static readonly Dictionary<AppsNames, (string[] Layers, string[] RegApps)> Apps = new()
@@ -86,6 +94,22 @@ public static class Initialize
                 var regApp = new RegAppTableRecord { Name = name };
                 regApps.Add(regApp);
                 tr.AddNewlyCreatedDBObject(regApp, true);
+            }
+            var blocks = (BlockTable)tr.GetObject(db.BlockTableId, OpenMode.ForRead);
+            foreach (string name in (app == AppsNames.NSV ? TempSprinklers : []).Where(n => !blocks.Has(n)))
+            {
+                blocks.UpgradeOpen();
+                var block = new BlockTableRecord { Name = name };
+                blocks.Add(block);
+                tr.AddNewlyCreatedDBObject(block, true);
+                Entity mark = name == TempSprinklers[0] ? new Circle(Point3d.Origin, Vector3d.ZAxis, 75) : new Arc(Point3d.Origin, 75, 0, Math.PI);
+                var attributes = SprinklerData.GetSprinklerSpec().Keys.Select((tag, i) =>
+                    new AttributeDefinition(new Point3d(0, -30 * (i + 1), 0), "", tag, tag, db.Textstyle) { Height = 25, Invisible = true });
+                foreach (Entity entity in attributes.Prepend(mark))
+                {
+                    block.AppendEntity(entity);
+                    tr.AddNewlyCreatedDBObject(entity, true);
+                }
             }
             tr.Commit();
         }

@@ -9,28 +9,28 @@ namespace NSV.Tests;
 /// CheckNSL, NSHR, NCP and DeleteNSVObjects check a placed layout.</summary>
 public class DesignAssistantTests
 {
-    private const string Blocks = """
+    private const string Layers = """
         LAYER "BRAVOTRAWall" color=1
         LAYER "BRAVOTRASoffit" color=3
         REGAPP "Layout App"
+
+        """;
+
+    /// <summary>A drawing with pendents placed holds their block, as NSL leaves it there.</summary>
+    private const string PendentBlock = """
         BLOCK "NSVPENDENTTEMPSPRINKLER" origin=0,0,0
-          CIRCLE #B1 layer="0" center=0,0,0 radius=100
-          ATTDEF #B2 layer="0" at=0,0,0 height=50 tag="TYPE" prompt="type" text="P"
-        ENDBLOCK
-        BLOCK "NSVSIDETEMPSPRINKLER" origin=0,0,0
-          CIRCLE #B3 layer="0" center=0,0,0 radius=80
+          CIRCLE #B1 layer="0" center=0,0,0 radius=75
         ENDBLOCK
 
         """;
 
-    private const string Room = Blocks + """LWPOLYLINE #10 layer="BRAVOTRAWall" closed v=0,0 v=12000,0 v=12000,9000 v=0,9000""" + "\n";
+    private const string Room = Layers + """LWPOLYLINE #10 layer="BRAVOTRAWall" closed v=0,0 v=12000,0 v=12000,9000 v=0,9000""" + "\n";
 
-    /// <summary>The layout form's answers: metric NFPA 13 (2019), residential 4.9 x 4.9, the temporary blocks.</summary>
+    /// <summary>The layout form's answers: metric NFPA 13 (2019), residential 4.9 x 4.9; the blocks are the form's own.</summary>
     private static string Form(string type = "rdnResidential", string spacing = "4.9 x 4.9", string coverage = null, string maxShadow = "1") =>
         $"DIALOG rdnMetric true\nDIALOG rdnNFPA13 true\nDIALOG edition 2019\nDIALOG {type} true\nDIALOG pendentSpacing {spacing}\n" +
         (coverage == null ? "" : $"DIALOG pendentCoverage {coverage}\n") +
         "DIALOG sideWallSpacing 4.9 x 4.9\nDIALOG txtCeilingHeight 3000\nDIALOG txtSoffitHeight 2600\n" +
-        "DIALOG txtPendentBlock NSVPENDENTTEMPSPRINKLER\nDIALOG txtSidewallBlock NSVSIDETEMPSPRINKLER\n" +
         $"DIALOG txtBlockScale 1\nDIALOG txtMaxShadow {maxShadow}\nDIALOG txtDimStyle Standard\n";
 
     /// <summary>A residential pendent as NSL places it, with its "Layout App" XData.</summary>
@@ -38,12 +38,14 @@ public class DesignAssistantTests
         $"""INSERT #{handle} layer="BRAVOTRALayout" block="NSVPENDENTTEMPSPRINKLER" at={at},0 rotation=0 scale=1,1,1 xapp="Layout App" x1000="rotation:0" """ +
         """x1000="type:Residential" x1000="orientation:Pendent" x1000="deflector:3000" x1000="coverage:" x1000="spacing:4.9 x 4.9" x1000="undersoffit:False" """ + "\n";
 
-    /// <summary>Runs the commands after closing the licence forms shown on load, and returns what DUMP printed.</summary>
+    /// <summary>Runs the commands after closing the licence forms shown on load, and returns what DUMP printed; no form
+    /// may let an exception out.</summary>
     private static string Run(string drawing, string session)
     {
         var output = HostSession.Run("DIALOG click okButton\nDIALOG click closeButton\n" + session + "DUMP\n", drawing);
         int dump = output.LastIndexOf("Command: DUMP", StringComparison.Ordinal);
         Assert.True(dump >= 0, output);
+        Assert.DoesNotContain("Unhandled exception", output);
         return output.Substring(dump);
     }
 
@@ -68,7 +70,7 @@ public class DesignAssistantTests
         Assert.Contains("layer=\"BRAVOTRALayout\"", inserts[0]);
         Assert.Contains("xapp=\"Layout App\" x1000=\"rotation:0\"", inserts[0]);
         Assert.Contains("x1000=\"spacing:4.9 x 4.9\" x1000=\"undersoffit:False\"", inserts[0]);
-        Assert.Contains("tag=\"TYPE\"", dump);
+        Assert.Contains("tag=\"Make\"", dump);
         // The sidewall sits on the right wall, turned a quarter to face into the room.
         Assert.Contains("block=\"NSVSIDETEMPSPRINKLER\" at=12000,6000,0 rotation=1.5707963268", inserts[1]);
         Assert.Contains("x1000=\"orientation:Sidewall\"", inserts[1]);
@@ -108,7 +110,7 @@ public class DesignAssistantTests
     [Fact]
     public void SmallRoomRuleExtendsThePendentCoverageAndTurnsBlockAndCoverageTogether()
     {
-        var smallRoom = Blocks + """LWPOLYLINE #10 layer="BRAVOTRAWall" closed v=0,0 v=8000,0 v=8000,6000 v=0,6000""" + "\n";
+        var smallRoom = Layers + """LWPOLYLINE #10 layer="BRAVOTRAWall" closed v=0,0 v=8000,0 v=8000,6000 v=0,6000""" + "\n";
         // Standard spray 4.6 / 20.9 in a 48 m² room: the rule applies and is accepted; two left turns, then the
         // head is moved and placed.
         var dump = Run(smallRoom, "NSL\n" + Form("rdnStandardSpray", "4.6", "20.9") +
@@ -130,7 +132,7 @@ public class DesignAssistantTests
         // An L-shaped room whose inner corner is at 6000,5000; the pendent at 7000,3000 (standard spray 4.6 x 4.6,
         // max shadow 0) covers 4700..9300 x 700..5300. The line of sight over the corner meets the coverage's top at
         // 5850,5300, so the triangle 6000,5000 / 6000,5300 / 5850,5300 (22500 mm²) is hidden behind the wall.
-        var lRoom = Blocks + """LWPOLYLINE #10 layer="BRAVOTRAWall" closed v=0,0 v=12000,0 v=12000,5000 v=6000,5000 v=6000,9000 v=0,9000""" + "\n";
+        var lRoom = Layers + """LWPOLYLINE #10 layer="BRAVOTRAWall" closed v=0,0 v=12000,0 v=12000,5000 v=6000,5000 v=6000,9000 v=0,9000""" + "\n";
         var dump = Run(lRoom, "NSL\n" + Form("rdnStandardSpray", "4.6", "20.9", "0") + "DIALOG rdnPendent true\nDIALOG click btnInsert\n3000,3000\n\n7000,3000\n*Cancel*\n");
 
         var hatch = Assert.Single(Lines(dump, "HATCH"));
@@ -144,7 +146,7 @@ public class DesignAssistantTests
     {
         // Three residential pendents: the first two 2000 apart (within the 8 ft of cold soldering), the third 4500
         // from them. One is picked; "Select similar" takes every one of its block in the room.
-        var drawing = Room + Pendent("20", "3000,4500") + Pendent("21", "5000,4500") + Pendent("22", "9500,4500");
+        var drawing = PendentBlock + Room + Pendent("20", "3000,4500") + Pendent("21", "5000,4500") + Pendent("22", "9500,4500");
         var dump = Run(drawing, "CheckNSL\n" + Form() + "DIALOG rdnPendent true\nDIALOG click btnInsert\n20\nSelect\n");
 
         var hatches = Lines(dump, "HATCH");
@@ -163,7 +165,7 @@ public class DesignAssistantTests
         // An L-shaped room with a soffit; the pendent at 7000,3000 covers 4550..9450 x 550..5450. Over the inner corner
         // at 6000,4500 the line of sight meets the coverage's top at 5366.67,5450: the hidden triangle is 0.3 m².
         // Beside it a square room whose pendent's coverage stays inside its walls casts no shadow.
-        var drawing = Blocks + """LWPOLYLINE #10 layer="BRAVOTRAWall" closed v=0,0 v=12000,0 v=12000,4500 v=6000,4500 v=6000,9000 v=0,9000""" + "\n" +
+        var drawing = PendentBlock + Layers + """LWPOLYLINE #10 layer="BRAVOTRAWall" closed v=0,0 v=12000,0 v=12000,4500 v=6000,4500 v=6000,9000 v=0,9000""" + "\n" +
             """LWPOLYLINE #11 layer="BRAVOTRASoffit" v=0,1000 v=12000,1000 xapp="Layout App" x1000="smaller area" """ + "\n" + Pendent("20", "7000,3000") +
             """LWPOLYLINE #12 layer="BRAVOTRAWall" closed v=20000,0 v=30000,0 v=30000,9000 v=20000,9000""" + "\n" + Pendent("21", "25000,4500");
         var output = HostSession.Run("DIALOG click okButton\nDIALOG click closeButton\nNSHR\n" + Form() + "DIALOG click btnInsert\n20\nNSHR\n21\nDUMP\n", drawing);
@@ -181,8 +183,8 @@ public class DesignAssistantTests
     public void NcpPlacesTheTagOnlyWhereTheCeilingPocketRuleApplies()
     {
         // Standard spray, soffits 400 deep: the pocket of the 8 x 6 m room (36 m², 14.4 m³) is within the 28 m³ of
-        // the rule, that of the 12 x 9 m room (90 m², 36 m³) is not.
-        var drawing = Blocks +
+        // the rule, that of the 12 x 9 m room (90 m², 36 m³) is not. The second form finds the blocks the first saved.
+        var drawing = Layers +
             """LWPOLYLINE #10 layer="BRAVOTRAWall" closed v=0,0 v=8000,0 v=8000,6000 v=0,6000""" + "\n" +
             """LWPOLYLINE #11 layer="BRAVOTRASoffit" v=0,1500 v=8000,1500 xapp="Layout App" x1000="smaller area" """ + "\n" +
             """LWPOLYLINE #12 layer="BRAVOTRAWall" closed v=10000,0 v=22000,0 v=22000,9000 v=10000,9000""" + "\n" +
