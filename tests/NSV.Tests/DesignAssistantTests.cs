@@ -87,12 +87,13 @@ public class DesignAssistantTests
     [Fact]
     public void NpcDrawsACoverageAreaWithTheWallLineWeight()
     {
-        var output = HostSession.Run("DIALOG click okButton\nDIALOG click closeButton\nNPC\n" + Form() +
-            "DIALOG rdnPendent true\nDIALOG chkUseLineWeight true\nDIALOG lineWeight LineWeight050\nDIALOG click btnInsert\n6000,4500\n3000,3000\n*Cancel*\nDUMP ALL\n", Room);
+        // A new user's form: residential 3.6 x 3.6 and the temporary pendent.
+        var output = HostSession.Run("DIALOG click okButton\nDIALOG click closeButton\nNPC\n" +
+            "DIALOG chkUseLineWeight true\nDIALOG lineWeight LineWeight050\nDIALOG click btnInsert\n6000,4500\n3000,3000\n*Cancel*\nDUMP ALL\n", Room);
 
         Assert.Contains("LAYER \"BRAVOTRAWall\" color=1 lineweight=50", output);
         Assert.Contains("HATCH", output);
-        Assert.Contains("area=24010000 loop=550,550;550,5450;5450,5450;5450,550", output);
+        Assert.Contains("area=12960000 loop=1200,1200;1200,4800;4800,4800;4800,1200", output);
         Assert.Contains("block=\"NSVPENDENTTEMPSPRINKLER\" at=3000,3000,0", output);
     }
 

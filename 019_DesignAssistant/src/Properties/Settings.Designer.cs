@@ -73,7 +73,7 @@ namespace Design_Assistant.Properties
         }
 
         [global::System.Configuration.UserScopedSettingAttribute()]
-        [global::System.Configuration.DefaultSettingValueAttribute("")]
+        [global::System.Configuration.DefaultSettingValueAttribute("3.6 x 3.6")]
         public string PendentSpacing
         {
             get => ((string)(this["PendentSpacing"]));
@@ -89,7 +89,7 @@ namespace Design_Assistant.Properties
         }
 
         [global::System.Configuration.UserScopedSettingAttribute()]
-        [global::System.Configuration.DefaultSettingValueAttribute("")]
+        [global::System.Configuration.DefaultSettingValueAttribute("3.6 x 3.6")]
         public string SidewallSpacing
         {
             get => ((string)(this["SidewallSpacing"]));
