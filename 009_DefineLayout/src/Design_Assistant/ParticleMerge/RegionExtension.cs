@@ -8,9 +8,8 @@ namespace Design_Assistant.ParticleMerge
     public static class RegionExtension
     {
         /// <summary>
-        /// Returns a clone of toBeExtended united with the last extension that passes condition,
-        /// not all of them. Each call to Extend starts again from toBeExtended. With no matches the
-        /// result is a plain clone.
+        /// Returns a clone of toBeExtended united with every extension that passes condition.
+        /// With no matches the result is a plain clone.
         /// </summary>
         public static Region ExtendWithList(Region toBeExtended, List<Region> extensionList, Func<Region, bool> condition)
         {
@@ -18,7 +17,7 @@ namespace Design_Assistant.ParticleMerge
             foreach (Region extention in extensionList)
             {
                 if (condition(extention))
-                    extendedRegion = Extend(toBeExtended, extention);
+                    extendedRegion.BooleanOperation(BooleanOperationType.BoolUnite, extention.Clone() as Region);
             }
             // ColorIndex 257 is ByEntity. It is replaced by 5 so the result gets a concrete
             // colour. This also changes the input region itself.
