@@ -56,6 +56,23 @@ public class StandardUtilsTests
         Assert.Equal(section, result.NFPA_Section);
     }
 
+    // An extended-coverage pendent head over a 40 in wide beam 3 in deep: B = 2 in takes the
+    // table's 3 ft row, as the metric row takes 900 mm.
+    [Theory]
+    [InlineData(StandardEdition._2016, "Table 8.8.5.1.2\nB = 2 in\nA ≥ 3 ft")]
+    [InlineData(StandardEdition._2019, "Table 11.2.5.1.2\nB = 2 in\nA ≥ 3 ft")]
+    public void AnExtendedCoveragePendentHeadTakesTheTablesRowInInches(StandardEdition edition, string section)
+    {
+        Standard.SetStandardData(0, SprinklerOrientation.Pendent, Unit.English, edition,
+            StandardName.NFPA13, SprinklerType.ExtendedCoverage);
+        var beam = new Obstruction { Width = 40, Depth = 3, Type = ObstructionType.Beam };
+
+        var result = Standard.GetObstructionRule(beam, false);
+
+        Assert.Equal(36, result.A);
+        Assert.Equal(section, result.NFPA_Section);
+    }
+
     // 019's small-room check: a standard spray room at 20.9 m² a head and 4.6 m spacing, up to
     // 74 m² (74.3 m² in 2013); the answer counts the heads the room needs. (019 sets standard
     // spray as Horizontal.)

@@ -117,7 +117,7 @@ namespace StandardUtils.StandardUtils._2016.NFPA13
                 }
                 else if ((bValue > 1) && (bValue <= 3))
                 {
-                    result.A = 3.5;
+                    result.A = 3;
                 }
                 else if ((bValue > 3) && (bValue <= 5))
                 {

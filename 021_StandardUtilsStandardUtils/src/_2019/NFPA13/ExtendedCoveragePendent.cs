@@ -91,7 +91,7 @@ internal class ExtendedCoveragePendent
             {
                 result.A = 1.5;
             }else if (bValue > 1 && bValue <= 3) {
-                result.A = 3.5;
+                result.A = 3;
             }else if (bValue > 3 && bValue <= 5) {
                 result.A = 4;
             }else if (bValue > 5 && bValue <= 7) {
