@@ -186,8 +186,8 @@ public static class ObstructionCreatorFromKeywords
             double length = pl.GetLineSegmentAt(index).Length;
             // Parameter index + 0.5 is the middle of the short side, and index + 2.5 is the middle
             // of the opposite side. Joining them gives the beam's centreline.
-            Point3d minp = pl.GetPointAtParameter((double)index + 0.5);   //Determine the midpoint of the shorter side of the rectangle.
-            Point3d maxp = pl.GetPointAtParameter((double)2 + index + 0.5);
+            Point3d minp = pl.GetPointAtParameter(index + 0.5);   //Determine the midpoint of the shorter side of the rectangle.
+            Point3d maxp = pl.GetPointAtParameter(2 + index + 0.5);
             Polyline retPl = new Polyline();    //Create new polyline with dynamicly
             retPl.AddVertexAt(0, minp.Convert2d(), 0, 0, 0);
             retPl.AddVertexAt(1, maxp.Convert2d(), 0, 0, 0);

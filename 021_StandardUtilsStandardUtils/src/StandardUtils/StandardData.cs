@@ -47,7 +47,7 @@ namespace StandardUtils
 					if (obstacle.Type != ObstructionType.FC_OBStruction &&
 						obstacle.Type != ObstructionType.TwoWayObstruction &&
 						obstacle.Type != ObstructionType.OneWayObstruction)
-						StandardData.DeflectorToCeiling = StandardData.Unit == Unit.Metric ? (double)25 : (double)1;
+						StandardData.DeflectorToCeiling = StandardData.Unit == Unit.Metric ? 25 : 1;
 				}
 			}
 
