@@ -45,8 +45,9 @@ namespace AutomaticBeamRule.BRAVOTRAObjects
             BRAVOTRAObjectsInternal = new List<INSVObject>();
             using (Transaction tr = _dataBase.TransactionManager.StartTransaction())
             {
-                foreach (var entity in entities)
+                foreach (var closedEntity in entities)
                 {
+                    var entity = tr.GetObject(closedEntity.ObjectId, OpenMode.ForRead) as Entity;
                     PelnoFen.Enums.BRAVOTRAObjects.ObjectType objectType;
                     // An entity with missing or unparsable type xdata stops the whole load with an
                     // exception. The transaction is committed before the throw.
