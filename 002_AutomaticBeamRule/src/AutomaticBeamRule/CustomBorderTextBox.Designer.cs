@@ -11,16 +11,21 @@ namespace AutomaticBeamRule
         [System.Runtime.InteropServices.DllImport("user32.dll")]
         static extern IntPtr GetWindowDC(IntPtr hWnd);
 
+        [System.Runtime.InteropServices.DllImport("user32.dll")]
+        static extern int ReleaseDC(IntPtr hWnd, IntPtr hDC);
+
         protected override void WndProc(ref System.Windows.Forms.Message m)
         {
             base.WndProc(ref m);
             if (m.Msg == WM_NCPAINT)
             {
-                using (var g = Graphics.FromHdc(GetWindowDC(this.Handle)))
+                IntPtr hdc = GetWindowDC(this.Handle);
+                using (var g = Graphics.FromHdc(hdc))
                 {
                     Color c = Color.SteelBlue;
                     g.DrawRectangle(new Pen(c), 0, 0, Width - 1, Height - 1);
                 }
+                ReleaseDC(this.Handle, hdc);
             }
         }
     }
