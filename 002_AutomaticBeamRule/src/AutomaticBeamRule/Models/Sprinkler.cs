@@ -351,7 +351,11 @@ public class Sprinkler : IObjectSprinkler
     private Region GetBeamShadowRegion()
     {
         if (_beams.Count == 0)
+        {
+            BeamLables = [];
+            BeamInfo = [];
             return null;
+        }
 
         Region totalBeamShadow = new Region();
         BeamLables = [];
@@ -494,6 +498,7 @@ public class Sprinkler : IObjectSprinkler
         IsInIntermediate = false;
         IsInRestricted = false;
         this.NSVObject = null;
+        var blockRef = BlockReference;
         try
         {
             var objects = NSVObjectCollection.GetInstance().TotalNSVObjects;
@@ -519,23 +524,25 @@ public class Sprinkler : IObjectSprinkler
                         IsInIntermediate = true;
                         this.NSVObject = (NSVObject)obj;
 
-                        BlockReference = this.IntermidiateBlockRef;
+                        blockRef = this.IntermidiateBlockRef;
                         break;
                     }
                     else
                     {
                         // A miss here sets the ordinary block again, but a later object can still
                         // switch to the intermediate block.
-                        BlockReference = this.OrdinaryBlockRef;
+                        blockRef = this.OrdinaryBlockRef;
                     }
                 }
             }
         }
         catch (Exception)
         {
+            BlockReference = blockRef;
             return false;
         }
 
+        BlockReference = blockRef;
         return false;
     }
 
