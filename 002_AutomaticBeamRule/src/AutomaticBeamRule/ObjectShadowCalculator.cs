@@ -40,6 +40,8 @@ namespace AutomaticBeamRule
         {
             var res = new Region();
             CalculateTangentPointOfCircularArc(circle, position, out var tangentP1, out var tangentP2);
+            if (!tangentP1.HasValue || !tangentP2.HasValue)
+                return res;
             return ShadowUtils.Calculate(tangentP1.Value, tangentP2.Value, position, pca);
         }
         static void CalculateTangentPointOfCircularArc(Circle circle, Point3d point, out Point3d? tangent1, out Point3d? tangent2)
@@ -56,8 +58,8 @@ namespace AutomaticBeamRule
             var alfa = Math.Acos(circle.Radius / distance);
             using (var tempLn = new Line(circle.Center, point))
             {
-                var angle1 = tempLn.Angle + alfa;
-                var angle2 = tempLn.Angle - alfa;
+                var angle1 = (tempLn.Angle + alfa) % (2 * Math.PI);
+                var angle2 = (tempLn.Angle - alfa + 2 * Math.PI) % (2 * Math.PI);
                 using (var tempArc = new Circle(circle.Center, circle.Normal, circle.Radius))
                 {
                     // Arc length equals angle times radius. For example angle 1.5 rad with radius
