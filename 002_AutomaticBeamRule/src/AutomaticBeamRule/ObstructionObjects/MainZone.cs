@@ -26,7 +26,7 @@ internal class MainZone : IZone
     {
         if (zone2.IsNullZone || this.IsNullZone)
         {
-            return new MainZone(null,false);
+            return new MainZone(null,true);
         }
 
         Region res = ZoneRegion.Clone() as Region ;
