@@ -42,7 +42,7 @@ namespace AutomaticBeamRule.ObstructionObjects.ZoneCreators
 
         private void SetMetricData()
         {
-            ObjectSecondExceptionZone = 48;
+            ObjectSecondExceptionZone = 1200;
             DeflectorDifferance = 450;
             // Written as a sum of two 300 parts; the total is 600.
             MaximumClearZone = 300 + 300;
