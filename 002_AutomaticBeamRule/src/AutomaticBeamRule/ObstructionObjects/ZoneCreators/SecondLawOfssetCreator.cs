@@ -64,7 +64,6 @@ namespace AutomaticBeamRule.ObstructionObjects.ZoneCreators
             {
                 var offlineSprinkler = new OfflineSprinkler(item);
                 offlineSprinkler.Position = item.Position;
-                ObjectsUtils.DrawObjects(new Entity[] { offlineSprinkler.CoveredRegion });
                 Region shadow = sprinkler.CalculateShadow(objectEntity).Clone() as Region;
                 shadow.BooleanOperation(BooleanOperationType.BoolSubtract, offlineSprinkler.CoveredRegion);
                 if (shadow.Area < minArea)
