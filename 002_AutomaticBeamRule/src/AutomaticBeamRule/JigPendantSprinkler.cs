@@ -162,9 +162,9 @@ namespace AutomaticBeamRule
                 if (_sprinkler.NSVObject != null)
                 {
                     var m = _sprinkler.NSVObject.Message;
-                    // Dictionary.Add throws if this title is already a key, for example when the
+                    // Assigning by key keeps one entry for this title, for example when the
                     // dialog is opened a second time for the same sprinkler.
-                    _sprinkler.BeamInfo.Add(m.Title, m.Content);
+                    _sprinkler.BeamInfo[m.Title] = m.Content;
                 }
 
                 new Design_Assistant.InformationForm("More Info", _sprinkler.BeamInfo, AutomaticBeamRule.Properties.Resources.Beam_And_Column_L).ShowDialog();
