@@ -278,16 +278,23 @@ namespace JigWithDimension
                     // ceiling of the parameter are its end vertices.
                     Point3d p = pl.GetClosestPointTo(res.PickedPoint, false);
                     double parameter = pl.GetParameterAtPoint(p);
-                    double index = Math.Ceiling(parameter);
-                    // A ceiling beyond the last vertex means the closing segment of a closed
+                    // A pick exactly on a vertex takes the segment starting there, or the last
+                    // segment when that vertex is the end of the polyline.
+                    double startIndex = Math.Floor(parameter);
+                    if (startIndex > pl.NumberOfVertices - 1 || (!pl.Closed && startIndex >= pl.NumberOfVertices - 1))
+                    {
+                        startIndex = startIndex - 1;
+                    }
+                    double index = startIndex + 1;
+                    // An end index beyond the last vertex means the closing segment of a closed
                     // polyline, so it wraps back to vertex 0.
-                    if (Math.Ceiling(parameter) > pl.NumberOfVertices - 1)
+                    if (index > pl.NumberOfVertices - 1)
                     {
                         index = 0;
                     }
                     // For a polyline this builds a new Line that is not in the database. It only
                     // serves as the guide geometry.
-                    linePart = new Line(pl.GetPoint3dAt((int)Math.Floor(parameter)), pl.GetPoint3dAt((int)index));
+                    linePart = new Line(pl.GetPoint3dAt((int)startIndex), pl.GetPoint3dAt((int)index));
 
                     result = true;
                 }
