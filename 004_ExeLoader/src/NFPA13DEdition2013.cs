@@ -223,9 +223,9 @@ namespace ExeLoader
                             upright.MaxSpacing = "Table 8.6.2.2.1(b) [NFPA 13]";
                             upright.MinSpacing = "8.6.3.4 [NFPA 13]";
                             upright.TempratureRating = "Table 6.2.5.1 [NFPA 13]\r\n8.3.2 [NFPA 13]";
-                            // The Spacing text cites table (a) while MaxSpacing here cites table
-                            // (b). The label shows the Spacing text.
-                            upright.Spacing = "Maximum: Table 8.6.2.2.1(a) [NFPA 13]\r\nMinimum: 8.6.3.4 [NFPA 13]";
+                            // The Spacing text cites table (b), as MaxSpacing here does. The label
+                            // shows the Spacing text.
+                            upright.Spacing = "Maximum: Table 8.6.2.2.1(b) [NFPA 13]\r\nMinimum: 8.6.3.4 [NFPA 13]";
                             break;
                         case (int)SprinklerType.Extendedcoverage:
                             upright.ProtectionArea = "Table 8.8.2.1.2[NFPA 13]\r\n8.2.2[NFPA 13]";
