@@ -187,9 +187,9 @@ namespace ExeLoader
                             uprightSprinklerProperties.MaxSpacing = "Table 8.6.2.2.1(b)";
                             uprightSprinklerProperties.MinSpacing = "8.6.3.4";
                             uprightSprinklerProperties.TempratureRating = "Table 6.2.5.1\r\n8.3.2";
-                            // This summary cites table (a), while ProtectionArea and MaxSpacing in
-                            // this case cite table (b).
-                            uprightSprinklerProperties.Spacing = "Maximum: Table 8.6.2.2.1(a)\r\nMinimum: 8.6.3.4";
+                            // This summary cites table (b), as ProtectionArea and MaxSpacing in
+                            // this case do.
+                            uprightSprinklerProperties.Spacing = "Maximum: Table 8.6.2.2.1(b)\r\nMinimum: 8.6.3.4";
                             break;
                         case SprinklerType.Extendedcoverage:
                             uprightSprinklerProperties.ProtectionArea = "Table 8.8.2.1.2\r\n 8.8.2.2";
