@@ -273,7 +273,7 @@ namespace ExeLoader
                             uprightSprinklerProperties.Spacing = "Maximum: Table 8.6.2.2.1(b) [NFPA 13]\r\nMinimum: 8.6.3.4 [NFPA 13]";
                             break;
                         case SprinklerType.Extendedcoverage:
-                            uprightSprinklerProperties.ProtectionArea = "Table 8.8.2.1.2[NFPA 13]\r\n8.2.2[NFPA 13]";
+                            uprightSprinklerProperties.ProtectionArea = "Table 8.8.2.1.2[NFPA 13]\r\n8.8.2.2[NFPA 13]";
                             uprightSprinklerProperties.MaxSpacing = "Table 8.8.2.1.2[NFPA 13]\r\n8.8.3.1[NFPA 13]";
                             uprightSprinklerProperties.MinSpacing = "8.8.3.4 [NFPA 13]";
                             uprightSprinklerProperties.TempratureRating = "Table 6.2.5.1 [NFPA13]\r\n8.3.2 [NFPA 13]";
