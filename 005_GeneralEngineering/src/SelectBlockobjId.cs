@@ -33,6 +33,7 @@ namespace GeneralEngineering
             // windowPoint is null when either corner pick is not OK; every selection method below
             // reads windowPoint[0] and [1].
             windowPoint = CornerPoints(doc);
+            isNull = windowPoint == null;
         }
 
         public IEnumerable<Line> GetPipes()
@@ -111,7 +112,7 @@ namespace GeneralEngineering
 
                     if (blk == null) continue;
 
-                    var name = blk.Name;
+                    var name = blk.TrueName();
 
                     if (blockNames.Contains(name,
                         StringComparer.OrdinalIgnoreCase)) blocks.Add(blk);
@@ -289,7 +290,7 @@ namespace GeneralEngineering
                     });
 
                     tr.Commit();
-                    return ss.Value;
+                    return ss.Status == PromptStatus.OK ? ss.Value : CreateSelectionSet(windowPoint);
                 }
             }
             catch (Exception e)
