@@ -353,12 +353,23 @@ namespace Form1
 
             // Move forward to find the colon and then the start of the value
             int colonIndex = jsonString.IndexOf(':', startIndex) + 1;
-            // The value runs from just after the colon up to the next comma, closing brace or
-            // closing bracket. For example, in "storeyTextBox": "3", the raw value is "3" with its
-            // quotes.
-            int valueStart = jsonString.IndexOfAny(new char[] { ',', '}', ']' }, colonIndex);
-            // This is reached only when no comma, brace or bracket follows the colon, which means
-            // the text was cut off after the key.
+            // A quoted value runs from just after the colon to its closing quote; UpdateJson writes
+            // the text unescaped, so that is the next quote. Any other value runs up to the next
+            // comma, closing brace or closing bracket. For example, in "storeyTextBox": "3", the
+            // raw value is "3" with its quotes.
+            int valueStart = colonIndex;
+            while (valueStart < jsonString.Length && char.IsWhiteSpace(jsonString[valueStart])) valueStart++;
+            if (valueStart < jsonString.Length && jsonString[valueStart] == '"')
+            {
+                int closingQuote = jsonString.IndexOf('"', valueStart + 1);
+                valueStart = closingQuote == -1 ? -1 : closingQuote + 1;
+            }
+            else
+            {
+                valueStart = jsonString.IndexOfAny(new char[] { ',', '}', ']' }, colonIndex);
+            }
+            // This is reached only when the value has no end, which means the text was cut off
+            // after the key.
             if (valueStart == -1)
             {
                 throw new InvalidOperationException($"Value for key '{key}' not found or invalid JSON.");
