@@ -113,12 +113,22 @@ namespace InsertNodeNumbering
                     {
                         nodesNumbers.Add(nodeNumber);
                         pso.Message = "Insert Bottom Nodes number";
-                        nodeNumber = doc.Editor.GetString(pso).StringResult;
+                        PromptResult psrBottom = doc.Editor.GetString(pso);
+                        if (psrBottom.Status == PromptStatus.Cancel)
+                        {
+                            Cancel = true;
+                            nodesNumbers.Clear();
+                            validInput = false;
+                            break;
+                        }
+                        nodeNumber = psrBottom.StringResult;
                         if (nodeNumber != "")
                         {
                             nodesNumbers.Add(nodeNumber);
                             validInput = false;
                         }
+                        else
+                            nodesNumbers.Clear();
                     }
                 }
                 return nodesNumbers;
