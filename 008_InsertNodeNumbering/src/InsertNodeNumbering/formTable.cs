@@ -190,7 +190,7 @@ namespace InsertNodeNumbering
                         }
                     }
                 }
-                SaveFileDialog saveFileDialog = new SaveFileDialog
+                System.Windows.Forms.SaveFileDialog saveFileDialog = new System.Windows.Forms.SaveFileDialog
                 {
                     Filter = "Excel files (*.xlsx)|*.xlsx",
                     FilterIndex = 2,
