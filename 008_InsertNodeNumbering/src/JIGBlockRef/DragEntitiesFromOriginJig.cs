@@ -203,7 +203,7 @@ namespace JIGBlockRef
                             name = "SingleNode";
                             _nodeType = "Single";
                             numberOfAtts = 1;
-                            nodeValue = IncreaseAttributeNumber(nodeValue, _nodeType);
+                            nodeValue = IncreaseAttributeNumber(nodeValue, "Double");
                         }
                         else if (_nodeType == "Single")
                         {
@@ -243,7 +243,11 @@ namespace JIGBlockRef
                                 {
                                     // Scale is multiplied into the current value, so it adds up.
                                     // For example, typing 2 twice gives 4.
-                                    scale *= _ed.GetDouble("Insert Scale").Value;
+                                    var scaleResult = _ed.GetDouble("Insert Scale");
+                                    if (scaleResult.Status == PromptStatus.OK)
+                                    {
+                                        scale *= scaleResult.Value;
+                                    }
                                     continue;
                                 }
                             case "ReNumber":
