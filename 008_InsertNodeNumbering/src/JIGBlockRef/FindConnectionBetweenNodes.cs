@@ -66,7 +66,10 @@ namespace JIGBlockRef
                             PromptKeywordOptions pko = new PromptKeywordOptions("\nWhich Double Node Id is Connected to current Node " + presentBlockAttributes[0] + "?");
                             pko.Keywords.Add(presentNodeAttributes[0].ToString());
                             pko.Keywords.Add(presentNodeAttributes[1].ToString());
-                            var connectedNode = _ed.GetKeywords(pko).StringResult;
+                            var pkr = _ed.GetKeywords(pko);
+                            if (pkr.Status != PromptStatus.OK)
+                                break;
+                            var connectedNode = pkr.StringResult;
                             pipeLength = Pipe.GetPipesLenghtBetweenNodes(connectedNode, presentBlockAttributes[0],_doc, unit);
                             formInput.Col1 = connectedNode;
                             formInput.Col2 = presentBlockAttributes[0];
