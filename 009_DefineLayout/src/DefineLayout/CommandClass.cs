@@ -54,14 +54,14 @@ namespace DefineLayout
             {
 
                 // The first run shows the form and takes its choice; later runs in the same
-                // session reuse the values left in InputData and only reapply the line weight.
+                // session reuse the values left in InputData. Either way the line weight is applied.
                 if (_inputForm == null)
                 {
                     // If the user cancels this form, _inputForm stays null, so the next run shows
                     // the form again instead of reusing stale input.
                     _inputForm = CreateNewForm();
                 }
-                else
+                if (_inputForm != null)
                 {
                     if (InputData.UsetLineWeight)
                     {
