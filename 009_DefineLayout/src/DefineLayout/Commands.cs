@@ -114,9 +114,9 @@ namespace DefineLayout
             soffitStructure.FindWallCorners();
             soffitStructure.FindSoffitCorners();
             Region roomRegion = _roomWalls.WallRegion.Clone() as Region;
-            // BoolUnite empties _region, so the Region stored on the structure is left empty after
-            // this call.
-            roomRegion.BooleanOperation(BooleanOperationType.BoolUnite, _region);
+            // BoolUnite empties its argument, so a copy of _region is united and the Region stored
+            // on the structure keeps its geometry.
+            roomRegion.BooleanOperation(BooleanOperationType.BoolUnite, _region.Clone() as Region);
             soffitStructure.InRoomRegion = roomRegion;
             return soffitStructure;
 
