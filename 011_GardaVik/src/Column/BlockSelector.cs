@@ -113,9 +113,9 @@ namespace GardaVik.Column
                         var selectSimilar = SelectSimilarColumns(ed);
                         if (selectSimilar)
                         {
-                            // Can come back null when no block in the drawing matches, which the
-                            // count check below does not guard against.
-                            polylines = SelectSimilarBlockColumns(selectBlockForm.SelectedBlockName);
+                            // Can come back null when no block in the drawing matches, so an empty
+                            // list is used instead for the count check below.
+                            polylines = SelectSimilarBlockColumns(selectBlockForm.SelectedBlockName) ?? new List<Polyline>();
                         }
                         else
                         {
@@ -288,7 +288,10 @@ namespace GardaVik.Column
             if (selectedPolyline.NumberOfVertices == samplePolyline.NumberOfVertices &&
                 selectedPolyline.Length == samplePolyline.Length)
             {
-                for (int i = 0; i < samplePolyline.NumberOfVertices; i++)
+                int segmentCount = selectedPolyline.Closed && samplePolyline.Closed
+                    ? samplePolyline.NumberOfVertices
+                    : samplePolyline.NumberOfVertices - 1;
+                for (int i = 0; i < segmentCount; i++)
                 {
                     // Segments are compared as straight lines, so arc segments are measured by
                     // their chord.
@@ -348,7 +351,7 @@ namespace GardaVik.Column
                     {
                         // Every block reference in the drawing is opened, and the ones that are
                         // not the chosen block are searched for it nested inside.
-                        BlockReference blkRef = tr.GetObject(entSelId, OpenMode.ForWrite) as BlockReference;
+                        BlockReference blkRef = tr.GetObject(entSelId, OpenMode.ForRead) as BlockReference;
 
                         // TrueName is compared here, while nested references below compare Name,
                         // so dynamic block instances are matched differently at the two levels.
