@@ -38,7 +38,6 @@ namespace GardaVik.Objects
         public void Populate()
         {
             var db = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database;
-            var allEntities = GetAllEntities();
             // Cleared before the wall check, so with no wall the collection ends up empty.
             NSVObjectsInternal = new List<INSVObject>();
 
@@ -47,6 +46,7 @@ namespace GardaVik.Objects
 
             using (var trans = db.TransactionManager.StartTransaction())
             {
+                var allEntities = GetAllEntities();
                 foreach (var entity in allEntities)
                 {
 
@@ -124,6 +124,7 @@ namespace GardaVik.Objects
                     if (ent.Visible == false)
                         entities.Add(ent);
                 }
+                trans.Commit();
             }
 
             return entities;
