@@ -42,6 +42,8 @@ namespace GardaVik.Objects
 
         public void CreateObjects(Polyline wall, List<Polyline> soffitStructures)
         {
+            Structures.Wall = wall;
+            Structures.SoffitStructutes = soffitStructures;
             new ObjectCreatorForm(_unit, true).ShowDialog();
         }
         /// <summary>
