@@ -43,7 +43,7 @@ namespace GardaVik.Objects
                         var pl = tr.GetObject(id, OpenMode.ForRead) as Polyline;
                         if (pl.Closed && pl.IsPointInside(pickedPoint))
                         {
-                            returnedPl = pl;
+                            returnedPl = (Polyline)pl.Clone();
                             break;
                         }
                     }
