@@ -70,7 +70,7 @@ namespace GardaVik.Objects
         {
 
             // Clones keep Structures apart from the caller's database objects.
-            Structures.Wall = (Polyline)wallPl.Clone();
+            Structures.Wall = wallPl == null ? null : (Polyline)wallPl.Clone();
             Structures.SoffitStructutes = soffitStructures.Select(item => (Polyline)item.Clone()).ToList();
             InputData.Unit = unit;
             var db = Application.DocumentManager.MdiActiveDocument.Database;
