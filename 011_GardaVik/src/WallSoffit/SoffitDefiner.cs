@@ -42,6 +42,11 @@ namespace GardaVik.WallSoffit
 		}
 		public Polyline DefineAlignedSoffit()
 		{
+			if (_wallPl == null)
+			{
+				_doc.Editor.WriteMessage("\nWall shall be closed");
+				return null;
+			}
 			var soffitPl = new CreateAlignedSoffit(_unit, _wallPl).Move();
 			if (!IsValidSoffit(soffitPl))
 			{
