@@ -85,9 +85,12 @@ namespace GardaVik.WallSoffit
 				// as "Show".
 				if (pPtRes.StringResult == "Rectangle")
 				{
-					// The first corner's status is not checked, so cancelling here still passes
-					// its value on.
+					// Any answer other than a picked first corner ends without drawing.
 					var ppr = _doc.Editor.GetPoint(pPNO);
+					if (ppr.Status != PromptStatus.OK)
+					{
+						return null;
+					}
 					PromptCornerOptions pco = new("\nSelect second corner", ppr.Value)
 					{
 						UseDashedLine = true,
