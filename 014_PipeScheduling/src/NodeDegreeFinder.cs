@@ -22,7 +22,7 @@ namespace PipeScheduling
         }
 
         /// <summary>
-        /// Uses Point3d.Equals, which applies the global tolerance. Opens every line on every call.
+        /// Uses Point3d.IsEqualTo, which applies the global tolerance. Opens every line on every call.
         /// Throws if no line touches the point.
         /// </summary>
         public int FindDegree(Point3d point)
@@ -34,7 +34,7 @@ namespace PipeScheduling
                 {
                     Line line = tr.GetObject(lineId, OpenMode.ForRead) as Line;
 
-                    if (!line.StartPoint.Equals(point) && !line.EndPoint.Equals(point))
+                    if (!line.StartPoint.IsEqualTo(point) && !line.EndPoint.IsEqualTo(point))
                     {
                         continue;
                     }

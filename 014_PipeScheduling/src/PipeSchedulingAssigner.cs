@@ -26,7 +26,7 @@ namespace PipeScheduling
         {
             // Sets 0.1 as the point-equality tolerance for the whole session. All node matching
             // and merging depends on this value.
-            Tolerance.Global = new Tolerance(0.1, 0.0001);
+            Tolerance.Global = new Tolerance(0.0001, 0.1);
 
             var doc = Application.DocumentManager.MdiActiveDocument;
             Database db = doc.Database;
@@ -96,7 +96,7 @@ namespace PipeScheduling
 
             // Uses a tolerance-based match. IsPointOnGraph already confirmed a vertex lies within
             // tolerance of the picked point.
-            Node startNodeFound = correctGraph.Vertices.First(node => node.Point.Equals(startPoint));
+            Node startNodeFound = correctGraph.Vertices.First(node => node.Point.IsEqualTo(startPoint));
             
             PipeSchedualing pipeScheduling = new(correctGraph, startNodeFound);
             pipeScheduling.Initialize();
