@@ -25,7 +25,7 @@ namespace PlanPrep
                     BlockTableRecord curSpace = tr.GetObject(doc.Database.CurrentSpaceId, OpenMode.ForWrite) as BlockTableRecord;
                     foreach (ObjectId id in curSpace)
                     {
-                        BlockReference br = tr.GetObject(id, OpenMode.ForWrite) as Entity as BlockReference;
+                        BlockReference br = tr.GetObject(id, OpenMode.ForRead) as Entity as BlockReference;
                         if (br != null)
                         {
                             // "true" records the name and still descends. "Not Set" only descends.
@@ -127,7 +127,7 @@ namespace PlanPrep
                     BlockTableRecord obt = tr.GetObject(block.BlockTableRecord, OpenMode.ForRead) as BlockTableRecord;
                     foreach (ObjectId id in obt)
                     {
-                        BlockReference br = tr.GetObject(id, OpenMode.ForWrite) as Entity as BlockReference;
+                        BlockReference br = tr.GetObject(id, OpenMode.ForRead) as Entity as BlockReference;
                         if (br != null)
                         {
                             var hidden = XDataUtil.ReadXData(tr, id, "NSVCleanBlocks", "isHidden");
