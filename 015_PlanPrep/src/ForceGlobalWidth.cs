@@ -131,9 +131,9 @@ namespace PlanPrep
                 foreach (ObjectId ltId in lt)
                 {
                     LayerTableRecord ltr = tr.GetObject(ltId, OpenMode.ForWrite) as LayerTableRecord;
-                    // Matching relies on List.Contains, which compares the records from
-                    // LayerUnlocker with the ones opened here.
-                    if (lockedLayers.Contains(ltr))
+                    // Matching compares the ObjectIds of the records from LayerUnlocker with
+                    // the ids of the ones opened here.
+                    if (lockedLayers.Any(l => l.ObjectId == ltId))
                     {
                         ltr.IsLocked = true;
                     }
