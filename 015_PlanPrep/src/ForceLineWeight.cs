@@ -110,7 +110,7 @@ namespace PlanPrep
                 {
                     LayerTableRecord ltr = tr.GetObject(ltId, OpenMode.ForWrite) as LayerTableRecord;
                     // Every layer is opened for write whether or not it is relocked.
-                    if (lockedLayers.Contains(ltr))
+                    if (lockedLayers.Any(l => l.ObjectId == ltId))
                     {
                         ltr.IsLocked = true;
                     }
