@@ -17,17 +17,20 @@ internal class TangentPointFinder
     public List<Point3d> FindTangents(Point3d referencePoint)
     {
         List<Thread> threads = [];
+        List<Polyline> clones = [];
         var checkResult = new System.Collections.Concurrent.ConcurrentBag<Point3d>();
         for (int i = 0; i < Polyline.NumberOfVertices; i++)
         {
             Point3d vertice = Polyline.GetPoint3dAt(i);
             Point3d refPointClone = ClonePoint(referencePoint);
             Point3d currentVertexClone = ClonePoint(vertice);
+            Polyline polylineClone = Polyline.Clone() as Polyline;
+            clones.Add(polylineClone);
             Thread thread = new(() =>
             {
                 // Each thread intersects its own copy of the polyline rather than the shared
                 // entity.
-                if (IsTangent(refPointClone, currentVertexClone, Polyline.Clone() as Polyline) is not null)
+                if (IsTangent(refPointClone, currentVertexClone, polylineClone) is not null)
                 {
                     checkResult.Add(currentVertexClone);
                 }
@@ -40,6 +43,10 @@ internal class TangentPointFinder
         foreach (var thread in threads)
         {
             thread.Join();
+        }
+        foreach (var clone in clones)
+        {
+            clone?.Dispose();
         }
         return new List<Point3d>(checkResult);
     }
