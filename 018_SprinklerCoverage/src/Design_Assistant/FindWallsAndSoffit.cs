@@ -43,7 +43,7 @@ namespace Design_Assistant
                     // A region is built for each candidate just to test the point. With nested or
                     // overlapping walls, the first match in selection order wins.
                     if (Check.IsPointInside(Utilities.ToRegion(polyline), pickedPoint))
-                        return polyline;
+                        return (Polyline)polyline.Clone();
                 }
 
                 tr.Commit();
