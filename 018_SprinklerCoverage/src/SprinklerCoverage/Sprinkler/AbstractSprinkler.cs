@@ -57,8 +57,8 @@ public abstract class AbstractSprinkler : IDisposable
     protected void FindUncoverdRegion()
     {
         UncoveredArea = null;
-        Region unCoveredRegion = new Region();
-        // With no previously covered area the result stays an empty region.
+        Region unCoveredRegion = WallPolyline.ToRegion();
+        // With no previously covered area the result stays the whole wall region.
         if (PreviouslyCovered != default)
         {
             unCoveredRegion.BooleanOperation(
