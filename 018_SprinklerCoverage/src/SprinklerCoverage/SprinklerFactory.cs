@@ -99,13 +99,16 @@ public class SprinklerFactory
         using (OpenCloseTransaction tr = ed.Document.Database.TransactionManager.StartOpenCloseTransaction())
         {
             // Dynamic block instances may point to an anonymous definition, so the filter must use
-            // the base definition's name to match every variant.
+            // the base definition's name plus its anonymous names to match every variant.
             if (!sprinklerBlkref.IsDynamicBlock)
                 blockName = sprinklerBlkref.Name;
             else
             {
                 ObjectId objectId = sprinklerBlkref.DynamicBlockTableRecord;
-                blockName = ((BlockTableRecord)objectId.GetObject(OpenMode.ForRead)).Name;
+                var baseBtr = (BlockTableRecord)objectId.GetObject(OpenMode.ForRead);
+                blockName = baseBtr.Name;
+                foreach (ObjectId anonId in baseBtr.GetAnonymousBlockIds())
+                    blockName += ",`" + ((BlockTableRecord)anonId.GetObject(OpenMode.ForRead)).Name;
             }
 
             // filter just the sprinkler object available in the polyline            
@@ -146,7 +149,7 @@ public class SprinklerFactory
                     }
 
                     // Upgrades the already opened block to write mode so its position can be set.
-                    tr.GetObject(segment, OpenMode.ForWrite);
+                    blockRef = tr.GetObject(segment, OpenMode.ForWrite) as BlockReference;
                     blockRef.Position = new Point3d(blockRef.Position.X, blockRef.Position.Y, 0);
                 }
 
