@@ -357,13 +357,13 @@ namespace Design_Assistant
                         newReflectionPoint = bound.EndPoint;
                     }
                 }
-                else if (!Check.IsPointInside(newSearchArea, bound.EndPoint))
+                else if (!Check.IsPointInside(newSearchArea, bound.EndPoint) && Check.IsPointInside(newSearchArea, bound.StartPoint))
                 {
 
                     newReflectionPoint = bound.StartPoint;
 
                 }
-                else if (!Check.IsPointInside(newSearchArea, bound.StartPoint))
+                else if (!Check.IsPointInside(newSearchArea, bound.StartPoint) && Check.IsPointInside(newSearchArea, bound.EndPoint))
                 {
                     newReflectionPoint = bound.EndPoint;
                 }
@@ -549,7 +549,7 @@ namespace Design_Assistant
             {
                 // The base line counts as a window when its midpoint is not on the wall polyline.
                 // An edge on a window base line never counts as lying on the base line.
-                var isWindow = Check.IsPointOnPolyline(_wallPolyline, baseLine.GetPointAtDist(baseLine.Length / 2));
+                var isWindow = !Check.IsPointOnPolyline(_wallPolyline, baseLine.GetPointAtDist(baseLine.Length / 2));
                 if (!isWindow && Check.IsPointOnLine(bound.StartPoint, baseLine) && Check.IsPointOnLine(bound.EndPoint, baseLine))
                 {
                     return true;
