@@ -60,7 +60,7 @@ namespace Design_Assistant
             {
                 if (Check.IsPointOnPolyline(s.SoffitPolyline, insertionPoint))
                 {
-                    for (int i = 0; i < s.SoffitPolyline.NumberOfVertices -1; i++)
+                    for (int i = 0; i < (s.SoffitPolyline.Closed ? s.SoffitPolyline.NumberOfVertices : s.SoffitPolyline.NumberOfVertices - 1); i++)
                     {
                         var coords = s.SoffitPolyline.GetLineSegmentAt(i);
                         using (var l = new Line(coords.StartPoint, coords.EndPoint))
@@ -119,6 +119,10 @@ namespace Design_Assistant
                             var ls = pl.GetLineSegmentAt(numOfpolyVertex);
                             
                             Line line = new Line(ls.StartPoint, ls.EndPoint);
+                            if (container.Length != 0)
+                            {
+                                line.TransformBy(pnr.Transform);
+                            }
                             // Only the segment's midpoint is tested against the room and soffit
                             // outlines.
                             var midPoint = line.GetPointAtDist(line.Length/2);
