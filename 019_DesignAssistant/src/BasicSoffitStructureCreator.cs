@@ -85,6 +85,7 @@ namespace Design_Assistant
 
 
                     case "Create":
+                    case "Create soffit polyline":
                         options = "Create soffit Polyline";
                         // The definer receives a copy of the room outline rather than the room's
                         // own polyline.
