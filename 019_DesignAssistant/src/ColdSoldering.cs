@@ -52,14 +52,14 @@ namespace Design_Assistant
                 foreach (ObjectId objectId in totalBlockRefIds)
                 {
                     BlockReference currentSprinkler = tr.GetObject(objectId, OpenMode.ForRead) as BlockReference; // Access the block reference
-                    // A missing or unparsable orientation or deflector ends the constructor early.
-                    // Sprinklers read before it stay in the list and the rest are never read.
-                    if (!System.Enum.TryParse(XDataUtil.ReadXData(tr, objectId, "Layout App", "orientation"), out SprinklerOrientation orientation)) { return; }
+                    // A missing or unparsable orientation or deflector skips that block only.
+                    // The other sprinklers are still read.
+                    if (!System.Enum.TryParse(XDataUtil.ReadXData(tr, objectId, "Layout App", "orientation"), out SprinklerOrientation orientation)) { continue; }
                     if (!System.Enum.TryParse(XDataUtil.ReadXData(tr, objectId, "Layout App", "type"), out SprinklerType sprinklerType))
                     {
                         throw new System.Exception("sprinkler type not set in xData");
                     }
-                    if (!double.TryParse(XDataUtil.ReadXData(tr, objectId, "Layout App", "deflector"), out double deflector)) { return; }
+                    if (!double.TryParse(XDataUtil.ReadXData(tr, objectId, "Layout App", "deflector"), out double deflector)) { continue; }
                     string spacing = XDataUtil.ReadXData(tr, objectId, "Layout App", "spacing");
                     string coverage = XDataUtil.ReadXData(tr, objectId, "Layout App", "coverage");
                     PCA pCA = new PCA(InputData.Unit, sprinklerType, orientation, spacing, spacing, coverage, coverage);
