@@ -278,8 +278,8 @@ public class CommandClass
                 {
                     // The tile polyline is only a template for finding centers, so it is erased
                     // once the points have been taken.
-                    trans.GetObject(tile.ObjectId, OpenMode.ForWrite);
-                    tile.Erase();
+                    var tileObject = trans.GetObject(tile.ObjectId, OpenMode.ForWrite);
+                    tileObject.Erase();
                     trans.Commit();
                 }
 
@@ -658,7 +658,7 @@ public class CommandClass
         {
             var union = new Region();
             // Each coverage region is united into one empty region that grows with every pass.
-            foreach (var region in coverageList) union.BooleanOperation(BooleanOperationType.BoolUnite, region);
+            foreach (var region in coverageList) if (region != null) union.BooleanOperation(BooleanOperationType.BoolUnite, region);
 
             var hatch = union.ToHatch(150, 60);
             hatch.Layer = NSVLayers.Debug.ToString();
