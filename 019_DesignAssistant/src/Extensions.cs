@@ -50,7 +50,7 @@ namespace Design_Assistant
                 {
                     using (var p = pl as Polyline)
                     {
-                        if (p.Area < 1) { continue; }
+                        if (p == null || p.Area < 1) { continue; }
                         // The polyline is opened while repeated vertices are removed, then closed
                         // again. This keeps a closing point that repeats the start from being
                         // doubled.
