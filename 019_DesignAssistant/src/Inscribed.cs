@@ -36,7 +36,10 @@ namespace Design_Assistant
             // The names are swapped on purpose. The closing segment runs from the last vertex to
             // the first, so its direction points out past vertex 0.
             Point3d lastPoint = InscribedSoffit.GetPoint3dAt(0);
-            Point3d firstPoint = InscribedSoffit.GetPoint3dAt(InscribedSoffit.NumberOfVertices - 1);
+            int lastIndex = InscribedSoffit.NumberOfVertices - 1;
+            if (lastIndex > 1 && InscribedSoffit.GetPoint3dAt(lastIndex).IsEqualTo(lastPoint))
+                lastIndex--;
+            Point3d firstPoint = InscribedSoffit.GetPoint3dAt(lastIndex);
 
             Polyline CheckForInside = InscribedSoffit.Clone() as Polyline;
 
@@ -73,7 +76,7 @@ namespace Design_Assistant
             // open and its ends touch the wall, so the room splits in two.
             newInscribedSoffit.AddVertexAt(0, endPointLast.Convert2d(), 0.0, 0, 0);
 
-            for (int i = 0; i < InscribedSoffit.NumberOfVertices; i++)
+            for (int i = 0; i <= lastIndex; i++)
             {
                 newInscribedSoffit.AddVertexAt(i + 1, InscribedSoffit.GetPoint2dAt(i), 0.0, 0, 0);
             }
@@ -90,8 +93,8 @@ namespace Design_Assistant
         /// <returns></returns>
         private Vector3d FindDirectionVector(Line ln)
         {
-            // Divides by the length, so a zero-length segment (first and last vertex equal)
-            // produces an invalid vector.
+            // Divides by the length; OpenInscribed leaves out a last vertex that repeats the first,
+            // so the segment has a length.
             return (ln.StartPoint.GetVectorTo(ln.EndPoint)) / ln.Length;
         }
         /// <summary>
