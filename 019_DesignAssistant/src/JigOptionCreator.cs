@@ -378,7 +378,7 @@ namespace Design_Assistant
             }
 
             // Quote marks are optional here, so "10 6" also reads as 10 ft 6 in.
-            Regex combinedRegex = new Regex(@"(\d+)'?\s*(\d+)\""?");
+            Regex combinedRegex = new Regex(@"(\d+)'?\s*-?\s*(\d+)\""?");
             var combinedMatch = combinedRegex.Match(heightString);
             if (combinedMatch.Success && combinedMatch.Groups.Count >= 3 &&
                 int.TryParse(combinedMatch.Groups[1].Value, out int feet) &&
