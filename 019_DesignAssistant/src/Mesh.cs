@@ -159,6 +159,10 @@ namespace Design_Assistant
                             neighborCurves.Clear();
                             neighbor.Region.Explode(neighborCurves);
                             var line = ndb as Autodesk.AutoCAD.DatabaseServices.Line;
+                            if (line == null)
+                            {
+                                continue;
+                            }
                             var srt1 = line.StartPoint;
                             var ed1 = line.EndPoint;
                             foreach (DBObject cdb in neighborCurves)
@@ -166,6 +170,10 @@ namespace Design_Assistant
                                 using ((cdb as Autodesk.AutoCAD.DatabaseServices.Line) as DisposableWrapper)
                                 {
                                     var nline = cdb as Autodesk.AutoCAD.DatabaseServices.Line;
+                                    if (nline == null)
+                                    {
+                                        continue;
+                                    }
                                     var srt2 = nline.StartPoint;
                                     var ed2 = nline.EndPoint;
 
