@@ -213,10 +213,10 @@ namespace Design_Assistant
                         if (transaction.GetObject(oid, OpenMode.ForRead) is Hatch hatch)
                         {
                             Region hatchRegion = HatchToRegion(hatch.Clone() as Hatch);
+                            region = mesh.Region.Clone() as Region;
                             region.BooleanOperation(Autodesk.AutoCAD.DatabaseServices.BooleanOperationType.BoolIntersect, hatchRegion);
                             // Returns the first hatch that overlaps the cell with positive area.
-                            // Later hatches are intersected with a region that has already been
-                            // cut by earlier hatches.
+                            // Each hatch is intersected with a fresh copy of the cell's region.
                             if (region.Area > 0)
                             {
                                 // Nothing is written to the drawing, so the transaction is aborted
@@ -363,11 +363,11 @@ namespace Design_Assistant
                             var twoSideOfWall = new List<Mesh>();
                             foreach (var item in mesh.OrthogonalNeighbors)
                             {
-                                // The pair list is not cleared between neighbours, so with a
-                                // second CorneredWall neighbour the decision still uses only the
-                                // first two entries.
+                                // The pair list is cleared for each CorneredWall neighbour, so
+                                // each pair is decided on its own.
                                 if (item.Type is MeshType.CorneredWall)
                                 {
+                                    twoSideOfWall.Clear();
                                     twoSideOfWall.Add(item);
                                     twoSideOfWall.Add(mesh);
                                     ChoseWhichToChange(twoSideOfWall);
@@ -478,8 +478,7 @@ namespace Design_Assistant
         {
             foreach (var mesh in totalMeshs)
             {
-                // The limit falls by one with each neighbour found and the loop stops once the
-                // count exceeds it, so the list stops growing at about three corner neighbours.
+                // The loop stops once the count exceeds the limit of four corner neighbours.
                 int count = 4;
                 foreach (var item in totalMeshs)
                 {
@@ -488,7 +487,6 @@ namespace Design_Assistant
                     if (mesh.IsCornerNeighbor(item))
                     {
                         mesh.CornerNeighbors.Add(item);
-                        count--;
                     }
                 }
             }
