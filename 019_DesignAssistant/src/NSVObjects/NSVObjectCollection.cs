@@ -57,8 +57,9 @@ namespace Design_Assistant.NSVObjects
       }
       using (var tran = doc.TransactionManager.StartTransaction())
         {
-        foreach (var entity in totalEntities)
+        foreach (var totalEntity in totalEntities)
           {
+          var entity = tran.GetObject(totalEntity.ObjectId, OpenMode.ForRead) as Entity;
           // Every hidden entity must carry a parseable "type" in its xdata; one bad tag aborts the
           // whole pass.
           var objectType = Enum.TryParse(XDataUtil.ReadXData(tran,entity.ObjectId,NSVRegAppNames.NSV_XDATA_3.ToString(),"type"),out ObjectType objectType1);
