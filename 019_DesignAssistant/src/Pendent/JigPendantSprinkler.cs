@@ -228,14 +228,15 @@ namespace Design_Assistant.Pendent
               (Dictionary<string, string> Data, DBText? Text) parentInfo = current.ParentInfo;
               if (parentInfo.Data != null || parentInfo.Text != (Entity)null)
               {
-                foreach (KeyValuePair<string, string> keyValuePair in parentInfo.Data)
+                foreach (KeyValuePair<string, string> keyValuePair in parentInfo.Data ?? new Dictionary<string, string>())
                 {
                   if (!this._meshInfo.Item1.ContainsKey(keyValuePair.Key))
                   {
                     this._meshInfo.Item1.Add(keyValuePair.Key, keyValuePair.Value);
                   }
                 }
-                this._meshInfo.Item2.Add(parentInfo.Text);
+                if (parentInfo.Text != (Entity)null)
+                  this._meshInfo.Item2.Add(parentInfo.Text);
               }
             }
             catch (Exception ex)
