@@ -180,7 +180,7 @@ namespace PotentialCoverageArea
                         // 26,950,000.
                         case "16 x 20": result.MaxArea=46080; result.MaxSpacing=240; result.Radius=0;result.Width = 192; break;
                         case "16 x 18": result.MaxArea=41472; result.MaxSpacing=216; result.Radius=0;result.Width =192; break;
-                        case "16 x 16": result.MaxArea=43776; result.MaxSpacing=192; result.Radius=0;result.Width =192; break;
+                        case "16 x 16": result.MaxArea=36864; result.MaxSpacing=192; result.Radius=0;result.Width =192; break;
                         case "16 x 22": result.MaxArea=50688; result.MaxSpacing=264; result.Radius=0;result.Width =192; break;
                         case "16 x 24": result.MaxArea=55296; result.MaxSpacing=288; result.Radius=0;result.Width =192; break;
                         case "4.9 x 4.9": result.MaxArea= 24010000.000000004; result.MaxSpacing=4900; result.Radius=0;result.Width =4900; break;
