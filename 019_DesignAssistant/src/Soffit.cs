@@ -211,6 +211,12 @@ namespace Design_Assistant
 			}
 
 
+			if (Type == ObstructionType.BasePart)
+			{
+				Region.ColorIndex = (Width <= AllowedBaseWidth) ? 150 : 240;
+				return;
+			}
+
 			var result = NFPAResult;
             switch (result.RuleType)
 			{
