@@ -78,6 +78,8 @@ namespace Design_Assistant
                     // The current tile is dropped and the next one queued becomes current, so this
                     // works as a breadth-first walk.
                     detectedTiles.Remove(tile.ObjectId);
+                    if (detectedTiles.Count == 0)
+                        break;
                     tile = tr.GetObject(detectedTiles[0], OpenMode.ForRead) as Polyline;
                 } while (_room.Area > 0);
 
