@@ -183,7 +183,7 @@ namespace Design_Assistant
             {
                 foreach (ObjectId item in objectIds)
                 {
-                    var pl = tr.GetObject(item, OpenMode.ForWrite) as Polyline;
+                    var pl = tr.GetObject(item, OpenMode.ForRead) as Polyline;
                     ploylines.Add(pl);
                 }
                 tr.Commit();
