@@ -57,7 +57,7 @@ namespace SprinklerVELRIVIO
                 }
                 using (Autodesk.AutoCAD.DatabaseServices.Transaction tr = db.TransactionManager.StartTransaction())
                 {
-                    // This constructor locks the document and never releases the lock.
+                    // This constructor locks the document for the search and releases the lock.
                     FindNSVBlocks findNSVBlocks = new FindNSVBlocks(doc, blkobjectIds);
 
                     ObjectIdCollection nsvBlkobjectIds = findNSVBlocks.NSVSprinklerBlocksID;

@@ -12,15 +12,16 @@ namespace SprinklerVELRIVIO
 
 
         /// <summary>
-        /// Locks the document and does not dispose the lock, so the lock stays held after the
-        /// command.
+        /// Locks the document for the search and releases the lock when the search ends.
         /// </summary>
         public FindNSVBlocks(Document doc, ObjectIdCollection selectBlkobjectIds)
         {
             try
             {
-                doc.LockDocument();
-                NSVSprinklerBlocksID = FindNSVBlkIds(selectBlkobjectIds, doc);
+                using (doc.LockDocument())
+                {
+                    NSVSprinklerBlocksID = FindNSVBlkIds(selectBlkobjectIds, doc);
+                }
             }
             catch (Exception e)
             {
