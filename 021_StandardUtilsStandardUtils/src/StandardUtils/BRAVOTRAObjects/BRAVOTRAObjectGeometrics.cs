@@ -125,7 +125,7 @@ namespace StandardUtils.BRAVOTRAObjects
                         if (_standardEdition == StandardEdition.International)
                             return (914, 305);
                         if (_standardEdition == StandardEdition.Domestic && _standardName == StandardName.NFPA13)
-                            return (915, 300);
+                            return (915, 305);
                         else
                             return (900, 300);
                     }
@@ -393,14 +393,14 @@ namespace StandardUtils.BRAVOTRAObjects
         }
 
         /// <summary>
-        /// International 607 mm is not 2 × 305, so it is not derived from the restricted value.
+        /// International 610 mm is written out, not derived from the restricted value.
         /// </summary>
         private int GetIntermediateDiffuser()
         {
             if (_unit == Unit.Si)
             {
                 if (_standardEdition == StandardEdition.International)
-                    return 607;
+                    return 610;
                 if (_standardEdition == StandardEdition.Domestic && _standardName == StandardName.NFPA13)
                     return 610;
                 else
