@@ -88,9 +88,9 @@ namespace StandardUtils
 			if (!IsApplicable)
 				return;
 
-			// Double.Parse uses the current culture, and the coverage has already been restricted
+			// Double.Parse uses the invariant culture, and the coverage has already been restricted
 			// to the listed values.
-			double c = Double.Parse(coverage);
+			double c = Double.Parse(coverage, System.Globalization.CultureInfo.InvariantCulture);
 			string res = $"The area of the room is {Math.Round(roomArea, 2)} {_unit}.\n\n" +
 				$"If this room qualifies as a 'compartment' according to NFPA 13 {_compartmentSection}," +
 				$" and if the construction is unobstructed, then the 'small room rule' can be applied. " +
