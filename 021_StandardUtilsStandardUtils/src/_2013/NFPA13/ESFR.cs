@@ -21,7 +21,7 @@ namespace StandardUtils.StandardUtils._2013.NFPA13
             // millimetres, for example 31 in = 787.4 mm and 6 ft = 1828.8 mm.
             if (StandardData.Unit == Enums.Unit.Imperial)
             {
-                if (b > 0 && b <= 1.5) result.A = 1;
+                if (b >= 0 && b <= 1.5) result.A = 1;
                 else if (b > 1.5 && b <= 3) result.A = 1.5;
                 else if (b > 3 && b <= 5.5) result.A = 2.0;
                 else if (b > 5.5 && b <= 8) result.A = 2.5;
@@ -44,7 +44,7 @@ namespace StandardUtils.StandardUtils._2013.NFPA13
             }
             else
             {
-                if (b > 0 && b <= 38.1) result.A = 304.8;
+                if (b >= 0 && b <= 38.1) result.A = 304.8;
                 else if (b > 38.1 && b <= 76.2) result.A = 457.2;
                 else if (b > 76.2 && b <= 139.7) result.A = 609.6;
                 else if (b > 139.7 && b <= 203.2) result.A = 762;
