@@ -96,15 +96,14 @@ namespace StandardUtils.StandardUtils._2013.NFPA13
                     break;
 
                 case Unit.English:
-                    // For b up to 2 in the distance is 0, so the sprinkler may sit right at the
-                    // soffit.
+                    // For b up to 2 in the distance is 0.33 ft or 0.5 ft, as in the SI table.
                     if (b > 0 && b <= 1)
                     {
-                        nfpaResult.A = 0;
+                        nfpaResult.A = 0.33;
                     }
                     else if (b > 1 && b <= 2)
                     {
-                        nfpaResult.A = 0;
+                        nfpaResult.A = 0.5;
                     }
                     else if (b > 2 && b <= 3)
                     {
