@@ -56,8 +56,8 @@ namespace StandardUtils.StandardUtils._2013.NFPA13R
         }
 
         /// <summary>
-        /// Front-soffit table; US values are in feet and SI values are inch values times 25.4,
-        /// giving mm.
+        /// Front-soffit table; US values are in feet and SI values are the same feet values times
+        /// 12 * 25.4, giving mm.
         /// </summary>
         private static NFPAResult GrabBeamRuleResultForFrontSoffit(IObstruction obstruction, double b)
         {
@@ -73,25 +73,25 @@ namespace StandardUtils.StandardUtils._2013.NFPA13R
             switch (StandardData.Unit)
             {
                 case Unit.Si:
-                    // SI needs b > 0, while the US chain below also takes b = 0.
-                    if (b > 0 && b <= 25.4)
-                        result.A = 24 * 25.4;
+                    // SI takes b = 0, like the US chain below.
+                    if (b >= 0 && b <= 25.4)
+                        result.A = 2438.4;
                     else if (b > 25.4 && b <= 50.8)
-                        result.A = 36 * 25.4;
+                        result.A = 3048;
                     else if (b > 50.8 && b <= 76.2)
-                        result.A = 44 * 25.4;
+                        result.A = 3352.8;
                     else if (b > 76.2 && b <= 101.6)
-                        result.A = 48 * 25.4;
+                        result.A = 3657.6;
                     else if (b > 101.6 && b <= 152.4)
-                        result.A = 52 * 25.4;
+                        result.A = 3962.4;
                     else if (b > 152.4 && b <= 177.8)
-                        result.A = 56 * 25.4;
+                        result.A = 4267.2;
                     else if (b > 177.8 && b <= 228.6)
-                        result.A = 60 * 25.4;
+                        result.A = 4572;
                     else if (b > 228.6 && b <= 279.4)
-                        result.A = 64 * 25.4;
+                        result.A = 4876.8;
                     else if (b > 279.4 && b <= 355.6)
-                        result.A = 68 * 25.4;
+                        result.A = 5181.6;
                     else
                     {
                         result.A = double.MaxValue;
