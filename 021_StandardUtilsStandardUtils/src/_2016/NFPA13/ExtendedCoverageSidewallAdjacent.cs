@@ -69,7 +69,7 @@ namespace StandardUtils.StandardUtils._2016.NFPA13
                     return true;
                 }
             }
-            else if ((obstruction.Width > 600) && (obstruction.Width <= 800))
+            else if ((obstruction.Width > 600) && (obstruction.Width <= 750))
             {
                 result.A = Math.Round(obstruction.Width - 200 + bValue, 2);
                 result.NFPA_Section = $"Fig 8.9.5.1.4(b) and A ≥ (D-200) + B\n"
@@ -113,7 +113,7 @@ namespace StandardUtils.StandardUtils._2016.NFPA13
                 }
                 else if ((bValue > 175) && (bValue <= 225))
                 {
-                    result.A = 1500;
+                    result.A = 1800;
                 }
                 else if ((bValue > 225) && (bValue <= 275))
                 {
