@@ -40,8 +40,8 @@ namespace StandardUtils.StandardUtils._2016.NFPA13
             }
             else
             {
-                // The metric upper limit is 800 mm, not the 750 used by the pendent rules.
-                if (obstruction.Width > 600 && obstruction.Width <= 800)
+                // The metric upper limit is 750 mm, matching the 30 in imperial limit.
+                if (obstruction.Width > 600 && obstruction.Width <= 750)
                 {
                     result.A = Math.Round(obstruction.Width - 200 + bValue, 2);
                     result.NFPA_Section = 
