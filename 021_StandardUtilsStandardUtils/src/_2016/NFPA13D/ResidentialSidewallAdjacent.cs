@@ -28,7 +28,7 @@ namespace StandardUtils.StandardUtils._2016.NFPA13D
                     else if (b > 25 && b <= 75) result.A = 900;
                     else if (b > 75 && b <= 125) result.A = 1200;
                     else if (b > 125 && b <= 175) result.A = 1350;
-                    else if (b > 175 && b <= 225) result.A = 1850;
+                    else if (b > 175 && b <= 225) result.A = 1800;
                     else if (b > 225 && b <= 275) result.A = 1950;
                     else if (b > 275 && b <= 350) result.A = 2100;
                     else
