@@ -74,7 +74,7 @@ internal class ExtendedCoverageSidewallFront
         if (StandardData.Unit == PelnoFen.Enums.Unit.Metric)
         {
             // mm
-            if (bValue > 0 && bValue <= 25)
+            if (bValue >= 0 && bValue <= 25)
             {
                 result.A = 2400;
             }else if (bValue > 25 && bValue <= 50) {
@@ -103,7 +103,7 @@ internal class ExtendedCoverageSidewallFront
         else
         {
             // in
-            if (bValue > 0 && bValue <= 1)
+            if (bValue >= 0 && bValue <= 1)
             {
                 result.A = 8;
             }else if (bValue > 1 && bValue <= 2) {
