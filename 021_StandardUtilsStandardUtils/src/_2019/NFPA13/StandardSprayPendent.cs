@@ -87,11 +87,10 @@ namespace StandardUtils.StandardUtils._2019.NFPA13
             }
             else
             {
-                // The metric band here reaches 800 mm, wider than the 750 mm used by the
-                // residential classes.
-                if (obstruction.Width > 600 && obstruction.Width <= 800)
+                // The metric band here reaches 750 mm, matching the 30 in imperial band.
+                if (obstruction.Width > 600 && obstruction.Width <= 750)
                 {
-                    // e.g. D = 800 mm, B = 100 mm gives A = 700 mm.
+                    // e.g. D = 750 mm, B = 100 mm gives A = 650 mm.
                     result.A = Math.Round(obstruction.Width - 200 + bValue, 2);
                     result.NFPA_Section = $"Fig 10.2.7.1.2(b) and A≥ (D-200) + B" +
                         $"\nD = {obstruction.Width} mm" +
