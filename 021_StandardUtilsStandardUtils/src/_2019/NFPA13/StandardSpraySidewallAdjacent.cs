@@ -45,7 +45,7 @@ namespace StandardUtils.StandardUtils._2019.NFPA13
                     }
                     else if (b > 175 && b <= (225))
                     {
-                        result.A = 1500;
+                        result.A = 1800;
                     }
                     else if (b > 225 && b <= (275))
                     {
