@@ -47,7 +47,7 @@ namespace StandardUtils.StandardUtils._2019.NFPA13D
                         }
                         else if ((bValue > 175) && (bValue <= 225))
                         {
-                            result.A = 1850;
+                            result.A = 1800;
                         }
                         else if ((bValue > 225) && (bValue <= 275))
                         {
