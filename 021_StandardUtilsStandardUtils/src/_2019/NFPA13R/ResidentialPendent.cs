@@ -93,7 +93,7 @@ namespace StandardUtils.StandardUtils._2019.NFPA13R
             };
             if (StandardData.Unit == Unit.Imperial)
             {
-                if (b > 0 && b <= (1))
+                if (b >= 0 && b <= (1))
                 {
                     result.A = 1.5;
                 }
@@ -131,7 +131,7 @@ namespace StandardUtils.StandardUtils._2019.NFPA13R
             }
             else
             {
-                if (b > 0 && b <= (25))
+                if (b >= 0 && b <= (25))
                 {
                     result.A = 450;
                 }
