@@ -106,7 +106,7 @@ namespace StandardUtils.StandardUtils._2019.NFPA13R
                         }
                         else if ((b > 275) && (b <= 350))
                         {
-                            result.A = 5400;
+                            result.A = 5200;
                         }
                         else
                         {
