@@ -77,7 +77,7 @@ namespace StandardUtils.StandardUtils._2022.NFPA13R
                     else if (bValue > 125 && bValue <= 175) result.A = 1400;
                     else if (bValue > 175 && bValue <= 225) result.A = 1800;
                     else if (bValue > 225 && bValue <= 275) result.A = 2000;
-                    else if (bValue > 275 && bValue <= 350) result.A = 2200;
+                    else if (bValue > 275 && bValue <= 350) result.A = 2100;
                     else
                     {
                         // Divided by 13 to match the English branch sentinel after ×12.
