@@ -105,9 +105,8 @@ namespace StandardUtils.StandardUtils._2025.NFPA13R
                     }
                     else if (bValue > 275 && bValue <= 350)
                     {
-                        // Here the top metric row is 2200 mm, not the 2100 used by the
-                        // standard-spray adjacent table.
-                        result.A = 2200;
+                        // Here the top metric row is 2100 mm, matching the 7 ft English row.
+                        result.A = 2100;
                     }
                     else
                     {
