@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.Linq;
 using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.Colors;
@@ -40,6 +41,7 @@ namespace PipeApp.AutoSprinkExploder {
             {
                 return;
             }
+            int startCount = _pipeCenterLines.Count;
             using (var trans = _doc.Database.TransactionManager.StartTransaction())
             {
                 foreach (ObjectId id in pr.Value.GetObjectIds())
@@ -63,6 +65,8 @@ namespace PipeApp.AutoSprinkExploder {
                         }
                         catch (Exception)
                         {
+                            _pipeCenterLines.RemoveRange(startCount, _pipeCenterLines.Count - startCount);
+                            _doc.Editor.WriteMessage("\nInvalid pipe size: " + size);
                             return;
                         }
                         brCadObj.Explode(entities);
@@ -125,7 +129,7 @@ namespace PipeApp.AutoSprinkExploder {
                 {
                     // Whole part before the sign plus the fraction, e.g. "1¾" gives 1 + 0.75 =
                     // 1.75; a bare "½" leaves an empty whole part, which double.Parse rejects.
-                    dia = double.Parse(txt.Substring(0, txt.IndexOf(item.Key))) + item.Value;
+                    dia = double.Parse(txt.Substring(0, txt.IndexOf(item.Key)), CultureInfo.InvariantCulture) + item.Value;
                     break;
                 }
 
@@ -133,10 +137,10 @@ namespace PipeApp.AutoSprinkExploder {
             if (-1 == dia)
             {
                 // Throws FormatException when the text is not a plain number.
-                dia = double.Parse(txt);
+                dia = double.Parse(txt, CultureInfo.InvariantCulture);
             }
 
-            return dia.ToString();
+            return dia.ToString(CultureInfo.InvariantCulture);
         }
 
         /// <summary>
@@ -183,7 +187,7 @@ namespace PipeApp.AutoSprinkExploder {
                         foundObjs.Clear();
                         // With Yes, every direct reference to the picked block's definition is
                         // erased, including the picked one.
-                        foundObjs = bt.GetBlockReferenceIds(false, false);
+                        foundObjs = bt.GetBlockReferenceIds(true, false);
                     }
 
                     foreach (ObjectId id in foundObjs)
