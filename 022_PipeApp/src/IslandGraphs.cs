@@ -34,7 +34,7 @@ namespace PipeApp
         foreach (var v in lut.Vertices)
           foreach (var v1 in lut.Vertices)
             if (v.Equals(v1) == false)
-              if (totalGraph.TryGetEdge(v, v1, out TEdge edg))
+              if (totalGraph.TryGetEdge(v, v1, out TEdge edg) && !lut.ContainsEdge(edg))
                 lut.AddEdge(edg);
         retVal.Add(lut);
       }
