@@ -72,7 +72,7 @@ namespace PipeApp
 
             using (Transaction tx = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction())
             {
-                entidade = tx.GetObject(obj, OpenMode.ForRead) as Entity;
+                entidade = tx.GetObject(obj, OpenMode.ForRead).Clone() as Entity;
                 tx.Commit();
             }
 
