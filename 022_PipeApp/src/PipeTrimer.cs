@@ -104,10 +104,10 @@ namespace PipeApp
                                 }
                                 var oldPipe = GetCorespondingPrettyPipe(oldLine, db);
 
-                                // When no drawn pipe matches, this returns before Commit, so the
-                                // outer transaction is disposed uncommitted.
+                                // When no drawn pipe matches, this polyline is skipped and the
+                                // remaining ones are still processed.
                                 if (oldPipe is null)
-                                    return;
+                                    continue;
 
 
                                 // The old drawn pipes are erased before the new pieces are
@@ -191,8 +191,8 @@ namespace PipeApp
 
             Extents3d extents = LocalUtils.GetGeometricExtents(blkRef);
             Vector3d dynamicVector = FindDynamicVector(blkRef);
-            Point3d point1         = extents.MinPoint.Add(-dynamicVector);
-            Point3d point2         = extents.MaxPoint.Add(dynamicVector);
+            Point3d point1         = extents.MinPoint.Add(-new Vector3d(Math.Abs(dynamicVector.X), Math.Abs(dynamicVector.Y), Math.Abs(dynamicVector.Z)));
+            Point3d point2         = extents.MaxPoint.Add(new Vector3d(Math.Abs(dynamicVector.X), Math.Abs(dynamicVector.Y), Math.Abs(dynamicVector.Z)));
             var overkill = new Polyline(4);
             overkill.AddVertexAt(0, new Point2d(point1.X, point1.Y), 0.0, 0.0, 0.0);
             overkill.AddVertexAt(1, new Point2d(point2.X, point1.Y), 0.0, 0.0, 0.0);

@@ -108,8 +108,8 @@ public class PipeTests
         Assert.Contains(lines, l => l.StartsWith("INSERT ") && l.Contains("layer=\"NSVConnections\" block=\"Nipple\" at=0,0,0 rotation=4.71") && l.Contains("scale=3,3,3 dyn=\"Distance1=4.5\""));
         Assert.Contains("ATTRIB", lines.SkipWhile(l => !l.Contains("block=\"Nipple\"")).ElementAt(1));
         Assert.Contains("layer=\"SPMNoPlot3Dues\" text=\"RN - 1\\\" - 12\"", output);
-        Assert.Contains("LWPOLYLINE", lines.Single(l => l.Contains("v=0,-40 v=0,-3")));
-        Assert.Contains("LWPOLYLINE", lines.Single(l => l.Contains("v=0,3 v=0,40")));
+        Assert.Contains("LWPOLYLINE", lines.Single(l => l.Contains("v=0,-40 v=0,-6")));
+        Assert.Contains("LWPOLYLINE", lines.Single(l => l.Contains("v=0,6 v=0,40")));
         Assert.DoesNotContain(lines, l => l.Contains("v=0,-40 v=0,0"));
         // The sprig at the sprinkler, labelled.
         Assert.Contains(lines, l => l.Contains("layer=\"NSVConnections\" block=\"Sprig_Drop_FH\" at=60,0,0"));
