@@ -25,7 +25,8 @@ namespace PipeApp
 
     public bool Equals(IPipe? other)
     {
-      // other is dereferenced directly, so passing null throws rather than returning false.
+      // A null other is never equal; otherwise other is dereferenced directly.
+      if(other is null) return false;
       if(NSVLibUtils.Check.AreTheSameLine(PipeLine, other.PipeLine)) return true;
       return false;
     }
