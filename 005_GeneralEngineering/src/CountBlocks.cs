@@ -24,17 +24,17 @@ namespace GeneralEngineering
             foreach (var blk in allBlocks)
             {
                 var d = new Dictionary<string, string>();
-                var blkName = blk.Name;
+                var blkName = blk.TrueName();
                 // Counts every reference with this name, so three references named "VALVE" give
                 // Quantity 3 on the single row kept for that name.
-                int blkCount = allBlocks.Count(item => item.Name == blkName);
+                int blkCount = allBlocks.Count(item => item.TrueName() == blkName);
                 // Only the first reference of each name becomes a row; attributes of later
                 // references with the same name are ignored.
-                if (result.Any(item => item["Block Name"] == "STR|" + blk.Name))
+                if (result.Any(item => item["Block Name"] == "STR|" + blkName))
                 {
                     continue;
                 }
-                d.Add("Block Name", "STR|" + blk.Name);
+                d.Add("Block Name", "STR|" + blkName);
                 d.Add("Symbol", "BLK|" + blk.Name);
                 d.Add("Quantity", $"INT|{blkCount}");
                 var attributes = NSVLibUtils.AttributeUtils.GetBlockRefAttribute(blk.ObjectId);
