@@ -172,7 +172,7 @@ namespace PlanPrep
                     LayerTableRecord ltr = tr.GetObject(ltId, OpenMode.ForWrite) as LayerTableRecord;
                     // Only layers that were locked before the run are relocked; layers locked by
                     // the user elsewhere stay as found.
-                    if (lockedLayers.Contains(ltr))
+                    if (lockedLayers.Any(l => l.ObjectId == ltId))
                     {
                         ltr.IsLocked = true;
                     }
