@@ -41,7 +41,7 @@ namespace PipeScheduling
         {
             // Stored as the "dia" entry under the "NSVPipe" application name. The value is inches
             // or millimetres depending on InputData.Unit.
-            Dictionary<string, string> list = new() { { "dia", PipeSize.ToString() } };
+            Dictionary<string, string> list = new() { { "dia", PipeSize.ToString(System.Globalization.CultureInfo.InvariantCulture) } };
             var pipeLine = tr.GetObject(LineObjID, OpenMode.ForWrite) as Line;
             XDataUtil.SetXdata(tr, pipeLine, "NSVPipe", list);
         }
