@@ -126,7 +126,7 @@ namespace StandardUtils.StandardUtils._2013.NFPA13
                     NFPA_Section = "Table 8.10.6.1.2",
                     RuleType = RuleType.BeamRuleTable
                 };
-                if (b > 0 && b <= 1)
+                if (b >= 0 && b <= 1)
                 {
                     nfpaResult.A = 1.5;
                 }
@@ -171,7 +171,7 @@ namespace StandardUtils.StandardUtils._2013.NFPA13
                     RuleType = RuleType.BeamRuleTable
                 };
 
-                if (b > 0 && b <= 25.4)
+                if (b >= 0 && b <= 25.4)
                 {
                     nfpaResult.A = 457.2;
                 }

@@ -73,7 +73,7 @@ namespace StandardUtils.StandardUtils._2013.NFPA13
             {
 
                 case Unit.SI:
-                    if (b > 0 && b <= 25.4)
+                    if (b >= 0 && b <= 25.4)
                     {
                         nfpaResult.A = 2438.4;
                     }

@@ -95,7 +95,7 @@ namespace StandardUtils.StandardUtils._2013.NFPA13D
 
             if (StandardData.Unit == Unit.Us)
             {
-                if (b > 0 && b <= 1)
+                if (b >= 0 && b <= 1)
                     result.A = 1.5;
                 else if (b > 1 && b <= 3)
                     result.A = 3.0;
@@ -121,7 +121,7 @@ namespace StandardUtils.StandardUtils._2013.NFPA13D
             }
 
             // For example b = 100 mm is in the 76.2 to 127 band and gives 48 × 25.4 = 1219.2 mm.
-            if (b > 0 && b <= 25.4)
+            if (b >= 0 && b <= 25.4)
                 result.A = 18 * 25.4;
             else if (b > 25.4 && b <= 76.2)
                 result.A = 36 * 25.4;
@@ -137,7 +137,7 @@ namespace StandardUtils.StandardUtils._2013.NFPA13D
                 result.A = 84 * 25.4;
             else
             {
-                // b ≤ 0 also ends up here as pendent-required.
+                // A negative b also ends up here as pendent-required.
                 result.A = double.MaxValue;
                 result.RuleType = RuleType.PendentRequired;
             }

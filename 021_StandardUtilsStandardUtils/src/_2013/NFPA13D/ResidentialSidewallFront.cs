@@ -33,8 +33,8 @@ namespace StandardUtils.StandardUtils._2013.NFPA13D
             switch (StandardData.Unit)
             {
                 case Unit.Si:
-                    // SI rejects b = 0 but the US chain also takes it; SI A is in mm.
-                    if (b > 0 && b <= 25.4)
+                    // SI takes b = 0, like the US chain; SI A is in mm.
+                    if (b >= 0 && b <= 25.4)
                         result.A = 2438.4;
                     else if (b > 25.4 && b <= 50.8)
                         result.A = 3048;

@@ -74,7 +74,7 @@ namespace StandardUtils.StandardUtils._2013.NFPA13R
             };
             if (StandardData.Unit == Unit.English)
             {
-                if (b > 0 && b <= 1)
+                if (b >= 0 && b <= 1)
                 {
                     nfpaResult.A = 1.5;
                 }
@@ -113,7 +113,7 @@ namespace StandardUtils.StandardUtils._2013.NFPA13R
             }
             else
             {
-                if (b > 0 && b <= 25.4)
+                if (b >= 0 && b <= 25.4)
                 {
                     nfpaResult.A = 457.2;
                 }

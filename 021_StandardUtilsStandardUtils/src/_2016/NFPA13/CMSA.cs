@@ -22,10 +22,10 @@ namespace StandardUtils.StandardUtils._2016.NFPA13
                 RuleType = RuleType.BeamRuleTable
             };
 
-            // Bands are exclusive at the low end, so B ≤ 0 gives the pendent-required result.
+            // The first band takes B = 0; the other bands are exclusive at the low end.
             if (StandardData.Unit == Unit.Inch)
             {
-                if ((bValue > 0) && (bValue <= 1.5))
+                if ((bValue >= 0) && (bValue <= 1.5))
                 {
                     result.A = 1;
                 }
@@ -82,7 +82,7 @@ namespace StandardUtils.StandardUtils._2016.NFPA13
             }
             else
             {
-                if ((bValue > 0) && (bValue <= 35))
+                if ((bValue >= 0) && (bValue <= 35))
                 {
                     result.A = 300;
                 }

@@ -23,10 +23,10 @@ namespace StandardUtils.StandardUtils._2016.NFPA13
                 NFPA_Section = "Table 8.12.5.1.1"
             };
 
-            // B ≤ 0 matches no band and ends as pendent required.
+            // A negative B matches no band and ends as pendent required.
             if (StandardData.Unit == Unit.Inch)
             {
-                if ((bValue > 0) && (bValue <= 1.5))
+                if ((bValue >= 0) && (bValue <= 1.5))
                 {
                     result.A = 1;
                 }
@@ -81,7 +81,7 @@ namespace StandardUtils.StandardUtils._2016.NFPA13
             }
             else
             {
-                if ((bValue > 0) && (bValue <= 35))
+                if ((bValue >= 0) && (bValue <= 35))
                 {
                     result.A = 300;
                 }

@@ -89,9 +89,8 @@ namespace StandardUtils.StandardUtils._2016.NFPA13
 
             if (StandardData.Unit == Unit.Imperial)//imperial
             {
-                // B = 0 matches no band, because the lowest band is open at 0, so zero or negative
-                // B is reported as pendent-required.
-                if (bValue > 0 && bValue <= 1)
+                // The lowest band takes B = 0; a negative B is reported as pendent-required.
+                if (bValue >= 0 && bValue <= 1)
                     result.A = 1.5;
                 else if (bValue > 1 && bValue <= 3)
                     result.A = 3;
@@ -117,7 +116,7 @@ namespace StandardUtils.StandardUtils._2016.NFPA13
             else //Metric standard takes mm for 'B' clear distance
             {
                 // Metric bands are already in mm, so no scaling is applied here.
-                if (bValue > 0 && bValue <= 25)
+                if (bValue >= 0 && bValue <= 25)
                     result.A = 450;
                 else if (bValue > 25 && bValue <= 75)
                     result.A = 900;

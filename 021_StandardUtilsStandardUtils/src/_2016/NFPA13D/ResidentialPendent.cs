@@ -80,7 +80,7 @@ namespace StandardUtils.StandardUtils._2016.NFPA13D
 
             if (StandardData.Unit == Enums.Unit.Imperial)
             {
-                if (bValue > 0 && bValue <= 1) nfpaResult.A = 1.5;
+                if (bValue >= 0 && bValue <= 1) nfpaResult.A = 1.5;
                 else if (bValue > 1 && bValue <= 3) nfpaResult.A = 3;
                 else if (bValue > 3 && bValue <= 5) nfpaResult.A = 4;
                 else if (bValue > 5 && bValue <= 7) nfpaResult.A = 4.5;
@@ -101,7 +101,7 @@ namespace StandardUtils.StandardUtils._2016.NFPA13D
             }
             else
             {
-                if (bValue > 0 && bValue <= 25) nfpaResult.A = 450;
+                if (bValue >= 0 && bValue <= 25) nfpaResult.A = 450;
                 else if (bValue > 25 && bValue <= 75) nfpaResult.A = 900;
                 else if (bValue > 75 && bValue <= 125) nfpaResult.A = 1200;
                 else if (bValue > 125 && bValue <= 175) nfpaResult.A = 1350;

@@ -69,7 +69,7 @@ namespace StandardUtils.StandardUtils._2016.NFPA13R
 
             if (StandardData.Unit == Unit.Imperial)//imperial
             {
-                if (bValue > 0 && bValue <= 1)
+                if (bValue >= 0 && bValue <= 1)
                     result.A = 1.5;
                 else if (bValue > 1 && bValue <= 3)
                     result.A = 3;
@@ -95,7 +95,7 @@ namespace StandardUtils.StandardUtils._2016.NFPA13R
             {
                 // Differs from the NFPA13 pendent table at two bands: 1350 and 1950 here, against
                 // 1400 and 2000 there.
-                if (bValue > 0 && bValue <= 25)
+                if (bValue >= 0 && bValue <= 25)
                     result.A = 450;
                 else if (bValue > 25 && bValue <= 75)
                     result.A = 900;

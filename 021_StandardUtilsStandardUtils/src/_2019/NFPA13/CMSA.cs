@@ -26,7 +26,7 @@ internal class CMSA
         if (StandardData.Unit == PelnoFen.Enums.Unit.English)
         {
             // ft
-            if (bValue > 0 && bValue <= 1.5)
+            if (bValue >= 0 && bValue <= 1.5)
             {
                 result.A = 1;
             }else if (bValue > 1.5 && bValue <= 3) {
@@ -60,7 +60,7 @@ internal class CMSA
         else
         {
             // mm
-            if (bValue > 0 && bValue <= 40)
+            if (bValue >= 0 && bValue <= 40)
             {
                 result.A = 300;
             }else if (bValue > 40 && bValue <= 75) {

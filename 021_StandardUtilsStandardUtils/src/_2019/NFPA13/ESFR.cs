@@ -27,7 +27,7 @@ internal class ESFR
         if (StandardData.Unit == PelnoFen.Enums.Unit.English)
         {
             // ft
-            if (bValue > 0 && bValue <= 1.5)
+            if (bValue >= 0 && bValue <= 1.5)
             {
                 result.A = 1;
             }else if (bValue > 1.5 && bValue <= 3) {
@@ -61,7 +61,7 @@ internal class ESFR
         else
         {
             // mm
-            if (bValue > 0 && bValue <= 40)
+            if (bValue >= 0 && bValue <= 40)
             {
                 result.A = 300;
             }else if (bValue > 40 && bValue <= 75) {

@@ -116,9 +116,9 @@ namespace StandardUtils.StandardUtils._2019.NFPA13
             };
             if (StandardData.Unit == Unit.Imperial)
             {
-                // Lower bound is exclusive, so B = 0 or below lands in PendentRequired, unlike the
-                // sidewall front tables.
-                if (b > 0 && b <= (1))
+                // The first band takes B = 0, like the sidewall front tables; a negative B lands in
+                // PendentRequired.
+                if (b >= 0 && b <= (1))
                 {
                     result.A = 1.5;
                 }
@@ -157,7 +157,7 @@ namespace StandardUtils.StandardUtils._2019.NFPA13
             }
             else
             {
-                if (b > 0 && b <= (25))
+                if (b >= 0 && b <= (25))
                 {
                     result.A = 450;
                 }

@@ -71,11 +71,11 @@ namespace StandardUtils.StandardUtils._2019.NFPA13D
                 RuleType = RuleType.BeamRuleTable,
             };
 
-            // The first band needs B > 0, so B = 0 or a negative B lands in the else branch and
-            // reports a pendent as required.
+            // The first band takes B = 0; a negative B lands in the else branch and reports a
+            // pendent as required.
             if (StandardData.Unit == Unit.Inch)
             {
-                if ((b > 0) && (b <= 1))
+                if ((b >= 0) && (b <= 1))
                 {
                     result.A = 1.5;
                 }
@@ -114,7 +114,7 @@ namespace StandardUtils.StandardUtils._2019.NFPA13D
             }
             else
             {
-                if ((b > 0) && (b <= 25))
+                if ((b >= 0) && (b <= 25))
                 {
                     result.A = 450;
                 }

@@ -22,8 +22,8 @@ namespace StandardUtils.StandardUtils._2022.NFPA13
             // US bands are in inches and give A in feet. Metric bands are in mm and give A in mm.
             if (StandardData.Unit == Unit.US_Customary)
             {
-                // B of zero or less, or above 31 in (775 mm), gives PendentRequired.
-                if (bValue > 0 && bValue <= 1.5)
+                // A negative B, or one above 31 in (775 mm), gives PendentRequired.
+                if (bValue >= 0 && bValue <= 1.5)
                 {
                     result.A = 1;
                 }
@@ -80,7 +80,7 @@ namespace StandardUtils.StandardUtils._2022.NFPA13
             }
             else
             {
-                if (bValue > 0 && bValue <= 40)
+                if (bValue >= 0 && bValue <= 40)
                 {
                     result.A = 300;
                 }

@@ -21,10 +21,10 @@ namespace StandardUtils.StandardUtils._2022.NFPA13
             {
                 RuleType = RuleType.BeamRuleTable
             };
-            // B above 31 in or 775 mm, or B of zero or less, gives PendentRequired.
+            // B above 31 in or 775 mm, or a negative B, gives PendentRequired.
             if (StandardData.Unit == Unit.US_Customary)
             {
-                if (bValue > 0 && bValue <= 1.5)
+                if (bValue >= 0 && bValue <= 1.5)
                 {
                     result.A = 1;
                 }
@@ -80,7 +80,7 @@ namespace StandardUtils.StandardUtils._2022.NFPA13
             }
             else
             {
-                if (bValue > 0 && bValue <= 40)
+                if (bValue >= 0 && bValue <= 40)
                 {
                     result.A = 300;
                 }

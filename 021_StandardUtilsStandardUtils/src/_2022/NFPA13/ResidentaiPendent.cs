@@ -40,7 +40,7 @@ namespace StandardUtils.StandardUtils._2022.NFPA13
 
             if (StandardData.Unit == Unit.Metric)
             {
-                if (b > 0 && b <= 25)
+                if (b >= 0 && b <= 25)
                 {
                     result.A = 450;
                 }
@@ -91,7 +91,7 @@ namespace StandardUtils.StandardUtils._2022.NFPA13
             }
             else
             {
-                if (b > 0 && b <= 1)
+                if (b >= 0 && b <= 1)
                 {
                     result.A = 1.5;
                 }

@@ -35,7 +35,8 @@ internal class ResidentialPendent
     
     /// <summary>
     /// Looks up the minimum A for a given B. Each band includes its upper bound and excludes its
-    /// lower bound. B of zero or less, or B above the last band, falls through to PendentRequired.
+    /// lower bound, except the first, which takes B = 0. A negative B, or B above the last band,
+    /// falls through to PendentRequired.
     /// </summary>
     private static NFPAResult GrabBeamRuleResult(double b)
     {
@@ -45,7 +46,7 @@ internal class ResidentialPendent
         if (StandardData.Unit == PelnoFen.Enums.Unit.Metric)
         {
             // mm
-            if (b > 0 && b <= 25)
+            if (b >= 0 && b <= 25)
             {
                 result.A = 450;
             } else if (b > 25 && b <= 75) {
@@ -76,7 +77,7 @@ internal class ResidentialPendent
         else
         {
             // in
-            if (b > 0 && b <= 1)
+            if (b >= 0 && b <= 1)
             {
                 result.A = 1.5;
             }else if (b > 1 && b <= 3) {

@@ -11,8 +11,8 @@ namespace StandardUtils.StandardUtils._2025.NFPA13
 		}
 
 		/// <summary>
-		/// Looks up the minimum clearance A for a given B. Each band's lower bound is exclusive, so
-		/// B = 0 falls through to PendentRequired.
+		/// Looks up the minimum clearance A for a given B. B = 0 takes the first band; every other
+		/// band's lower bound is exclusive.
 		/// </summary>
 		private static NFPAResult GrabBeamRuleResult(double bValue)
 		{
@@ -20,7 +20,7 @@ namespace StandardUtils.StandardUtils._2025.NFPA13
 
 			if (StandardData.Unit == Unit.Imperial)
 			{
-				if (bValue > 0 && bValue <= 1.5)
+				if (bValue >= 0 && bValue <= 1.5)
 				{
 					nfpaResult.A = 1;
 				}
@@ -78,7 +78,7 @@ namespace StandardUtils.StandardUtils._2025.NFPA13
 			}
 			else
 			{
-				if (bValue > 0 && bValue <= 40)
+				if (bValue >= 0 && bValue <= 40)
 				{
 					nfpaResult.A = 300;
 				}

@@ -11,7 +11,7 @@ namespace StandardUtils.StandardUtils._2025.NFPA13
 		}
 
 		/// <summary>
-		/// Same table bands as CMSA; a B of zero or beyond the last band gives PendentRequired.
+		/// Same table bands as CMSA; a negative B or one beyond the last band gives PendentRequired.
 		/// </summary>
 		private static NFPAResult GrabBeamRuleResult(double bValue)
 		{
@@ -19,7 +19,7 @@ namespace StandardUtils.StandardUtils._2025.NFPA13
 
 			if (StandardData.Unit == Unit.Imperial)
 			{
-				if (bValue > 0 && bValue <= 1.5)
+				if (bValue >= 0 && bValue <= 1.5)
 				{
 					nfpaResult.A = 1;
 				}
@@ -75,7 +75,7 @@ namespace StandardUtils.StandardUtils._2025.NFPA13
 			}
 			else
 			{
-				if (bValue > 0 && bValue <= 40)
+				if (bValue >= 0 && bValue <= 40)
 				{
 					nfpaResult.A = 300;
 				}

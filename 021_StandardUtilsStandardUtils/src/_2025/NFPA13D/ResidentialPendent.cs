@@ -38,7 +38,7 @@ namespace StandardUtils.StandardUtils._2025.NFPA13D
 
             if (StandardData.Unit == Unit.Metric)
             {
-                if (b > 0 && b <= 25)
+                if (b >= 0 && b <= 25)
                 {
                     result.A = 450;
                 }
@@ -86,7 +86,7 @@ namespace StandardUtils.StandardUtils._2025.NFPA13D
             }
             else
             {
-                if (b > 0 && b <= 1)
+                if (b >= 0 && b <= 1)
                     result.A = 1.5;
                 else if (b > 1 && b <= 3)
                     result.A = 3;

@@ -115,7 +115,7 @@ namespace StandardUtils.StandardUtils._2025.NFPA13R
             {
                 // This table runs to B = 19 in, deeper than the standard-spray tables, before it
                 // switches to PendentRequired.
-                if (b > 0 && b <= 1)
+                if (b >= 0 && b <= 1)
                     result.A = 1.5;
                 else if (b > 1 && b <= 3)
                     result.A = 3;
@@ -147,9 +147,9 @@ namespace StandardUtils.StandardUtils._2025.NFPA13R
             else
             {
 
-                // The metric rows extend to 475 mm. Anything above that, or B ≤ 0, gives
+                // The metric rows extend to 475 mm. Anything above that, or a negative B, gives
                 // PendentRequired.
-                if (b > 0 && b <= 25)
+                if (b >= 0 && b <= 25)
                 {
                     result.A = 450;
                 }
