@@ -131,7 +131,7 @@ internal class ExtendedCoveragePendent
             }else if (bValue > 125 && bValue <= 175) {
                 result.A = 1400;
             }else if (bValue > 175 && bValue <= 225) {
-                result.A = 1700;
+                result.A = 1800;
             }else if (bValue > 225 && bValue <= 275) {
                 result.A = 2000;
             }else if (bValue > 275 && bValue <= 350) {
