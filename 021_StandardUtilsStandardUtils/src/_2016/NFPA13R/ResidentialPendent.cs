@@ -46,8 +46,8 @@ namespace StandardUtils.StandardUtils._2016.NFPA13R
             }
             else
             {
-                // The metric limit is 800 mm.
-                if (obstruction.Width <= 800)
+                // The metric limit is 750 mm, as in the 2016 NFPA13 residential pendent rule.
+                if (obstruction.Width <= 750)
                 {
                     result.A = Math.Round(obstruction.Width - 200 + bValue, 2);
                     result.NFPA_Section =
