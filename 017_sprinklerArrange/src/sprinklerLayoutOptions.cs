@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.Linq;
 using System.Text.RegularExpressions;
 using Autodesk.AutoCAD.Geometry;
@@ -62,8 +63,8 @@ namespace sprinklerArrange
             else
             {
                 // A value that fails to parse is left at 0.
-                double.TryParse(sprinkler.Spacing, out allowedSpacing);
-                double.TryParse(sprinkler.Coverage, out allowedArea);
+                double.TryParse(sprinkler.Spacing, NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.InvariantCulture, out allowedSpacing);
+                double.TryParse(sprinkler.Coverage, NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.InvariantCulture, out allowedArea);
             }
             double distSpacingX = allowedSpacing;
             double distSpacingY = allowedSpacing;
@@ -394,8 +395,8 @@ namespace sprinklerArrange
             }
             else
             {
-                double.TryParse(sprinkler.Spacing, out maxSpacing);
-                double.TryParse(sprinkler.Coverage, out coverage);
+                double.TryParse(sprinkler.Spacing, NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.InvariantCulture, out maxSpacing);
+                double.TryParse(sprinkler.Coverage, NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.InvariantCulture, out coverage);
 
             }
 

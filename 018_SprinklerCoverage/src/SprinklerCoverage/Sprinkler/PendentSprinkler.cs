@@ -6,6 +6,7 @@ using NSVLibUtils;
 using NSVLibUtils.Welmebex;
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.Linq;
 using BRAVOTRALayers = PelnoFen.Enums.BRAVOTRALayers;
 
@@ -224,7 +225,7 @@ namespace SprinklerCoverage.Sprinkler
             {
                 sSpacing = InputData.PendentSpacing.Substring(0, heightIndex);
             }
-            if(double.TryParse(sSpacing, out double value))
+            if(double.TryParse(sSpacing, NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.InvariantCulture, out double value))
             {
                 return value * conversionNumber;
             }
@@ -237,7 +238,7 @@ namespace SprinklerCoverage.Sprinkler
         /// </summary>
         public double SetCoverage()
         {
-            if (double.TryParse(InputData.PendentCoverage, out double value))
+            if (double.TryParse(InputData.PendentCoverage, NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.InvariantCulture, out double value))
             {
                 var meter_to_mm = InputData.Unit == Unit.MILLIMETER ? 1000000 : 144;
                 return value * meter_to_mm;
