@@ -16,11 +16,13 @@ public class Obstruction : IObstruction
 [Collection("StandardData")]
 public class StandardUtilsTests
 {
-    // Each edition sends a soffit beside (or, for 13D, in front of) a sidewall head to its own
-    // table for that head. The soffit is 1000 mm wide and 300 mm deep, the deflector 200 mm below
-    // the ceiling: B = 100 mm.
+    // Each edition sends a soffit beside (or, for 13D and 13R, in front of) a sidewall head to its
+    // own table for that head. The soffit is 1000 mm wide and 300 mm deep, the deflector 200 mm
+    // below the ceiling: B = 100 mm.
     [Theory]
     [InlineData(StandardEdition._2013, StandardName.NFPA13, SprinklerType.StandardSpray, ObstructionType.AdjacentSoffit, "Table 8.7.5.1.4", 457.2)]
+    [InlineData(StandardEdition._2013, StandardName.NFPA13D, SprinklerType.Residential, ObstructionType.FrontSoffit, "Table 8.2.5.5.2(a)", 3657.6)]
+    [InlineData(StandardEdition._2013, StandardName.NFPA13R, SprinklerType.Residential, ObstructionType.FrontSoffit, "Table 6.4.6.3.7.2(a)", 3657.6)]
     [InlineData(StandardEdition._2016, StandardName.NFPA13, SprinklerType.StandardSpray, ObstructionType.AdjacentSoffit, "Table 8.7.5.1.4", 450)]
     [InlineData(StandardEdition._2019, StandardName.NFPA13, SprinklerType.StandardSpray, ObstructionType.AdjacentSoffit, "Table 11.3.6.1.4", 1200)]
     [InlineData(StandardEdition._2019, StandardName.NFPA13D, SprinklerType.Residential, ObstructionType.FrontSoffit, "Table 8.2.5.4.2(a)", 3600)]
@@ -56,6 +58,23 @@ public class StandardUtilsTests
         Assert.Equal(section, result.NFPA_Section);
     }
 
+    // A beam 25 mm deep over an ESFR or CMSA head, whose B is measured from 25 mm below the
+    // ceiling: B = 0, the deflector level with the beam's bottom, takes the first row.
+    [Theory]
+    [InlineData(StandardEdition._2013, SprinklerType.ESFR, "Table 8.12.5.1.1\nB = 0 mm\nA ≥ 304.8 mm")]
+    [InlineData(StandardEdition._2019, SprinklerType.CMSA, "Table 13.2.8.1.2\nB = 0 mm\nA ≥ 300 mm")]
+    [InlineData(StandardEdition._2025, SprinklerType.ESFR, "Table 14.12.11.1.1(b)\nB = 0 mm\nA ≥ 300 mm")]
+    public void ADeflectorLevelWithTheBeamsBottomTakesTheFirstRow(StandardEdition edition, SprinklerType type, string section)
+    {
+        Standard.SetStandardData(0, SprinklerOrientation.Pendent, Unit.Metric, edition, StandardName.NFPA13, type);
+        var beam = new Obstruction { Width = 300, Depth = 25, Type = ObstructionType.StandardBeam };
+
+        var result = Standard.GetObstructionRule(beam, false);
+
+        Assert.Equal(RuleType.BeamRuleTable, result.RuleType);
+        Assert.Equal(section, result.NFPA_Section);
+    }
+
     // An extended-coverage pendent head over a 40 in wide beam 3 in deep: B = 2 in takes the
     // table's 3 ft row, as the metric row takes 900 mm.
     [Theory]
@@ -71,6 +90,21 @@ public class StandardUtilsTests
 
         Assert.Equal(36, result.A);
         Assert.Equal(section, result.NFPA_Section);
+    }
+
+    // A standard spray sidewall head 4 in below the ceiling beside a soffit 6 in deep: B = 2 in
+    // takes the 2013 table's 0.5 ft row, as the SI table gives 152.4 mm.
+    [Fact]
+    public void AStandardSpraySidewallHeadBesideAShallowSoffitKeepsHalfAFoot()
+    {
+        Standard.SetStandardData(4, SprinklerOrientation.Sidewall, Unit.English, StandardEdition._2013,
+            StandardName.NFPA13, SprinklerType.StandardSpray);
+        var soffit = new Obstruction { Width = 40, Depth = 6, Type = ObstructionType.AdjacentSoffit };
+
+        var result = Standard.GetObstructionRule(soffit, true);
+
+        Assert.Equal(6, result.A);
+        Assert.Equal("Table 8.7.5.1.4\nB = 2 in\nA ≥ 0.5 ft", result.NFPA_Section);
     }
 
     // 019's small-room check: a standard spray room at 20.9 m² a head and 4.6 m spacing, up to
