@@ -242,16 +242,23 @@ namespace Design_Assistant
                         Point3d clickedPoint = pl.GetClosestPointTo(per.PickedPoint, false);
                         double parameterAtPoint = pl.GetParameterAtPoint(clickedPoint);
 
-                        // A picked polyline segment runs from vertex floor(p) to ceil(p); past the
-                        // last vertex it wraps to vertex 0, the closing segment. For p = 2.4 that
-                        // is vertices 2 and 3.
-                        int endParameter = (int)(Math.Ceiling(parameterAtPoint));
+                        // A picked polyline segment runs from vertex floor(p) to the next one; for
+                        // p = 2.4 that is vertices 2 and 3. A pick exactly on a vertex takes the
+                        // segment starting there, or the last segment when that vertex is the end
+                        // of the polyline; past the last vertex the segment wraps to vertex 0, the
+                        // closing segment.
+                        int startParameter = (int)Math.Floor(parameterAtPoint);
+                        if (startParameter > pl.NumberOfVertices - 1 || (!pl.Closed && startParameter >= pl.NumberOfVertices - 1))
+                        {
+                            startParameter--;
+                        }
+                        int endParameter = startParameter + 1;
                         if (endParameter > pl.NumberOfVertices - 1)
                         {
                             endParameter = 0;
                         }
 
-                        lineToShoot = new Line(pl.GetPoint3dAt((int)Math.Floor(parameterAtPoint)), pl.GetPoint3dAt(endParameter));
+                        lineToShoot = new Line(pl.GetPoint3dAt(startParameter), pl.GetPoint3dAt(endParameter));
                         returnValue = true;
                     }
 
