@@ -100,9 +100,9 @@ namespace Design_Assistant
             }
             
             // This pattern is not anchored, so it finds the first "digits, optional ', spaces,
-            // digits, optional "" run anywhere in the text. Both 9' 3" and 9'3" give feet 9 and
-            // inches 3, and 9 + 3 / 12.0 = 9.25.
-            Regex feetInchPattern = new Regex(@"(\d+)'?\s*(\d+)""?");
+            // optional -, spaces, digits, optional "" run anywhere in the text. 9' 3", 9'3" and
+            // 9'-3" all give feet 9 and inches 3, and 9 + 3 / 12.0 = 9.25.
+            Regex feetInchPattern = new Regex(@"(\d+)'?\s*-?\s*(\d+)""?");
             Match feetInchMatch = feetInchPattern.Match(heightString);
 
             // Try to parse feet and inches format

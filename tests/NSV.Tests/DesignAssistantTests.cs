@@ -55,6 +55,13 @@ public class DesignAssistantTests
     private static double Area(string hatch) =>
         double.Parse(Regex.Match(hatch, @" area=([-0-9.E]+)").Groups[1].Value, CultureInfo.InvariantCulture);
 
+    // Heights are read in feet; the dashed form 10'-6" is 10 ft 6 in as well.
+    [Theory]
+    [InlineData("10' 6\"", 10.5)]
+    [InlineData("10'-6\"", 10.5)]
+    public void CeilingPocketFormReadsAFeetAndInchHeight(string height, double feet) =>
+        Assert.Equal(feet, Design_Assistant.CeilingPocketForm.ConvertToFeet(height));
+
     [Fact]
     public void NslPlacesAPendentAndASidewallInARoomWithASoffit()
     {
