@@ -92,9 +92,7 @@ public class Extended {
                 width = 16 * 12;
                 break;
                 case "16 x 16":
-                // MaxArea here is 16 by 19 square feet, so it differs from 16 x 16; with radius 0
-                // only spacing and width shape the outline.
-                maximumArea = 16 * 19 * (12 * 12);
+                maximumArea = 16 * 16 * (12 * 12);
                 maximumSpacing = 16 * 12;
                 radius = 0;
                 width = 16 * 12;

@@ -54,9 +54,7 @@ namespace PotentialCoverageArea
                         case "16 x 18":
                             return new PCAGeometric { MaxArea = 41472, MaxSpacing = 216, Radius = 0, Width = 192 };
                         case "16 x 16":
-                            // This MaxArea is not 192 × 192, unlike the other rows. Radius is 0,
-                            // so only Width and MaxSpacing shape the outline.
-                            return new PCAGeometric { MaxArea = 43776, MaxSpacing = 192, Radius = 0, Width = 192 };
+                            return new PCAGeometric { MaxArea = 36864, MaxSpacing = 192, Radius = 0, Width = 192 };
                         case "16 x 22":
                             return new PCAGeometric { MaxArea = 50688, MaxSpacing = 264, Radius = 0, Width = 192 };
                         case "16 x 24":
