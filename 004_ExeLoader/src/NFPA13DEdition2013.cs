@@ -166,7 +166,7 @@ namespace ExeLoader
                             upright.Spacing = "Maximum: Table 8.6.2.2.1(b) [NFPA 13]\r\nMinimum: 8.6.3.4 [NFPA 13]";
                             break;
                         case (int)SprinklerType.Extendedcoverage:
-                            upright.ProtectionArea = "Table 8.8.2.1.2[NFPA 13]\r\n8.2.2[NFPA 13]";
+                            upright.ProtectionArea = "Table 8.8.2.1.2[NFPA 13]\r\n8.8.2.2[NFPA 13]";
                             upright.MaxSpacing = "Table 8.8.2.1.2 [NFPA 13]\r\n8.8.3.1 [NFPA 13]";
                             upright.MinSpacing = "8.8.3.4[NFPA 13]";
                             upright.TempratureRating = "Table 6.2.5.1 [NFPA 13]\r\n8.3.2 [NFPA 13]";
@@ -228,7 +228,7 @@ namespace ExeLoader
                             upright.Spacing = "Maximum: Table 8.6.2.2.1(b) [NFPA 13]\r\nMinimum: 8.6.3.4 [NFPA 13]";
                             break;
                         case (int)SprinklerType.Extendedcoverage:
-                            upright.ProtectionArea = "Table 8.8.2.1.2[NFPA 13]\r\n8.2.2[NFPA 13]";
+                            upright.ProtectionArea = "Table 8.8.2.1.2[NFPA 13]\r\n8.8.2.2[NFPA 13]";
                             upright.MaxSpacing = "Table 8.8.2.1.2[NFPA 13]\r\n8.8.3.1[NFPA 13]";
                             upright.MinSpacing = "8.8.3.4 [NFPA 13]";
                             upright.TempratureRating = "Table 6.2.5.1 [NFPA 13]\r\n8.3.2 [NFPA 13]";

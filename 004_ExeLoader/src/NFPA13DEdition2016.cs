@@ -208,9 +208,7 @@ namespace ExeLoader
                             break;
 
                         case SprinklerType.Extendedcoverage:
-                            // The second reference is 8.2.2, while the other references in this
-                            // case use 8.8.x.
-                            properties.ProtectionArea = "Table 8.8.2.1.2[NFPA 13]\r\n8.2.2[NFPA 13]";
+                            properties.ProtectionArea = "Table 8.8.2.1.2[NFPA 13]\r\n8.8.2.2[NFPA 13]";
                             properties.MaxSpacing = "Table 8.8.2.1.2[NFPA 13]\r\n8.8.3.1[NFPA 13]";
                             properties.MinSpacing = ("8.8.3.4[NFPA 13]");
                             properties.TempratureRating = "Table 6.2.5.1[NFPA 13]\r\n8.3.2[NFPA 13]";
@@ -280,7 +278,7 @@ namespace ExeLoader
                             break;
 
                         case SprinklerType.Extendedcoverage:
-                            properties.ProtectionArea = "Table 8.8.2.1.2[NFPA 13]\r\n8.2.2[NFPA 13]";
+                            properties.ProtectionArea = "Table 8.8.2.1.2[NFPA 13]\r\n8.8.2.2[NFPA 13]";
                             properties.MaxSpacing = "Table 8.8.2.1.2[NFPA 13]\r\n8.8.3.1[NFPA 13]";
                             properties.MinSpacing = ("8.8.3.4 [NFPA 13]");
                             properties.TempratureRating = "Table 6.2.5.1[NFPA 13]\r\n8.3.2 [NFPA 13]";

@@ -232,8 +232,8 @@ public class NFPA13REdition2016
                             nfpa13Properties.Spacing = "Maximum: Table 8.6.2.2.1(a) [NFPA 13]\r\nMinimum: 8.6.3.4 [NFPA 13]";
                             break;
                         case SprinklerType.Extendedcoverage:
-                            nfpa13Properties.ProtectionArea = "Table 8.8.2.1.2[NFPA 13]\r\n8.2.2[NFPA 13]";
-                            nfpa13Properties.MaxSpacing = "Table 8.8.2.1.2[NFPA 13]\r\n8.2.2[NFPA 13]";
+                            nfpa13Properties.ProtectionArea = "Table 8.8.2.1.2[NFPA 13]\r\n8.8.2.2[NFPA 13]";
+                            nfpa13Properties.MaxSpacing = "Table 8.8.2.1.2[NFPA 13]\r\n8.8.2.2[NFPA 13]";
                             nfpa13Properties.MinSpacing = "8.8.3.4[NFPA 13]";
                             nfpa13Properties.TempratureRating = "Table 6.2.5.1\r\n8.3.2";
                             nfpa13Properties.Spacing = "Maximum: Table 8.8.2.1.2[NFPA 13]\r\n8.8.2.2[NFPA 13]\r\nMinimum: 8.8.3.4[NFPA 13]";
@@ -256,7 +256,7 @@ public class NFPA13REdition2016
                             nfpa13Properties.Spacing = "Maximum: Table 8.6.2.2.1(b) [NFPA 13]\r\nMinimum: 8.6.3.4 [NFPA 13]";
                             break;
                         case SprinklerType.Extendedcoverage:
-                            nfpa13Properties.ProtectionArea = "Table 8.8.2.1.2[NFPA 13]\r\n8.2.2[NFPA 13]";
+                            nfpa13Properties.ProtectionArea = "Table 8.8.2.1.2[NFPA 13]\r\n8.8.2.2[NFPA 13]";
                             nfpa13Properties.MaxSpacing = "Table 8.8.2.1.2[NFPA 13]\r\n8.8.3.1[NFPA 13]";
                             nfpa13Properties.MinSpacing = "8.8.3.4 [NFPA 13]";
                             nfpa13Properties.TempratureRating = "Table 6.2.5.1\r\n8.3.2[NFPA 13]";
@@ -284,7 +284,7 @@ public class NFPA13REdition2016
                             nfpa13Properties.Spacing = "Maximum: Table 8.6.2.2.1(b) [NFPA 13]\r\nMinimum: 8.6.3.4 [NFPA 13]";
                             break;
                         case SprinklerType.Extendedcoverage:
-                            nfpa13Properties.ProtectionArea = "Table 8.8.2.1.2[NFPA 13]\r\n8.2.2[NFPA 13]";
+                            nfpa13Properties.ProtectionArea = "Table 8.8.2.1.2[NFPA 13]\r\n8.8.2.2[NFPA 13]";
                             nfpa13Properties.MaxSpacing = "Table 8.8.2.1.2[NFPA 13]\r\n8.8.3.1[NFPA 13]";
                             nfpa13Properties.MinSpacing = "8.8.3.4 [NFPA 13]";
                             nfpa13Properties.TempratureRating = "Table 6.2.5.1\r\n8.3.2 [NFPA 13]";
