@@ -43,6 +43,17 @@ public class InsertNodeNumberingTests
     }
 
     [Fact]
+    public void ACancelledScalePromptKeepsTheScale()
+    {
+        // SC at the first node is cancelled; the node id is asked again and the node placed.
+        var (output, rows) = Nin("Metric\nN1\nSC\n*Cancel*\nN1\n1000,1000\n4000,1000\nA1\n", Pipes);
+
+        Assert.Contains("block=\"SingleNode\" at=1000,1000,0 rotation=0 scale=1,1,1", output);
+        Assert.DoesNotContain("Operation failed", output);
+        Assert.Equal(["N1", "N2", "3000"], rows[1]);
+    }
+
+    [Fact]
     public void ImperialLengthsAreConvertedFromInchesToFeet()
     {
         var (_, rows) = Nin("Imperial\n1\n1000,1000\n4000,1000\nA1\n", Pipes);

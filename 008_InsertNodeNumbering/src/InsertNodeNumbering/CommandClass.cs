@@ -205,10 +205,14 @@ namespace InsertNodeNumbering
                                         isConnector = false;
                                         continue;
                                     case "SC":
-                                        // .Value is read without checking the prompt status, and
-                                        // the value is multiplied into the running scale, so
-                                        // entries of 2 and then 3 give 6.
-                                        scale *= ed.GetDouble("Insert scale").Value;
+                                        // A cancelled prompt leaves the scale as it is. The value
+                                        // is multiplied into the running scale, so entries of 2
+                                        // and then 3 give 6.
+                                        var scaleRes = ed.GetDouble("Insert scale");
+                                        if (scaleRes.Status == PromptStatus.OK)
+                                        {
+                                            scale *= scaleRes.Value;
+                                        }
                                         isConnector = false;
                                         continue;
                                     case "C":
