@@ -91,7 +91,10 @@ namespace JIGBlockRef
                             PromptKeywordOptions pko = new PromptKeywordOptions("\nWhich Double Node Id is Connected to previous Node " + presentNodeAttributes[0] + "?");
                             pko.Keywords.Add(presentBlockAttributes[0].ToString());
                             pko.Keywords.Add(presentBlockAttributes[1].ToString());
-                            var connectedNode1 = _ed.GetKeywords(pko).StringResult;
+                            var pkr = _ed.GetKeywords(pko);
+                            if (pkr.Status != PromptStatus.OK)
+                                break;
+                            var connectedNode1 = pkr.StringResult;
                             pipeLength = Pipe.GetPipesLenghtBetweenNodes(presentNodeAttributes[0], connectedNode1, _doc, unit);
                             formInput.Col1 = presentNodeAttributes[0];
                             formInput.Col2 = connectedNode1;
@@ -118,12 +121,18 @@ namespace JIGBlockRef
                             // one.
                             pko.Keywords.Add((presentBlockAttributes[0]) ?? "");
                             pko.Keywords.Add((presentBlockAttributes[1]) ?? "");
-                            var selectedCurrentBlockIds = _ed.GetKeywords(pko).StringResult;
+                            pkr = _ed.GetKeywords(pko);
+                            if (pkr.Status != PromptStatus.OK)
+                                break;
+                            var selectedCurrentBlockIds = pkr.StringResult;
 
                             pko = new PromptKeywordOptions("\nWhich previous double Node ids is Connected to current double Node ids?");
                             pko.Keywords.Add((presentNodeAttributes[0]) ?? "");
                             pko.Keywords.Add((presentNodeAttributes[1]) ?? "");
-                            var selectedPrevBlockIds = _ed.GetKeywords(pko).StringResult;
+                            pkr = _ed.GetKeywords(pko);
+                            if (pkr.Status != PromptStatus.OK)
+                                break;
+                            var selectedPrevBlockIds = pkr.StringResult;
 
                             // For pair to pair, the row runs from the chosen previous id to the
                             // chosen current id, and the internal row of the new pair follows it.
