@@ -1,3 +1,4 @@
+using System.Text.RegularExpressions;
 using ClosedXML.Excel;
 using Xunit;
 
@@ -60,5 +61,20 @@ public class InsertNodeNumberingTests
 
         Assert.Equal(["Start Node", "End Node", "Pipe Lenght (ft)"], rows[0]);
         Assert.Equal(["1", "2", "250"], rows[1]);
+    }
+
+    // D at the first node's prompt turns to double nodes: an empty bottom id asks both ids again, and the node takes
+    // the two last entered; Esc at the bottom id ends the command with no node.
+    [Theory]
+    [InlineData("T0\n\nT1\nB1\n1000,1000\n*Cancel*\n", "T1 B1")]
+    [InlineData("T0\n*Cancel*\n", "")]
+    public void ADoubleNodeTakesTheTopAndBottomIdsLastEntered(string ids, string texts)
+    {
+        var output = HostSession.Run("DIALOG click okButton\nDIALOG click closeButton\nNIN\nMetric\nN1\nD\n" + ids + "DUMP\n", Pipes);
+
+        Assert.DoesNotContain("Operation failed", output);
+        Assert.Contains("Command: DUMP", output);
+        var dump = output.Substring(output.LastIndexOf("Command: DUMP", StringComparison.Ordinal));
+        Assert.Equal(texts, string.Join(" ", Regex.Matches(dump, "ATTRIB .*? text=\"([^\"]*)\"").Cast<Match>().Select(m => m.Groups[1].Value)));
     }
 }
