@@ -74,6 +74,17 @@ public class DefineLayoutTests
         else Assert.EndsWith(kept, Entity(output, "BRAVOTRASoffit"));
     }
 
+    // Esc at a rectangle's first corner ends with no wall: the point picked next is no second corner.
+    [Fact]
+    public void EscAtARectanglesFirstCornerDrawsNoWall()
+    {
+        var output = HostSession.Run("DIALOG click okButton\nDIALOG click closeButton\nNLD\nDIALOG rdnMetric 1\nDIALOG click btnWallsAndSoffit\n" +
+            "Rectangle\n*Cancel*\n10000,7000\n*Cancel*\nDUMP\n");
+
+        Assert.Contains("Command: DUMP", output);
+        Assert.Null(Entity(output, "BRAVOTRAWall"));
+    }
+
     // A room without soffits drawn as a rectangle, and the object form's rectangular ceiling diffuser about to be drawn.
     private const string Diffuser = "DIALOG click okButton\nDIALOG click closeButton\nNLD\nDIALOG rdnMetric 1\nDIALOG click btnWallsAndSoffit\n" +
         "Rectangle\n0,0\n10000,7000\nNext\nShow\nDIALOG click btnSelectObjects\n2000,2000\nDIALOG rdnDefuser 1\nDIALOG rdnRectangular 1\nDIALOG click btnDraw\n";
