@@ -85,6 +85,26 @@ public class DefineLayoutTests
         Assert.Null(Entity(output, "BRAVOTRAWall"));
     }
 
+    // Select similar on a picked column block finds its references on locked layers too.
+    [Fact]
+    public void SimilarColumnBlocksOnALockedLayerAreDrawnAsColumns()
+    {
+        const string drawing = """
+            LAYER "Structure" locked
+            BLOCK "Col" origin=0,0,0
+              LWPOLYLINE layer="0" closed v=-200,-200 v=200,-200 v=200,200 v=-200,200
+            ENDBLOCK
+            INSERT #C1 layer="0" block="Col" at=3000,3000,0
+            INSERT #C2 layer="Structure" block="Col" at=6000,3000,0
+            """;
+        var output = HostSession.Run("DIALOG click okButton\nDIALOG click closeButton\nNLD\nDIALOG rdnMetric 1\nDIALOG click btnWallsAndSoffit\n" +
+            "Rectangle\n0,0\n10000,7000\nNext\nShow\nDIALOG click btnSelectColumn\n3200,3000\nDIALOG click buttonConfirm\nYes\n*Cancel*\nDUMP\n", drawing);
+
+        Assert.DoesNotContain("eOnLockedLayer", output);
+        Assert.Contains("layer=\"Column\" alpha=70 closed width=13 v=2800,2800 v=3200,2800 v=3200,3200 v=2800,3200", output);
+        Assert.Contains("layer=\"Column\" alpha=70 closed width=13 v=5800,2800 v=6200,2800 v=6200,3200 v=5800,3200", output);
+    }
+
     // A room without soffits drawn as a rectangle, and the object form's rectangular ceiling diffuser about to be drawn.
     private const string Diffuser = "DIALOG click okButton\nDIALOG click closeButton\nNLD\nDIALOG rdnMetric 1\nDIALOG click btnWallsAndSoffit\n" +
         "Rectangle\n0,0\n10000,7000\nNext\nShow\nDIALOG click btnSelectObjects\n2000,2000\nDIALOG rdnDefuser 1\nDIALOG rdnRectangular 1\nDIALOG click btnDraw\n";
