@@ -116,6 +116,16 @@ public class DesignAssistantTests
     }
 
     [Fact]
+    public void NsitWithATileOutsideTheRoomStillPlacesThePendent()
+    {
+        // No copy of a tile far outside lies in the room: no centres are found, and the template tile is erased all the same.
+        var dump = Run(Room, "NSIT\n" + Form() + "DIALOG rdnPendent true\nDIALOG click btnInsert\n6000,4500\n20000,20000\n21200,20000\n21200,21200\n3100,2900\n*Cancel*\n");
+
+        Assert.Single(Lines(dump, "INSERT"));
+        Assert.Single(Lines(dump, "LWPOLYLINE"));
+    }
+
+    [Fact]
     public void SmallRoomRuleExtendsThePendentCoverageAndTurnsBlockAndCoverageTogether()
     {
         var smallRoom = Layers + """LWPOLYLINE #10 layer="BRAVOTRAWall" closed v=0,0 v=8000,0 v=8000,6000 v=0,6000""" + "\n";
