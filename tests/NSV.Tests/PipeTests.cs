@@ -50,10 +50,12 @@ public class PipeTests
     public void NpsJoinsPipeEndsThatMeetWithinThePointTolerance()
     {
         // The first joint moved to 100.0005, where the branch starts 0.00002 off the run's ends, across a step
-        // of the third decimal.
+        // of the third decimal. The last sprinkler sits 0.05 past its pipe's end and the supply is picked 0.05
+        // off the start, both within the 0.1 point tolerance: missing that sprinkler would size the first pipe
+        // for three (1.25).
         var joint = Tree.Replace("to=100,0,0", "to=100.00049,0,0").Replace("from=100,0,0 to=200", "from=100.00049,0,0 to=200")
-            .Replace("from=100,0,0 to=100,50,0", "from=100.00051,0,0 to=100,50,0");
-        var output = HostSession.Run(Load + "NPS\nImperial\n0,0\nDUMP\n", WithHead(joint));
+            .Replace("from=100,0,0 to=100,50,0", "from=100.00051,0,0 to=100,50,0").Replace("at=400,0,0", "at=400.05,0,0");
+        var output = HostSession.Run(Load + "NPS\nImperial\n0.05,0\nDUMP\n", WithHead(joint));
 
         Assert.Contains("x1000=\"dia:1.5\"", LineFrom(output, "0,0", "100.00049,0"));
         Assert.Equal(7, output.Split('\n').Count(l => l.Contains("xapp=\"NSVPipe\"")));
