@@ -202,6 +202,30 @@ public class PipeTests
     }
 
     [Fact]
+    public void NaseLeavesThePipeBlocksAndDrawsNoLineWhenASizeIsNotANumber()
+    {
+        // The second pipe block's size cannot be read: the run is undone and says why, and the first block,
+        // kept, gets no pipe line beside it.
+        const string import = """
+            BLOCK "AS_Pipe_1" origin=0,0,0
+              LINE layer="0" from=0,0,0 to=50,0,0
+            ENDBLOCK
+            INSERT layer="0" block="AS_Pipe_1" at=-50,0,0
+              ATTRIB layer="0" text="Pipe" at=0,0,0 height=1 tag="Category"
+              ATTRIB layer="0" text="1" at=0,0,0 height=1 tag="Size"
+            INSERT layer="0" block="AS_Pipe_1" at=0,0,0
+              ATTRIB layer="0" text="Pipe" at=0,0,0 height=1 tag="Category"
+              ATTRIB layer="0" text="abc" at=0,0,0 height=1 tag="Size"
+            """;
+        var output = HostSession.Run(Load + "NASE\n\nDUMP\n", import);
+
+        var dump = output.Substring(output.LastIndexOf("Command: DUMP"));
+        Assert.Contains("Invalid pipe size: abc", output);
+        Assert.DoesNotContain("layer=\"PIPE\"", dump);
+        Assert.Equal(2, dump.Split('\n').Count(l => l.StartsWith("INSERT ")));
+    }
+
+    [Fact]
     public void NpgRedrawsThePipeLinesAsAPipeGraphWithTheirData()
     {
         const string pipes = """
