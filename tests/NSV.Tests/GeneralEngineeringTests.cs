@@ -57,10 +57,13 @@ public class GeneralEngineeringTests
     [Fact]
     public void NlomCountsSprinklersValvesAndPickedBlocksAndSumsThePipesIntoTablesAndForms()
     {
-        // Window round everything, the hangers picked, Enter; both exports at text height 100; each form opened.
-        var output = HostSession.Run(LicenceForms + "NLOM\n-500,-500\n10000,7000\nC1\n\nBoth\n100\n" +
+        // Window round everything, the hangers picked, then a sign on the window's edge (none of its kind lies
+        // wholly inside, so the pick is asked again and the hangers stay picked), Enter; both exports at text
+        // height 100; each form opened.
+        const string sign = "\nBLOCK \"Sign\" origin=0,0,0\n  LINE layer=\"0\" from=-50,0,0 to=50,0,0\nENDBLOCK\nINSERT #E1 layer=\"0\" block=\"Sign\" at=10000,3000,0\n";
+        var output = HostSession.Run(LicenceForms + "NLOM\n-500,-500\n10000,7000\nC1\nE1\n\nBoth\n100\n" +
             string.Concat(new[] { "sprinklersButton", "devicesButton", "blocksButton", "pipesButton" }.Select(b => $"DIALOG click {b}\nDIALOG show tableGridView\n")) +
-            "DUMP\n", WithSpecification(Drawing).Replace("\r", ""));
+            "DUMP\n", WithSpecification(Drawing + sign).Replace("\r", ""));
 
         Assert.Contains("Pendent | Pendent | 3 | TYCO | 68 | 15 | 80 | White | Quick", Grid(output, "sprinklersButton"));
         Assert.Contains("Gate Valve | Gate Valve | 1", Grid(output, "devicesButton"));
