@@ -136,4 +136,18 @@ public class AutomaticBeamRuleTests
         // Nothing is shaded by a beam outside the area.
         Assert.Null(ShadowUtils.Calculate(Outline(false, 5000, -1000, 5000, 5000), sprinkler, pca));
     }
+
+    // A round column 1000 from the sprinkler, seen from its right (one tangent lies below the 0 angle) and from
+    // above: the same shadow, turned.
+    [Fact]
+    public void ARoundColumnCastsTheSameShadowSeenFromTheRightAsFromAbove()
+    {
+        var pca = Outline(true, -2000, -2000, 6000, -2000, 6000, 6000, -2000, 6000);
+        using var column = new Circle(new Point3d(2000, 2000, 0), Vector3d.ZAxis, 300);
+
+        var right = AutomaticBeamRule.ObjectShadowCalculator.GetObjectShadow(column, new Point3d(3000, 2000, 0), pca, true);
+        var above = AutomaticBeamRule.ObjectShadowCalculator.GetObjectShadow(column, new Point3d(2000, 3000, 0), pca, true);
+        Assert.True(above.Area > 0);
+        Assert.Equal(above.Area, right.Area, 3);
+    }
 }
