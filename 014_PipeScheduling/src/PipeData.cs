@@ -37,7 +37,7 @@ namespace PipeScheduling
         /// Sets pipe dia on pipe objects xdata in drawing
         /// </summary>
         /// <param name="tr">The Database transaction that is used or being processed</param>
-        public void SexPipeXdata(Transaction tr)
+        public void SetPipeXdata(Transaction tr)
         {
             // Stored as the "dia" entry under the "NSVPipe" application name. The value is inches
             // or millimetres depending on InputData.Unit.

@@ -46,7 +46,7 @@ namespace PipeScheduling
                 foreach (var pipe in pipeGraph.Edges)
                 {
                     pipe.InitializePipeSize(pipeGraph);
-                    pipe.SexPipeXdata(transaction);
+                    pipe.SetPipeXdata(transaction);
                 }
                 transaction.Commit();
             }
