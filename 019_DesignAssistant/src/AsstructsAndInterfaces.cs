@@ -59,7 +59,7 @@ namespace Design_Assistant
     /// </summary>
     internal static class Debugger
     {
-        public static Region ShitRegion { get; set; }
+        public static Region UncoveredArea { get; set; }
     }
 
 }

@@ -93,7 +93,7 @@ namespace GardaVik.Objects
 
             var obstacleToDraw = (obstacleReg.ToPolyline()[0] as Polyline);
             // Runs before drawing, so only older hidden obstacles are matched, never the new one.
-            DeleteOldShit(obstaclePl.Clone() as Polyline);
+            DeleteOldObstacles(obstaclePl.Clone() as Polyline);
             // Drops the trailing vertex of the region outline, which is treated as a repeat of the
             // first, and closes the polyline instead.
             obstacleToDraw.RemoveVertexAt(obstacleToDraw.NumberOfVertices - 1);
@@ -205,7 +205,7 @@ namespace GardaVik.Objects
             var ed = doc.Editor;
             var db = doc.Database;
 
-            DeleteOldShit(obstacleCircle.Clone() as Circle);
+            DeleteOldObstacles(obstacleCircle.Clone() as Circle);
 
             var circle = new Circle();
             circle.Layer = PelnoFen.Enums.NSVLayers.Objects.ToString();
@@ -325,7 +325,7 @@ namespace GardaVik.Objects
         /// Erases hidden obstacles whose centroid lies inside the source shape grown by 3, or
         /// inside the circle. Only entities whose stored type parses as an ObjectType are erased.
         /// </summary>
-        private static void DeleteOldShit(Entity sourceObj)
+        private static void DeleteOldObstacles(Entity sourceObj)
         {
             var doc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument;
             var ed = doc.Editor;

@@ -128,7 +128,7 @@ namespace GardaVik.Objects
                     return;
                 foreach (var selectedObj in selectedObjects)
                 {
-                    NSVDBResidentObjCreator.CreatePolyline(CreateRectangularShit(selectedObj, sh_width), ot, thickness, elevation, _unit);
+                    NSVDBResidentObjCreator.CreatePolyline(CreateRectangularOutline(selectedObj, sh_width), ot, thickness, elevation, _unit);
                 }
 
             }
@@ -382,7 +382,7 @@ namespace GardaVik.Objects
             var width = GetObjectWidth();
             if (width == -1)
                 return null;
-            var rect = CreateRectangularShit(pl_line, width);
+            var rect = CreateRectangularOutline(pl_line, width);
             return rect;
         }
 
@@ -393,7 +393,7 @@ namespace GardaVik.Objects
         /// (0,-2), (10,-2), (10,2). A zero-length segment has no direction to normalise, so both
         /// points must differ.
         /// </summary>
-        private Polyline CreateRectangularShit(Polyline pl, double width)
+        private Polyline CreateRectangularOutline(Polyline pl, double width)
         {
             Polyline rect = new Polyline();
             // Only vertices 0 and 1 are read, so pl must have at least two vertices.

@@ -22,7 +22,7 @@ namespace Design_Assistant.NSVObjects
       var ed = Application.DocumentManager.MdiActiveDocument.Editor;
       var doc = Application.DocumentManager.MdiActiveDocument.Database;
 
-      var invisbleEntities = GetInvisibleShit();
+      var invisbleEntities = GetInvisibleEntities();
       var texts=new List<DBText>();
       // Entities are made visible first so the user can pick them on screen.
       LocalUtils.ToggleEntitesVisibilityState(invisbleEntities,true);
@@ -71,7 +71,7 @@ namespace Design_Assistant.NSVObjects
     /// Collects the invisible polylines and circles on the layout layer.
     /// </summary>
     /// <returns></returns>
-    private static List<Entity> GetInvisibleShit()
+    private static List<Entity> GetInvisibleEntities()
       {
       var ed = Application.DocumentManager.MdiActiveDocument.Editor;
       var doc = Application.DocumentManager.MdiActiveDocument.Database;

@@ -417,7 +417,7 @@ namespace Design_Assistant.Pendent
         }
         catch (Exception ex)
         {
-          Debugger.ShitRegion = this.Sprinkler.UncoveredArea;
+          Debugger.UncoveredArea = this.Sprinkler.UncoveredArea;
           // If conversion fails the rest of the preview, including the sprinkler block, is skipped
           // for this frame.
           return true;
