@@ -1,7 +1,7 @@
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
 using NSVLibUtils;
-using static AutomaticBeamRule.NSVShitFinder;
+using static AutomaticBeamRule.NSVEntityFinder;
 using System;
 using System.Collections.Generic;
 using System.Linq;

@@ -6,7 +6,7 @@ using System.Linq;
 namespace AutomaticBeamRule;
 
 
-public static class NSVShitFinder
+public static class NSVEntityFinder
 {
     public static class SprinklerFinder
     {
