@@ -205,18 +205,16 @@ namespace Design_Assistant
                     return null;
                 if (psr.Value.Count > 0)
                 {
-                    // Works on a clone so that the boolean operation leaves the cell's own region
-                    // unchanged.
-                    Region region = mesh.Region.Clone() as Region;
                     foreach (ObjectId oid in psr.Value.GetObjectIds())
                     {
                         if (transaction.GetObject(oid, OpenMode.ForRead) is Hatch hatch)
                         {
                             Region hatchRegion = HatchToRegion(hatch.Clone() as Hatch);
-                            region = mesh.Region.Clone() as Region;
+                            // Each hatch is intersected with a fresh clone of the cell's region, so
+                            // the boolean operation leaves the cell's own region unchanged.
+                            Region region = mesh.Region.Clone() as Region;
                             region.BooleanOperation(Autodesk.AutoCAD.DatabaseServices.BooleanOperationType.BoolIntersect, hatchRegion);
                             // Returns the first hatch that overlaps the cell with positive area.
-                            // Each hatch is intersected with a fresh copy of the cell's region.
                             if (region.Area > 0)
                             {
                                 // Nothing is written to the drawing, so the transaction is aborted
