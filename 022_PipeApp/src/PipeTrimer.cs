@@ -191,8 +191,9 @@ namespace PipeApp
 
             Extents3d extents = LocalUtils.GetGeometricExtents(blkRef);
             Vector3d dynamicVector = FindDynamicVector(blkRef);
-            Point3d point1         = extents.MinPoint.Add(-new Vector3d(Math.Abs(dynamicVector.X), Math.Abs(dynamicVector.Y), Math.Abs(dynamicVector.Z)));
-            Point3d point2         = extents.MaxPoint.Add(new Vector3d(Math.Abs(dynamicVector.X), Math.Abs(dynamicVector.Y), Math.Abs(dynamicVector.Z)));
+            var padding            = new Vector3d(Math.Abs(dynamicVector.X), Math.Abs(dynamicVector.Y), Math.Abs(dynamicVector.Z));
+            Point3d point1         = extents.MinPoint.Add(-padding);
+            Point3d point2         = extents.MaxPoint.Add(padding);
             var overkill = new Polyline(4);
             overkill.AddVertexAt(0, new Point2d(point1.X, point1.Y), 0.0, 0.0, 0.0);
             overkill.AddVertexAt(1, new Point2d(point2.X, point1.Y), 0.0, 0.0, 0.0);
