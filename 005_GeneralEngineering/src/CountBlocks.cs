@@ -25,15 +25,15 @@ namespace GeneralEngineering
             {
                 var d = new Dictionary<string, string>();
                 var blkName = blk.TrueName();
-                // Counts every reference with this name, so three references named "VALVE" give
-                // Quantity 3 on the single row kept for that name.
-                int blkCount = allBlocks.Count(item => item.TrueName() == blkName);
                 // Only the first reference of each name becomes a row; attributes of later
                 // references with the same name are ignored.
                 if (result.Any(item => item["Block Name"] == "STR|" + blkName))
                 {
                     continue;
                 }
+                // Counts every reference with this name, so three references named "VALVE" give
+                // Quantity 3 on the single row kept for that name.
+                int blkCount = allBlocks.Count(item => item.TrueName() == blkName);
                 d.Add("Block Name", "STR|" + blkName);
                 d.Add("Symbol", "BLK|" + blk.Name);
                 d.Add("Quantity", $"INT|{blkCount}");
