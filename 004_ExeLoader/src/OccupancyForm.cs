@@ -352,9 +352,9 @@ namespace ExeLoader
             }
         }
         /// <summary>
-        /// Replaces the stored list for the current standard and edition with the list box's
-        /// checked items, then points _currntCheckedItems at it. Only items currently shown are
-        /// saved, so a filtered list saves only its visible checks.
+        /// Replaces the shown items of the stored list for the current standard and edition with
+        /// the list box's checked items, then points _currntCheckedItems at it. Checks of items
+        /// that a search hides are kept.
         /// </summary>
         private void updateLists()
         {
@@ -363,7 +363,7 @@ namespace ExeLoader
                 switch (FormResults.NFPACode)
                 {
                     case NFPACode.NFPA13:
-                        _checkIndicesNFPA13_2013.Clear();
+                        _checkIndicesNFPA13_2013.RemoveAll(occupancyCheckedLBox.Items.Contains);
                         foreach (var item in occupancyCheckedLBox.CheckedItems)
                         {
                             _checkIndicesNFPA13_2013.Add(item.ToString());
@@ -371,7 +371,7 @@ namespace ExeLoader
                         _currntCheckedItems = _checkIndicesNFPA13_2013;
                         break;
                     case NFPACode.NFPA13R:
-                        _checkIndicesNFPA13R_2013.Clear();
+                        _checkIndicesNFPA13R_2013.RemoveAll(occupancyCheckedLBox.Items.Contains);
                         foreach (var item in occupancyCheckedLBox.CheckedItems)
                         {
                             _checkIndicesNFPA13R_2013.Add(item.ToString());
@@ -379,7 +379,7 @@ namespace ExeLoader
                         _currntCheckedItems = _checkIndicesNFPA13R_2013;
                         break;
                     case NFPACode.NFPA13D:
-                        _checkIndicesNFPA13D_2013.Clear();
+                        _checkIndicesNFPA13D_2013.RemoveAll(occupancyCheckedLBox.Items.Contains);
                         foreach (var item in occupancyCheckedLBox.CheckedItems)
                         {
                             _checkIndicesNFPA13D_2013.Add(item.ToString());
@@ -393,7 +393,7 @@ namespace ExeLoader
                 switch (FormResults.NFPACode)
                 {
                     case NFPACode.NFPA13:
-                        _checkIndicesNFPA13_2016.Clear();
+                        _checkIndicesNFPA13_2016.RemoveAll(occupancyCheckedLBox.Items.Contains);
                         foreach (var item in occupancyCheckedLBox.CheckedItems)
                         {
                             _checkIndicesNFPA13_2016.Add(item.ToString());
@@ -401,7 +401,7 @@ namespace ExeLoader
                         _currntCheckedItems = _checkIndicesNFPA13_2016;
                         break;
                     case NFPACode.NFPA13R:
-                        _checkIndicesNFPA13R_2016.Clear();
+                        _checkIndicesNFPA13R_2016.RemoveAll(occupancyCheckedLBox.Items.Contains);
                         foreach (var item in occupancyCheckedLBox.CheckedItems)
                         {
                             _checkIndicesNFPA13R_2016.Add(item.ToString());
@@ -409,7 +409,7 @@ namespace ExeLoader
                         _currntCheckedItems = _checkIndicesNFPA13R_2016;
                         break;
                     case NFPACode.NFPA13D:
-                        _checkIndicesNFPA13D_2016.Clear();
+                        _checkIndicesNFPA13D_2016.RemoveAll(occupancyCheckedLBox.Items.Contains);
                         foreach (var item in occupancyCheckedLBox.CheckedItems)
                         {
                             _checkIndicesNFPA13D_2016.Add(item.ToString());

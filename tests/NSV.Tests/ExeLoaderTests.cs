@@ -122,4 +122,18 @@ public class ExeLoaderTests
             Assert.NotEqual(note, Tab(form, "Office- NFPA 13 (2013)").Controls.OfType<RichTextBox>().Last().Text);
         }
     });
+
+    [Fact]
+    public void ACheckMadeWhileASearchHidesACheckedItemKeepsThatItemChecked() => UiThread.Run(() =>
+    {
+        using var form = Tick("Bedroom");
+        var search = All(form).Single(c => c.GetType().Name == "PlaceHolderTextBox");
+        var list = Find<CheckedListBox>(form, "occupancyCheckedLBox");
+        search.Text = "Office";
+        list.SetItemChecked(list.Items.IndexOf("Office"), true);
+        search.Text = "";
+
+        Assert.True(list.GetItemChecked(list.Items.IndexOf("Bedroom")));
+        Assert.Equal(2, Find<TabControl>(form, "tabControl1").TabCount);
+    });
 }
