@@ -353,16 +353,17 @@ namespace Form1
 
             // Move forward to find the colon and then the start of the value
             int colonIndex = jsonString.IndexOf(':', startIndex) + 1;
-            // A quoted value runs from just after the colon to its closing quote; UpdateJson writes
-            // the text unescaped, so that is the next quote. Any other value runs up to the next
-            // comma, closing brace or closing bracket. For example, in "storeyTextBox": "3", the
-            // raw value is "3" with its quotes.
+            // A quoted value runs from just after the colon to its closing quote; a backslash
+            // escapes the character after it, as UpdateJson writes a quote or backslash. Any other
+            // value runs up to the next comma, closing brace or closing bracket. For example, in
+            // "storeyTextBox": "3", the raw value is "3" with its quotes.
             int valueStart = colonIndex;
             while (valueStart < jsonString.Length && char.IsWhiteSpace(jsonString[valueStart])) valueStart++;
             if (valueStart < jsonString.Length && jsonString[valueStart] == '"')
             {
-                int closingQuote = jsonString.IndexOf('"', valueStart + 1);
-                valueStart = closingQuote == -1 ? -1 : closingQuote + 1;
+                int closingQuote = valueStart + 1;
+                while (closingQuote < jsonString.Length && jsonString[closingQuote] != '"') closingQuote += jsonString[closingQuote] == '\\' ? 2 : 1;
+                valueStart = closingQuote >= jsonString.Length ? -1 : closingQuote + 1;
             }
             else
             {
@@ -381,7 +382,7 @@ namespace Form1
             // as the bare text true or 12, so a JSON boolean and the string "true" read alike.
             if (value.StartsWith("\"") && value.EndsWith("\""))
             {
-                value = value.Substring(1, value.Length - 2);
+                value = System.Text.RegularExpressions.Regex.Replace(value.Substring(1, value.Length - 2), @"\\([\\""])", "$1");
             }
 
             return value;

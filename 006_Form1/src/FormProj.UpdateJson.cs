@@ -373,171 +373,171 @@ namespace Form1
                 ", \"doubleRadio\": " + doubleRadio.Checked.ToString().ToLower() +
                 ", \"nonRadio\": " + nonRadio.Checked.ToString().ToLower() +
 
-                ", \"scopeAreaTextBox\": \"" + scopeAreaTextBox.Text + "\"" +
-                ", \"scopeFlangeTextBox\": \"" + scopeFlangeTextBox.Text + "\"" +
-                ", \"descriptionTextBox\": \"" + descriptionTextBox.Text + "\"" +
-                ", \"storeyTextBox\": \"" + storeyTextBox.Text + "\"" +
-                ", \"heightTextBox\": \"" + heightTextBox.Text + "\"" +
-                ", \"constructionTextBox\": \"" + constructionTextBox.Text + "\"" +
-                ", \"OccupancyTextBox\": \"" + OccupancyTextBox.Text + "\"" +
-                ", \"buildingCodeTextBox\": \"" + standpipelocBuildingCodeTextBox.Text + "\"" +
+                ", \"scopeAreaTextBox\": \"" + JsonText(scopeAreaTextBox.Text) + "\"" +
+                ", \"scopeFlangeTextBox\": \"" + JsonText(scopeFlangeTextBox.Text) + "\"" +
+                ", \"descriptionTextBox\": \"" + JsonText(descriptionTextBox.Text) + "\"" +
+                ", \"storeyTextBox\": \"" + JsonText(storeyTextBox.Text) + "\"" +
+                ", \"heightTextBox\": \"" + JsonText(heightTextBox.Text) + "\"" +
+                ", \"constructionTextBox\": \"" + JsonText(constructionTextBox.Text) + "\"" +
+                ", \"OccupancyTextBox\": \"" + JsonText(OccupancyTextBox.Text) + "\"" +
+                ", \"buildingCodeTextBox\": \"" + JsonText(standpipelocBuildingCodeTextBox.Text) + "\"" +
                 ", \"NFPA13ComboBox\": " + NFPA13ComboBox.SelectedIndex.ToString() +
                 ", \"NFPA13DComboBox\": " + NFPA13DComboBox.SelectedIndex.ToString() +
                 ", \"NFPA13RComboBox\": " + NFPA13RComboBox.SelectedIndex.ToString() +
 
                 ", \"intBuildingCodeComboBox\": " + intBuildingCodeComboBox.SelectedIndex.ToString() +
-                ", \"locBuildingCodeTextBox\": \"" + locBuildingCodeTextBox.Text + "\"" +
-                ", \"activeSolutionTextBox\": \"" + activeSolutionTextBox.Text + "\"" +
+                ", \"locBuildingCodeTextBox\": \"" + JsonText(locBuildingCodeTextBox.Text) + "\"" +
+                ", \"activeSolutionTextBox\": \"" + JsonText(activeSolutionTextBox.Text) + "\"" +
 
-                ", \"extraHazard2AreaIncludeno1TextBox\": \"" + extraHazard2AreaIncludeno1TextBox.Text + "\"" +
-                ", \"extraHazard2AreaIncludeno2TextBox\": \"" + extraHazard2AreaIncludeno2TextBox.Text + "\"" +
-                ", \"extraHazard2AreaIncludeno3TextBox\": \"" + extraHazard2AreaIncludeno3TextBox.Text + "\"" +
+                ", \"extraHazard2AreaIncludeno1TextBox\": \"" + JsonText(extraHazard2AreaIncludeno1TextBox.Text) + "\"" +
+                ", \"extraHazard2AreaIncludeno2TextBox\": \"" + JsonText(extraHazard2AreaIncludeno2TextBox.Text) + "\"" +
+                ", \"extraHazard2AreaIncludeno3TextBox\": \"" + JsonText(extraHazard2AreaIncludeno3TextBox.Text) + "\"" +
                 ", \"extraHazard2no11Radio\": " + extraHazard2no11Radio.Checked.ToString().ToLower() +
                 ", \"extraHazard2no12Radio\": " + extraHazard2no12Radio.Checked.ToString().ToLower() +
                 ", \"extraHazard2no21Radio\": " + extraHazard2no21Radio.Checked.ToString().ToLower() +
                 ", \"extraHazard2no22Radio\": " + extraHazard2no22Radio.Checked.ToString().ToLower() +
                 ", \"extraHazard2no31Radio\": " + extraHazard2no31Radio.Checked.ToString().ToLower() +
                 ", \"extraHazard2no32Radio\": " + extraHazard2no32Radio.Checked.ToString().ToLower() +
-                ", \"extraHazard2no1percentTextBox\": \"" + extraHazard2no1percentTextBox.Text + "\"" +
-                ", \"extraHazard2no2percentTextBox\": \"" + extraHazard2no2percentTextBox.Text + "\"" +
-                ", \"extraHazard2no3percentTextBox\": \"" + extraHazard2no3percentTextBox.Text + "\"" +
+                ", \"extraHazard2no1percentTextBox\": \"" + JsonText(extraHazard2no1percentTextBox.Text) + "\"" +
+                ", \"extraHazard2no2percentTextBox\": \"" + JsonText(extraHazard2no2percentTextBox.Text) + "\"" +
+                ", \"extraHazard2no3percentTextBox\": \"" + JsonText(extraHazard2no3percentTextBox.Text) + "\"" +
                 ", \"extraHazard2no1appiedComboBox\": " + extraHazard2no1appiedComboBox.SelectedIndex.ToString() +
                 ", \"extraHazard2no2appiedComboBox\": " + extraHazard2no2appiedComboBox.SelectedIndex.ToString() +
                 ", \"extraHazard2no3appiedComboBox\": " + extraHazard2no3appiedComboBox.SelectedIndex.ToString() +
-                ", \"extraHazard2no1resultTextBox\": \"" + extraHazard2no1resultTextBox.Text + "\"" +
-                ", \"extraHazard2no2resultTextBox\": \"" + extraHazard2no2resultTextBox.Text + "\"" +
-                ", \"extraHazard2no3resultTextBox\": \"" + extraHazard2no3resultTextBox.Text + "\"" +
-                ", \"extraHazard2no1reachTextBox\": \"" + extraHazard2no1reachTextBox.Text + "\"" +
-                ", \"extraHazard2no2reachTextBox\": \"" + extraHazard2no2reachTextBox.Text + "\"" +
-                ", \"extraHazard2no3reachTextBox\": \"" + extraHazard2no3reachTextBox.Text + "\"" +
+                ", \"extraHazard2no1resultTextBox\": \"" + JsonText(extraHazard2no1resultTextBox.Text) + "\"" +
+                ", \"extraHazard2no2resultTextBox\": \"" + JsonText(extraHazard2no2resultTextBox.Text) + "\"" +
+                ", \"extraHazard2no3resultTextBox\": \"" + JsonText(extraHazard2no3resultTextBox.Text) + "\"" +
+                ", \"extraHazard2no1reachTextBox\": \"" + JsonText(extraHazard2no1reachTextBox.Text) + "\"" +
+                ", \"extraHazard2no2reachTextBox\": \"" + JsonText(extraHazard2no2reachTextBox.Text) + "\"" +
+                ", \"extraHazard2no3reachTextBox\": \"" + JsonText(extraHazard2no3reachTextBox.Text) + "\"" +
 
-                ", \"extraHazard1AreaIncludeno1TextBox\": \"" + extraHazard1AreaIncludeno1TextBox.Text + "\"" +
-                ", \"extraHazard1AreaIncludeno2TextBox\": \"" + extraHazard1AreaIncludeno2TextBox.Text + "\"" +
-                ", \"extraHazard1AreaIncludeno3TextBox\": \"" + extraHazard1AreaIncludeno3TextBox.Text + "\"" +
+                ", \"extraHazard1AreaIncludeno1TextBox\": \"" + JsonText(extraHazard1AreaIncludeno1TextBox.Text) + "\"" +
+                ", \"extraHazard1AreaIncludeno2TextBox\": \"" + JsonText(extraHazard1AreaIncludeno2TextBox.Text) + "\"" +
+                ", \"extraHazard1AreaIncludeno3TextBox\": \"" + JsonText(extraHazard1AreaIncludeno3TextBox.Text) + "\"" +
                 ", \"extraHazard1no11Radio\": " + extraHazard1no11Radio.Checked.ToString().ToLower() +
                 ", \"extraHazard1no12Radio\": " + extraHazard1no12Radio.Checked.ToString().ToLower() +
                 ", \"extraHazard1no21Radio\": " + extraHazard1no21Radio.Checked.ToString().ToLower() +
                 ", \"extraHazard1no22Radio\": " + extraHazard1no22Radio.Checked.ToString().ToLower() +
                 ", \"extraHazard1no31Radio\": " + extraHazard1no31Radio.Checked.ToString().ToLower() +
                 ", \"extraHazard1no32Radio\": " + extraHazard1no32Radio.Checked.ToString().ToLower() +
-                ", \"extraHazard1no1percentTextBox\": \"" + extraHazard1no1percentTextBox.Text + "\"" +
-                ", \"extraHazard1no2percentTextBox\": \"" + extraHazard1no2percentTextBox.Text + "\"" +
-                ", \"extraHazard1no3percentTextBox\": \"" + extraHazard1no3percentTextBox.Text + "\"" +
+                ", \"extraHazard1no1percentTextBox\": \"" + JsonText(extraHazard1no1percentTextBox.Text) + "\"" +
+                ", \"extraHazard1no2percentTextBox\": \"" + JsonText(extraHazard1no2percentTextBox.Text) + "\"" +
+                ", \"extraHazard1no3percentTextBox\": \"" + JsonText(extraHazard1no3percentTextBox.Text) + "\"" +
                 ", \"extraHazard1no1appiedComboBox\": " + extraHazard1no1appiedComboBox.SelectedIndex.ToString() +
                 ", \"extraHazard1no2appiedComboBox\": " + extraHazard1no2appiedComboBox.SelectedIndex.ToString() +
                 ", \"extraHazard1no3appiedComboBox\": " + extraHazard1no3appiedComboBox.SelectedIndex.ToString() +
-                ", \"extraHazard1no1resultTextBox\": \"" + extraHazard1no1resultTextBox.Text + "\"" +
-                ", \"extraHazard1no2resultTextBox\": \"" + extraHazard1no2resultTextBox.Text + "\"" +
-                ", \"extraHazard1no3resultTextBox\": \"" + extraHazard1no3resultTextBox.Text + "\"" +
-                ", \"extraHazard1no1reachTextBox\": \"" + extraHazard1no1reachTextBox.Text + "\"" +
-                ", \"extraHazard1no2reachTextBox\": \"" + extraHazard1no2reachTextBox.Text + "\"" +
-                ", \"extraHazard1no3reachTextBox\": \"" + extraHazard1no3reachTextBox.Text + "\"" +
+                ", \"extraHazard1no1resultTextBox\": \"" + JsonText(extraHazard1no1resultTextBox.Text) + "\"" +
+                ", \"extraHazard1no2resultTextBox\": \"" + JsonText(extraHazard1no2resultTextBox.Text) + "\"" +
+                ", \"extraHazard1no3resultTextBox\": \"" + JsonText(extraHazard1no3resultTextBox.Text) + "\"" +
+                ", \"extraHazard1no1reachTextBox\": \"" + JsonText(extraHazard1no1reachTextBox.Text) + "\"" +
+                ", \"extraHazard1no2reachTextBox\": \"" + JsonText(extraHazard1no2reachTextBox.Text) + "\"" +
+                ", \"extraHazard1no3reachTextBox\": \"" + JsonText(extraHazard1no3reachTextBox.Text) + "\"" +
 
-                ", \"ordinaryHazard1AreaIncludeno1TextBox\": \"" + ordinaryHazard1AreaIncludeno1TextBox.Text + "\"" +
-                ", \"ordinaryHazard1AreaIncludeno2TextBox\": \"" + ordinaryHazard1AreaIncludeno2TextBox.Text + "\"" +
-                ", \"ordinaryHazard1AreaIncludeno3TextBox\": \"" + ordinaryHazard1AreaIncludeno3TextBox.Text + "\"" +
+                ", \"ordinaryHazard1AreaIncludeno1TextBox\": \"" + JsonText(ordinaryHazard1AreaIncludeno1TextBox.Text) + "\"" +
+                ", \"ordinaryHazard1AreaIncludeno2TextBox\": \"" + JsonText(ordinaryHazard1AreaIncludeno2TextBox.Text) + "\"" +
+                ", \"ordinaryHazard1AreaIncludeno3TextBox\": \"" + JsonText(ordinaryHazard1AreaIncludeno3TextBox.Text) + "\"" +
                 ", \"ordinaryHazard1no11Radio\": " + ordinaryHazard1no11Radio.Checked.ToString().ToLower() +
                 ", \"ordinaryHazard1no12Radio\": " + ordinaryHazard1no12Radio.Checked.ToString().ToLower() +
                 ", \"ordinaryHazard1no21Radio\": " + ordinaryHazard1no21Radio.Checked.ToString().ToLower() +
                 ", \"ordinaryHazard1no22Radio\": " + ordinaryHazard1no22Radio.Checked.ToString().ToLower() +
                 ", \"ordinaryHazard1no31Radio\": " + ordinaryHazard1no31Radio.Checked.ToString().ToLower() +
                 ", \"ordinaryHazard1no32Radio\": " + ordinaryHazard1no32Radio.Checked.ToString().ToLower() +
-                ", \"ordinaryHazard1no1percentTextBox\": \"" + ordinaryHazard1no1percentTextBox.Text + "\"" +
-                ", \"ordinaryHazard1no2percentTextBox\": \"" + ordinaryHazard1no2percentTextBox.Text + "\"" +
-                ", \"ordinaryHazard1no3percentTextBox\": \"" + ordinaryHazard1no3percentTextBox.Text + "\"" +
+                ", \"ordinaryHazard1no1percentTextBox\": \"" + JsonText(ordinaryHazard1no1percentTextBox.Text) + "\"" +
+                ", \"ordinaryHazard1no2percentTextBox\": \"" + JsonText(ordinaryHazard1no2percentTextBox.Text) + "\"" +
+                ", \"ordinaryHazard1no3percentTextBox\": \"" + JsonText(ordinaryHazard1no3percentTextBox.Text) + "\"" +
                 ", \"ordinaryHazard1no1appiedComboBox\": " + ordinaryHazard1no1appiedComboBox.SelectedIndex.ToString() +
                 ", \"ordinaryHazard1no2appiedComboBox\": " + ordinaryHazard1no2appiedComboBox.SelectedIndex.ToString() +
                 ", \"ordinaryHazard1no3appiedComboBox\": " + ordinaryHazard1no3appiedComboBox.SelectedIndex.ToString() +
-                ", \"ordinaryHazard1no1resultTextBox\": \"" + ordinaryHazard1no1resultTextBox.Text + "\"" +
-                ", \"ordinaryHazard1no2resultTextBox\": \"" + ordinaryHazard1no2resultTextBox.Text + "\"" +
-                ", \"ordinaryHazard1no3resultTextBox\": \"" + ordinaryHazard1no3resultTextBox.Text + "\"" +
-                ", \"ordinaryHazard1no1reachTextBox\": \"" + ordinaryHazard1no1reachTextBox.Text + "\"" +
-                ", \"ordinaryHazard1no2reachTextBox\": \"" + ordinaryHazard1no2reachTextBox.Text + "\"" +
-                ", \"ordinaryHazard1no3reachTextBox\": \"" + ordinaryHazard1no3reachTextBox.Text + "\"" +
+                ", \"ordinaryHazard1no1resultTextBox\": \"" + JsonText(ordinaryHazard1no1resultTextBox.Text) + "\"" +
+                ", \"ordinaryHazard1no2resultTextBox\": \"" + JsonText(ordinaryHazard1no2resultTextBox.Text) + "\"" +
+                ", \"ordinaryHazard1no3resultTextBox\": \"" + JsonText(ordinaryHazard1no3resultTextBox.Text) + "\"" +
+                ", \"ordinaryHazard1no1reachTextBox\": \"" + JsonText(ordinaryHazard1no1reachTextBox.Text) + "\"" +
+                ", \"ordinaryHazard1no2reachTextBox\": \"" + JsonText(ordinaryHazard1no2reachTextBox.Text) + "\"" +
+                ", \"ordinaryHazard1no3reachTextBox\": \"" + JsonText(ordinaryHazard1no3reachTextBox.Text) + "\"" +
 
-                ", \"ordinaryHazard2AreaIncludeno1TextBox\": \"" + ordinaryHazard2AreaIncludeno1TextBox.Text + "\"" +
-                ", \"ordinaryHazard2AreaIncludeno2TextBox\": \"" + ordinaryHazard2AreaIncludeno2TextBox.Text + "\"" +
-                ", \"ordinaryHazard2AreaIncludeno3TextBox\": \"" + ordinaryHazard2AreaIncludeno3TextBox.Text + "\"" +
+                ", \"ordinaryHazard2AreaIncludeno1TextBox\": \"" + JsonText(ordinaryHazard2AreaIncludeno1TextBox.Text) + "\"" +
+                ", \"ordinaryHazard2AreaIncludeno2TextBox\": \"" + JsonText(ordinaryHazard2AreaIncludeno2TextBox.Text) + "\"" +
+                ", \"ordinaryHazard2AreaIncludeno3TextBox\": \"" + JsonText(ordinaryHazard2AreaIncludeno3TextBox.Text) + "\"" +
                 ", \"ordinaryHazard2no11Radio\": " + ordinaryHazard2no11Radio.Checked.ToString().ToLower() +
                 ", \"ordinaryHazard2no12Radio\": " + ordinaryHazard2no12Radio.Checked.ToString().ToLower() +
                 ", \"ordinaryHazard2no21Radio\": " + ordinaryHazard2no21Radio.Checked.ToString().ToLower() +
                 ", \"ordinaryHazard2no22Radio\": " + ordinaryHazard2no22Radio.Checked.ToString().ToLower() +
                 ", \"ordinaryHazard2no31Radio\": " + ordinaryHazard2no31Radio.Checked.ToString().ToLower() +
                 ", \"ordinaryHazard2no32Radio\": " + ordinaryHazard2no32Radio.Checked.ToString().ToLower() +
-                ", \"ordinaryHazard2no1percentTextBox\": \"" + ordinaryHazard2no1percentTextBox.Text + "\"" +
-                ", \"ordinaryHazard2no2percentTextBox\": \"" + ordinaryHazard2no2percentTextBox.Text + "\"" +
-                ", \"ordinaryHazard2no3percentTextBox\": \"" + ordinaryHazard2no3percentTextBox.Text + "\"" +
+                ", \"ordinaryHazard2no1percentTextBox\": \"" + JsonText(ordinaryHazard2no1percentTextBox.Text) + "\"" +
+                ", \"ordinaryHazard2no2percentTextBox\": \"" + JsonText(ordinaryHazard2no2percentTextBox.Text) + "\"" +
+                ", \"ordinaryHazard2no3percentTextBox\": \"" + JsonText(ordinaryHazard2no3percentTextBox.Text) + "\"" +
                 ", \"ordinaryHazard2no1appiedComboBox\": " + ordinaryHazard2no1appiedComboBox.SelectedIndex.ToString() +
                 ", \"ordinaryHazard2no2appiedComboBox\": " + ordinaryHazard2no2appiedComboBox.SelectedIndex.ToString() +
                 ", \"ordinaryHazard2no3appiedComboBox\": " + ordinaryHazard2no3appiedComboBox.SelectedIndex.ToString() +
-                ", \"ordinaryHazard2no1resultTextBox\": \"" + ordinaryHazard2no1resultTextBox.Text + "\"" +
-                ", \"ordinaryHazard2no2resultTextBox\": \"" + ordinaryHazard2no2resultTextBox.Text + "\"" +
-                ", \"ordinaryHazard2no3resultTextBox\": \"" + ordinaryHazard2no3resultTextBox.Text + "\"" +
-                ", \"ordinaryHazard2no1reachTextBox\": \"" + ordinaryHazard2no1reachTextBox.Text + "\"" +
-                ", \"ordinaryHazard2no2reachTextBox\": \"" + ordinaryHazard2no2reachTextBox.Text + "\"" +
-                ", \"ordinaryHazard2no3reachTextBox\": \"" + ordinaryHazard2no3reachTextBox.Text + "\"" +
+                ", \"ordinaryHazard2no1resultTextBox\": \"" + JsonText(ordinaryHazard2no1resultTextBox.Text) + "\"" +
+                ", \"ordinaryHazard2no2resultTextBox\": \"" + JsonText(ordinaryHazard2no2resultTextBox.Text) + "\"" +
+                ", \"ordinaryHazard2no3resultTextBox\": \"" + JsonText(ordinaryHazard2no3resultTextBox.Text) + "\"" +
+                ", \"ordinaryHazard2no1reachTextBox\": \"" + JsonText(ordinaryHazard2no1reachTextBox.Text) + "\"" +
+                ", \"ordinaryHazard2no2reachTextBox\": \"" + JsonText(ordinaryHazard2no2reachTextBox.Text) + "\"" +
+                ", \"ordinaryHazard2no3reachTextBox\": \"" + JsonText(ordinaryHazard2no3reachTextBox.Text) + "\"" +
 
-                ", \"lightHazardAreaIncludeno1TextBox\": \"" + lightHazardAreaIncludeno1TextBox.Text + "\"" +
-                ", \"lightHazardAreaIncludeno2TextBox\": \"" + lightHazardAreaIncludeno2TextBox.Text + "\"" +
-                ", \"lightHazardAreaIncludeno3TextBox\": \"" + lightHazardAreaIncludeno3TextBox.Text + "\"" +
+                ", \"lightHazardAreaIncludeno1TextBox\": \"" + JsonText(lightHazardAreaIncludeno1TextBox.Text) + "\"" +
+                ", \"lightHazardAreaIncludeno2TextBox\": \"" + JsonText(lightHazardAreaIncludeno2TextBox.Text) + "\"" +
+                ", \"lightHazardAreaIncludeno3TextBox\": \"" + JsonText(lightHazardAreaIncludeno3TextBox.Text) + "\"" +
                 ", \"lightHazardno11Radio\": " + lightHazardno11Radio.Checked.ToString().ToLower() +
                 ", \"lightHazardno12Radio\": " + lightHazardno12Radio.Checked.ToString().ToLower() +
                 ", \"lightHazardno21Radio\": " + lightHazardno21Radio.Checked.ToString().ToLower() +
                 ", \"lightHazardno22Radio\": " + lightHazardno22Radio.Checked.ToString().ToLower() +
                 ", \"lightHazardno31Radio\": " + lightHazardno31Radio.Checked.ToString().ToLower() +
                 ", \"lightHazardno32Radio\": " + lightHazardno32Radio.Checked.ToString().ToLower() +
-                ", \"lightHazardno1percentTextBox\": \"" + lightHazardno1percentTextBox.Text + "\"" +
-                ", \"lightHazardno2percentTextBox\": \"" + lightHazardno2percentTextBox.Text + "\"" +
-                ", \"lightHazardno3percentTextBox\": \"" + lightHazardno3percentTextBox.Text + "\"" +
+                ", \"lightHazardno1percentTextBox\": \"" + JsonText(lightHazardno1percentTextBox.Text) + "\"" +
+                ", \"lightHazardno2percentTextBox\": \"" + JsonText(lightHazardno2percentTextBox.Text) + "\"" +
+                ", \"lightHazardno3percentTextBox\": \"" + JsonText(lightHazardno3percentTextBox.Text) + "\"" +
                 ", \"lightHazardno1appiedComboBox\": " + lightHazardno1appiedComboBox.SelectedIndex.ToString() +
                 ", \"lightHazardno2appiedComboBox\": " + lightHazardno2appiedComboBox.SelectedIndex.ToString() +
                 ", \"lightHazardno3appiedComboBox\": " + lightHazardno3appiedComboBox.SelectedIndex.ToString() +
-                ", \"lightHazardno1resultTextBox\": \"" + lightHazardno1resultTextBox.Text + "\"" +
-                ", \"lightHazardno2resultTextBox\": \"" + lightHazardno2resultTextBox.Text + "\"" +
-                ", \"lightHazardno3resultTextBox\": \"" + lightHazardno3resultTextBox.Text + "\"" +
-                ", \"lightHazardno1reachTextBox\": \"" + lightHazardno1reachTextBox.Text + "\"" +
-                ", \"lightHazardno2reachTextBox\": \"" + lightHazardno2reachTextBox.Text + "\"" +
-                ", \"lightHazardno3reachTextBox\": \"" + lightHazardno3reachTextBox.Text + "\"" +
+                ", \"lightHazardno1resultTextBox\": \"" + JsonText(lightHazardno1resultTextBox.Text) + "\"" +
+                ", \"lightHazardno2resultTextBox\": \"" + JsonText(lightHazardno2resultTextBox.Text) + "\"" +
+                ", \"lightHazardno3resultTextBox\": \"" + JsonText(lightHazardno3resultTextBox.Text) + "\"" +
+                ", \"lightHazardno1reachTextBox\": \"" + JsonText(lightHazardno1reachTextBox.Text) + "\"" +
+                ", \"lightHazardno2reachTextBox\": \"" + JsonText(lightHazardno2reachTextBox.Text) + "\"" +
+                ", \"lightHazardno3reachTextBox\": \"" + JsonText(lightHazardno3reachTextBox.Text) + "\"" +
 
-                ", \"residentialAreaIncludeno1TextBox\": \"" + residentialAreaIncludeno1TextBox.Text + "\"" +
-                ", \"residentialAreaIncludeno2TextBox\": \"" + residentialAreaIncludeno2TextBox.Text + "\"" +
-                ", \"residentialAreaIncludeno3TextBox\": \"" + residentialAreaIncludeno3TextBox.Text + "\"" +
-                ", \"residentialno1reachTextBox\": \"" + residentialno1reachTextBox.Text + "\"" +
-                ", \"residentialno2reachTextBox\": \"" + residentialno2reachTextBox.Text + "\"" +
-                ", \"residentialno3reachTextBox\": \"" + residentialno3reachTextBox.Text + "\"" +
+                ", \"residentialAreaIncludeno1TextBox\": \"" + JsonText(residentialAreaIncludeno1TextBox.Text) + "\"" +
+                ", \"residentialAreaIncludeno2TextBox\": \"" + JsonText(residentialAreaIncludeno2TextBox.Text) + "\"" +
+                ", \"residentialAreaIncludeno3TextBox\": \"" + JsonText(residentialAreaIncludeno3TextBox.Text) + "\"" +
+                ", \"residentialno1reachTextBox\": \"" + JsonText(residentialno1reachTextBox.Text) + "\"" +
+                ", \"residentialno2reachTextBox\": \"" + JsonText(residentialno2reachTextBox.Text) + "\"" +
+                ", \"residentialno3reachTextBox\": \"" + JsonText(residentialno3reachTextBox.Text) + "\"" +
 
                 ", \"standpipeNFPA13ComboBox\": " + standpipeNFPA13ComboBox.SelectedIndex.ToString() +
                 ", \"standpipeintBuildingCodeComboBox\": " + standpipeintBuildingCodeComboBox.SelectedIndex.ToString() +
-                ", \"standpipelocBuildingCodeTextBox\": \"" + standpipelocBuildingCodeTextBox.Text + "\"" +
-                ", \"standpipeactiveSolutionTextBox\": \"" + standpipeactiveSolutionTextBox.Text + "\"" +
-                ", \"standpipeBuildingHeightTextBox\": \"" + standpipeBuildingHeightTextBox.Text + "\"" +
-                ", \"standpipeTotslBuildingAreaTextBox\": \"" + standpipeTotslBuildingAreaTextBox.Text + "\"" +
+                ", \"standpipelocBuildingCodeTextBox\": \"" + JsonText(standpipelocBuildingCodeTextBox.Text) + "\"" +
+                ", \"standpipeactiveSolutionTextBox\": \"" + JsonText(standpipeactiveSolutionTextBox.Text) + "\"" +
+                ", \"standpipeBuildingHeightTextBox\": \"" + JsonText(standpipeBuildingHeightTextBox.Text) + "\"" +
+                ", \"standpipeTotslBuildingAreaTextBox\": \"" + JsonText(standpipeTotslBuildingAreaTextBox.Text) + "\"" +
                 ", \"standpipeClassno1ComboBox\": " + standpipeClassno1ComboBox.SelectedIndex.ToString() +
                 ", \"standpipeTypeno1ComboBox\": " + standpipeTypeno1ComboBox.SelectedIndex.ToString() +
 
-                ", \"staticTextBox\": \"" + staticTextBox.Text + "\"" +
-                ", \"residual11TextBox\": \"" + residual11TextBox.Text + "\"" +
-                ", \"residual12TextBox\": \"" + residual12TextBox.Text + "\"" +
-                ", \"residual21TextBox\": \"" + residual21TextBox.Text + "\"" +
-                ", \"residual22TextBox\": \"" + residual22TextBox.Text + "\"" +
+                ", \"staticTextBox\": \"" + JsonText(staticTextBox.Text) + "\"" +
+                ", \"residual11TextBox\": \"" + JsonText(residual11TextBox.Text) + "\"" +
+                ", \"residual12TextBox\": \"" + JsonText(residual12TextBox.Text) + "\"" +
+                ", \"residual21TextBox\": \"" + JsonText(residual21TextBox.Text) + "\"" +
+                ", \"residual22TextBox\": \"" + JsonText(residual22TextBox.Text) + "\"" +
 
-                ", \"dateDayTextBox\": \"" + dateDayTextBox.Text + "\"" +
-                ", \"dateMonthTextBox\": \"" + dateMonthTextBox.Text + "\"" +
-                ", \"dateYearTextBox\": \"" + dateYearTextBox.Text + "\"" +
-                ", \"streetLocationTextBox\": \"" + streetLocationTextBox.Text + "\"" +
-                ", \"cityLocationTextBox\": \"" + cityLocationTextBox.Text + "\"" +
-                ", \"stateLocationTextBox\": \"" + stateLocationTextBox.Text + "\"" +
+                ", \"dateDayTextBox\": \"" + JsonText(dateDayTextBox.Text) + "\"" +
+                ", \"dateMonthTextBox\": \"" + JsonText(dateMonthTextBox.Text) + "\"" +
+                ", \"dateYearTextBox\": \"" + JsonText(dateYearTextBox.Text) + "\"" +
+                ", \"streetLocationTextBox\": \"" + JsonText(streetLocationTextBox.Text) + "\"" +
+                ", \"cityLocationTextBox\": \"" + JsonText(cityLocationTextBox.Text) + "\"" +
+                ", \"stateLocationTextBox\": \"" + JsonText(stateLocationTextBox.Text) + "\"" +
 
                 ", \"electricalCheckBox\": " + electricalCheckBox.Checked.ToString().ToLower() +
                 ", \"dieselCheckBox\": " + dieselCheckBox.Checked.ToString().ToLower() +
                 ", \"jockeyCheckBox\": " + jockeyCheckBox.Checked.ToString().ToLower() +
 
-                ", \"mainpump1TextBox\": \"" + mainpump1TextBox.Text + "\"" +
-                ", \"mainpump2TextBox\": \"" + mainpump2TextBox.Text + "\"" +
-                ", \"jockeypump1TextBox\": \"" + jockeypump1TextBox.Text + "\"" +
-                ", \"jockeypump2TextBox\": \"" + jockeypump2TextBox.Text + "\"" +
+                ", \"mainpump1TextBox\": \"" + JsonText(mainpump1TextBox.Text) + "\"" +
+                ", \"mainpump2TextBox\": \"" + JsonText(mainpump2TextBox.Text) + "\"" +
+                ", \"jockeypump1TextBox\": \"" + JsonText(jockeypump1TextBox.Text) + "\"" +
+                ", \"jockeypump2TextBox\": \"" + JsonText(jockeypump2TextBox.Text) + "\"" +
 
-                ", \"notes1TextBox\": \"" + notes1TextBox.Text + "\"" +
+                ", \"notes1TextBox\": \"" + JsonText(notes1TextBox.Text) + "\"" +
 
                 ", \"extra1CheckBox\": " + extra1CheckBox.Checked.ToString().ToLower() +
                 ", \"extra2CheckBox\": " + extra2CheckBox.Checked.ToString().ToLower() +
@@ -547,13 +547,13 @@ namespace Form1
                 ", \"extra6CheckBox\": " + extra6CheckBox.Checked.ToString().ToLower() +
                 ", \"extra7CheckBox\": " + extra7CheckBox.Checked.ToString().ToLower() +
                 ", \"extra8CheckBox\": " + extra8CheckBox.Checked.ToString().ToLower() +
-                ", \"extaNotesTextBox\": \"" + extaNotesTextBox.Text + "\"" +
+                ", \"extaNotesTextBox\": \"" + JsonText(extaNotesTextBox.Text) + "\"" +
 
                 ", \"fontstyleComboBox\": " + fontstyleComboBox.SelectedIndex.ToString() +
-                ", \"fontheight1TextBox\": \"" + fontheight1TextBox.Text + "\"" +
-                ", \"fontheight2TextBox\": \"" + fontheight2TextBox.Text + "\"" +
-                ", \"fontheight3TextBox\": \"" + fontheight3TextBox.Text + "\"" +
-                ", \"fontheight4TextBox\": \"" + fontheight4TextBox.Text + "\"" +
+                ", \"fontheight1TextBox\": \"" + JsonText(fontheight1TextBox.Text) + "\"" +
+                ", \"fontheight2TextBox\": \"" + JsonText(fontheight2TextBox.Text) + "\"" +
+                ", \"fontheight3TextBox\": \"" + JsonText(fontheight3TextBox.Text) + "\"" +
+                ", \"fontheight4TextBox\": \"" + JsonText(fontheight4TextBox.Text) + "\"" +
                 ", \"numericUpDown1\": " + numericUpDown1.Value.ToString() +
                 ", \"numericUpDown2\": " + numericUpDown2.Value.ToString() +
                 ", \"numericUpDown3\": " + numericUpDown3.Value.ToString() +
@@ -597,5 +597,10 @@ namespace Form1
             // earlier save is kept. Rows beyond the current counts are saved as 0 in every array.
             File.WriteAllText(fileToSave, json);
         }        
+        /// <summary>
+        /// A text box's text as the body of a JSON string: backslashes and quotes are escaped, so a
+        /// typed quote such as 2" does not end the value. GetJsonValue undoes both.
+        /// </summary>
+        static string JsonText(string text) => text.Replace("\\", "\\\\").Replace("\"", "\\\"");
     }
 }
