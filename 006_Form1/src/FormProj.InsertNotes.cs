@@ -1216,7 +1216,7 @@ FOR ORDINARY HAZARD II OCCUPANCIES:
                                 // Fitting rows recognise "Cast Iron" and "CPVC". Any other
                                 // material prints only the sizes.
                                 if(materialComboxSystemFitting[i].SelectedItem.ToString() == "Cast Iron" ) {
-                                    ourMText.Contents += "         " + typeCombosSystemFitting[i].SelectedItem.ToString().ToUpper() + @", CAST IRON FITTING FOR WET PIPE SYSTEM,  UL & FM
+                                    ourMText.Contents += "         " + typeCombosSystemFitting[i].SelectedItem?.ToString().ToUpper() + @", CAST IRON FITTING FOR WET PIPE SYSTEM,  UL & FM
 ";
                                 }
                                 if(materialComboxSystemFitting[i].SelectedItem.ToString() == "CPVC"){
@@ -1272,7 +1272,7 @@ FOR ORDINARY HAZARD II OCCUPANCIES:
                                 }
                                 ourMText.Contents += startSizeCombosStandpipeFitting[i].SelectedItem?.ToString() + " - " + endSizeCombosStandpipeFitting[i].SelectedItem?.ToString() + "  ";
                                 if(materialComboxStandpipeFitting[i].SelectedItem.ToString() == "Cast Iron" ) {
-                                    ourMText.Contents += "         " + typeCombosStandpipeFitting[i].SelectedItem.ToString().ToUpper() + @", CAST IRON FITTING FOR WET PIPE Standpipe,  UL & FM
+                                    ourMText.Contents += "         " + typeCombosStandpipeFitting[i].SelectedItem?.ToString().ToUpper() + @", CAST IRON FITTING FOR WET PIPE Standpipe,  UL & FM
 ";
                                 }
                                 if(materialComboxStandpipeFitting[i].SelectedItem.ToString() == "CPVC"){

@@ -24,7 +24,7 @@ public class Form1Tests
         var output = HostSession.Run(LicenceForms +
             "NGN\n" +
             "DIALOG DesigningCheckBox on\nDIALOG wetCheckBox on\nDIALOG newBuildingRadio on\nDIALOG scopeAreaTextBox 1200\n" +
-            "DIALOG click buildingButton\nDIALOG descriptionTextBox Office, tower\nDIALOG storeyTextBox 12\n" +
+            "DIALOG click buildingButton\nDIALOG descriptionTextBox Office \"A\", tower\nDIALOG storeyTextBox 12\n" +
             "DIALOG click systemButton\nDIALOG NFPA13ComboBox 2019\nDIALOG numericUpDown2 1\nDIALOG click standardsNextButton\n" +
             "DIALOG lightHazardAreaIncludeno1TextBox Offices\nDIALOG lightHazardno11Radio on\nDIALOG lightHazardno1percentTextBox 25\n" +
             "DIALOG lightHazardno1appiedComboBox Quick Response Sprinklers\nDIALOG lightHazardno1resultTextBox 1125\n" +
@@ -42,7 +42,7 @@ public class Form1Tests
         var notes = Notes(output);
         Assert.Equal(2, notes.Length);
         Assert.Contains("at=1000,2000,0", notes[0]);
-        foreach (var expected in new[] { "FIRE PROTECTION NOTES:", "DESIGNING A WET  SPRINKLER SYSTEM IN A NEW 1200 SQ.M", "BUILDING DESCRIPTION:   OFFICE, TOWER",
+        foreach (var expected in new[] { "FIRE PROTECTION NOTES:", "DESIGNING A WET  SPRINKLER SYSTEM IN A NEW 1200 SQ.M", "BUILDING DESCRIPTION:   OFFICE \\\"A\\\", TOWER",
                      "BUILDING STOREY:   12", "SPRINKLER DESIGN CRITERIA - LIGHT HAZARD:", "OFFICES", "FIGURE 19.3.3.1.1:  CHOOSE 0.10 USGPM",
                      "REDUCTION OF 25%  WAS APPLIED FOR QUICK RESPONSE SPRINKLERS", "DESIGN AREA IS 1125SQ.FT", "STATIC:           80 PSI",
                      "RESIDUAL:      500 USGPM   @ 60 PSI", "1\\\" - 2\\\"           SCHEDULE-40, Threaded, Steel PIPING FOR WET  SYSTEM", "-   PAINTED  PIPING", Font })
@@ -92,5 +92,15 @@ public class Form1Tests
 
         var text = Assert.Single(Notes(output));
         Assert.Single(Regex.Matches(text, "BLAZEMASTER CPVC PIPE"));
+    }
+
+    [Fact]
+    public void ACastIronFittingRowWithNoFittingTypePicked()
+    {
+        var output = HostSession.Run(LicenceForms +
+            "NGN\nDIALOG click materialsButton\nDIALOG systemFittingTableNumeric 1\nDIALOG materialComboSytemFitting1 Cast Iron\n" +
+            Insert("notes.json", "0,0") + "DUMP\n", Drawing);
+
+        Assert.Contains("         , CAST IRON FITTING FOR WET PIPE SYSTEM", Assert.Single(Notes(output)));
     }
 }
