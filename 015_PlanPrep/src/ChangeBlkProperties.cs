@@ -35,20 +35,16 @@ namespace PlanPrep
 							{
 								if (form.UseXdataColor)
 								{
-									// If the prevColor xdata is missing or not a number, TryParse
-									// sets colorIndex to 0 rather than keeping the form's value.
-									int.TryParse(NSVLibUtils.XDataUtil.ReadXData(transaction, objId, "BRAVOTRARetrieveEntity", "prevColor"), out colorIndex);
-									// colorIndex and layer are reused across the loop, so a value
-									// read from one block's xdata carries over to later blocks
-									// that lack their own.
-									if (form.UseXdataLayer) layer = NSVLibUtils.XDataUtil.ReadXData(transaction, objId, "BRAVOTRARetrieveEntity", "prevLayer");
+									// A block without stored values keeps its own colour and layer.
+									colorIndex = PrevColor(transaction, blkReference);
+									if (form.UseXdataLayer) layer = PrevLayer(transaction, blkReference);
 									blkReference.ColorIndex = colorIndex;
 									blkReference.Layer = layer;
 									ChangeSpecialEntity.Change(blkReference, colorIndex, transaction, layer);
 								}
 								else
 								{
-									if (form.UseXdataLayer) layer = NSVLibUtils.XDataUtil.ReadXData(transaction, objId, "BRAVOTRARetrieveEntity", "prevLayer");
+									if (form.UseXdataLayer) layer = PrevLayer(transaction, blkReference);
 									blkReference.ColorIndex = colorIndex;
 									blkReference.Layer = layer;
 								}
@@ -91,17 +87,16 @@ namespace PlanPrep
 						{
 							if (useXdataColor)
 							{
-								// As at the top level, the xdata values replace the passed-in
-								// color and layer for all later siblings in this loop.
-								int.TryParse(NSVLibUtils.XDataUtil.ReadXData(transaction, obj, "BRAVOTRARetrieveEntity", "prevColor"), out colorIndex);
-								if (useXdataLayer) layerName = NSVLibUtils.XDataUtil.ReadXData(transaction, obj, "BRAVOTRARetrieveEntity", "prevLayer");
+								// As at the top level, each block takes its own stored values.
+								colorIndex = PrevColor(transaction, bkr);
+								if (useXdataLayer) layerName = PrevLayer(transaction, bkr);
 								bkr.ColorIndex = colorIndex;
 								bkr.Layer = layerName;
 								ChangeSpecialEntity.Change(bkr, colorIndex, transaction, layerName);
 							}
 							else
 							{
-								if (useXdataLayer) layerName = NSVLibUtils.XDataUtil.ReadXData(transaction, obj, "BRAVOTRARetrieveEntity", "prevLayer");
+								if (useXdataLayer) layerName = PrevLayer(transaction, bkr);
 								bkr.ColorIndex = colorIndex;
 								bkr.Layer = layerName;
 							}
@@ -142,12 +137,11 @@ namespace PlanPrep
 						{
 							if (useXdataColor)
 							{
-								// With xdata enabled, each entity's own stored values are used,
-								// and an unparsable color gives 0.
-								int.TryParse(NSVLibUtils.XDataUtil.ReadXData(transaction, obj, "BRAVOTRARetrieveEntity", "prevColor"), out colorIndex);
-								if (useXdataLayer) layerName = NSVLibUtils.XDataUtil.ReadXData(transaction, obj, "BRAVOTRARetrieveEntity", "prevLayer");
+								// With xdata enabled, each entity's own stored values are used.
+								colorIndex = PrevColor(transaction, ent);
+								if (useXdataLayer) layerName = PrevLayer(transaction, ent);
 							}
-							else if (useXdataLayer) layerName = NSVLibUtils.XDataUtil.ReadXData(transaction, obj, "BRAVOTRARetrieveEntity", "prevLayer");
+							else if (useXdataLayer) layerName = PrevLayer(transaction, ent);
 
 							if (ent != null)
 							{
@@ -160,6 +154,23 @@ namespace PlanPrep
 				}
 				transaction.Commit();
 			}
+		}
+
+		/// <summary>
+		/// The colour index stored by NFBC, or the entity's own when it has none.
+		/// </summary>
+		static int PrevColor(Transaction transaction, Entity entity)
+		{
+			return int.TryParse(NSVLibUtils.XDataUtil.ReadXData(transaction, entity.ObjectId, "BRAVOTRARetrieveEntity", "prevColor"), out int colorIndex) ? colorIndex : entity.ColorIndex;
+		}
+
+		/// <summary>
+		/// The layer stored by NFBC, or the entity's own when it has none.
+		/// </summary>
+		static string PrevLayer(Transaction transaction, Entity entity)
+		{
+			string layer = NSVLibUtils.XDataUtil.ReadXData(transaction, entity.ObjectId, "BRAVOTRARetrieveEntity", "prevLayer");
+			return layer == "Not Set" ? entity.Layer : layer;
 		}
 	}
 }

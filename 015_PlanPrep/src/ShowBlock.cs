@@ -128,12 +128,14 @@ namespace PlanPrep
                         // The indexer throws when no definition has this name.
                         BlockTableRecord btr = tr.GetObject(bt[blockName], OpenMode.ForRead) as BlockTableRecord;
                         ObjectIdCollection collection = new ObjectIdCollection();
-                        // References to a dynamic block point at anonymous definitions. This
-                        // branch therefore collects definitions, not references, and the loop
-                        // below resolves their references.
+                        // Changed references to a dynamic block point at anonymous definitions.
+                        // This branch therefore collects those definitions, which the loop below
+                        // resolves to their references, and the references that still point at
+                        // the dynamic definition itself.
                         if (btr.IsDynamicBlock == true)
                         {
                             collection = btr.GetAnonymousBlockIds();
+                            foreach (ObjectId referenceId in btr.GetBlockReferenceIds(true, true)) collection.Add(referenceId);
                         }
                         else
                         {

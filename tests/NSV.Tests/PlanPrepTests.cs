@@ -64,11 +64,14 @@ public class PlanPrepTests
         Assert.Contains(" locked", Layer(output, "Grid"));
     }
 
-    [Fact]
-    public void NcnbHidesANestedBlockAndNrnbShowsItAgain_AfterSaveAndOpen()
+    // The chair as a plain block, and as a dynamic block whose references were never changed.
+    [Theory]
+    [InlineData("")]
+    [InlineData(" param=\"Width=400\"")]
+    public void NcnbHidesANestedBlockAndNrnbShowsItAgain_AfterSaveAndOpen(string chair)
     {
-        var output = Run("NCNB\nDIALOG checkedListBox1 Chair\nDIALOG click buttHide\nDUMP ALL\nSAVE hidden.dwg\nOPEN hidden.dwg\n" +
-            "NRNB\nDIALOG checkedListBox1 Chair\nDIALOG click buttShow\nDIALOG close\nDUMP ALL\n");
+        var output = HostSession.Run(LicenceForms + "NCNB\nDIALOG checkedListBox1 Chair\nDIALOG click buttHide\nDUMP ALL\nSAVE hidden.dwg\nOPEN hidden.dwg\n" +
+            "NRNB\nDIALOG checkedListBox1 Chair\nDIALOG click buttShow\nDIALOG close\nDUMP ALL\n", Plan.Replace("BLOCK \"Chair\" origin=0,0,0", "BLOCK \"Chair\" origin=0,0,0" + chair));
 
         var dumps = output.Split(["Command: DUMP ALL"], StringSplitOptions.None);
         Assert.Contains("layer=\"NSVCleanBlocks\" block=\"Chair\"", Entity(dumps[1], "D2"));
@@ -96,7 +99,7 @@ public class PlanPrepTests
     public void NfbcRecoloursTheVisibleLayersAndNrbBringsADeskBack()
     {
         var output = Run("NFBC\nDIALOG colorName 8\nDIALOG click OK\nYes\nDIALOG colorName 5\nDIALOG click OK\nDUMP ALL\n" +
-            "NRB\nDIALOG click buttSelect\n1800,4900\nDIALOG treeView1 Desk\nDIALOG checkBoxColor 1\nDIALOG checkBoxLayer 1\nDIALOG click buttApply\nDIALOG close\nDUMP ALL\n");
+            "INSERT\nDesk\n3000,1000\n\n\nNRB\nDIALOG click buttSelect\n1800,4900\nDIALOG treeView1 Desk\nDIALOG checkBoxColor 1\nDIALOG checkBoxLayer 1\nDIALOG click buttApply\nDIALOG close\nDUMP ALL\n");
 
         var dumps = output.Split(["Command: DUMP ALL"], StringSplitOptions.None);
         Assert.Contains("color=8", Entity(dumps[1], "A1"));
@@ -113,6 +116,8 @@ public class PlanPrepTests
         Assert.DoesNotContain("color=", Entity(dumps[2], "D1"));
         Assert.Contains("color=8", Entity(dumps[2], "A1"));
         Assert.Contains(" locked", Layer(dumps[2], "Grid"));
+        // A desk placed after NFBC has nothing stored and keeps its own layer and colour.
+        Assert.Contains("layer=\"0\" block=\"Desk\"", dumps[2].Split('\n').Single(l => l.Contains("block=\"Desk\" at=3000,1000,0")));
     }
 
     [Fact]
