@@ -183,12 +183,11 @@ namespace PlanPrep
                         break;
 
                     case Spline spline:
-                        // Only control points above zero are pulled down; points below zero stay
-                        // where they are.
+                        // Control points off zero are brought to it, from above or below.
                         for (int i = 0; i < spline.NumControlPoints; i++)
                         {
                             Point3d point = spline.GetControlPointAt(i);
-                            if (point.Z > 0)
+                            if (point.Z != 0)
                             {
                                 spline.SetControlPointAt(i, new Point3d(point.X, point.Y, 0));
                             }
