@@ -33,7 +33,7 @@ namespace GardaVik.Column
                     // The line width depends on the unit so that outlines look alike in metre and
                     // other drawings.
                     item.ConstantWidth = (unit == Unit.Meter) ? 13 : 6;
-                    Dictionary<string, string> xdata = new Dictionary<string, string> { { "type", Enums.ObstructionType.Beam.ToString() } };
+                    Dictionary<string, string> xdata = new Dictionary<string, string> { { "type", Enums.ObstructionType.Column.ToString() } };
                     modelSpace.AppendEntity(item);
                     tr.AddNewlyCreatedDBObject(item, true);
                     // Extended data can only be attached once the entity is in the database, which
