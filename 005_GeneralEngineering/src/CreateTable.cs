@@ -110,6 +110,7 @@ namespace GeneralEngineering
 
                 BlockTableRecord curSpace = (BlockTableRecord)transaction.GetObject(doc.Database.CurrentSpaceId, OpenMode.ForWrite);
                 curSpace.AppendEntity(autoCadTable);
+                transaction.AddNewlyCreatedDBObject(autoCadTable, true);
                 transaction.Commit();
                 return autoCadTable;
             }

@@ -167,6 +167,7 @@ namespace SprinklerVELRIVIO
 
                     BlockTableRecord btr = tr.GetObject(_db.CurrentSpaceId, OpenMode.ForWrite) as BlockTableRecord;
                     btr.AppendEntity(table1);
+                    tr.AddNewlyCreatedDBObject(table1, true);
                     tr.Commit();
                 }
 
