@@ -458,7 +458,7 @@ namespace sprinklerArrange
             List<double> spacingNumbers = new List<double>();
             foreach (var item in match)
             {
-                double a = System.Double.Parse(item.ToString());
+                double a = System.Double.Parse(item.ToString(), CultureInfo.InvariantCulture);
                 spacingNumbers.Add(a);
             }
             return spacingNumbers;
