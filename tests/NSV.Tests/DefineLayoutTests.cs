@@ -129,6 +129,16 @@ public class DefineLayoutTests
         Assert.Contains("layer=\"Objects\" hidden lineweight=60 closed v=2999.9,2999.9 v=3600.1,2999.9 v=3600.1,3600.1 v=2999.9,3600.1", output);
     }
 
+    // Esc at the ceiling fan's centre brings the form back, and the next object is drawn from it.
+    [Fact]
+    public void TheObjectFormComesBackAfterACancelledCeilingFan()
+    {
+        var output = HostSession.Run(Diffuser.Replace("DIALOG rdnDefuser", "DIALOG rdnCeilingFan 1\nDIALOG click btnDraw\n*Cancel*\nDIALOG rdnDefuser") +
+            "3000,3000\n3600,3600\nDIALOG close\nDIALOG key Escape\nDUMP\n");
+
+        Assert.Contains("layer=\"Objects\" hidden lineweight=60 closed v=2999.9,2999.9 v=3600.1,2999.9 v=3600.1,3600.1 v=2999.9,3600.1", output);
+    }
+
     // A low-wattage light of radius 300 mm: restricted within 75 mm of it, intermediate within 150 mm.
     [Fact]
     public void ACircularObjectsZonesAreRingsRoundIt()

@@ -258,14 +258,14 @@ namespace GardaVik.Objects
 
             switch (type)
             {
-                // These early returns skip the this.Show() at the end, so an undefined type or a
-                // cancelled fan point leaves the form hidden.
+                // An undefined type or a cancelled fan point draws nothing; the form is shown
+                // again all the same.
                 case ObjectType.UNDEFINED:
-                    return;
+                    break;
 
                 case ObjectType.CEILING_FAN:
                     PromptPointResult result = ed.GetPoint("\nSelect ceiling fan Center point:");
-                    if (result.Status != PromptStatus.OK) return;
+                    if (result.Status != PromptStatus.OK) break;
 
                     // The fan is always a fixed radius of 1 drawing unit; only its centre comes
                     // from the user.
