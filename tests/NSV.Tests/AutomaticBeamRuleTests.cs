@@ -102,6 +102,26 @@ public class AutomaticBeamRuleTests
         Assert.Contains(new Point2d(8400, 5000), loop);
     }
 
+    // A sprinkler 400 from one light (inside its intermediate zone) and 350 from a later one (inside its
+    // restricted zone) is refused: only the later light's zones are drawn, no coverage. The objects are
+    // read in the room that NLD's object form was opened for.
+    [Fact]
+    public void CheckNbcRefusesASprinklerInALaterObjectsRestrictedZone()
+    {
+        var light = Drawing.Split('\n').Single(l => l.StartsWith("CIRCLE #23"));
+        var drawing = Drawing.Replace(Drawing.Split('\n').Single(l => l.StartsWith("LWPOLYLINE #20")) + "\n", "")
+            .Replace("center=2000,5000,0", "center=2000,4950,0") + light.Replace("#23", "#24").Replace("center=2000,5000,0", "center=2000,5700,0") + "\n" +
+            "INSERT #30 layer=\"0\" block=\"SPK\" at=2000,5350,0 xapp=\"BeamRuleApp\" x1000=\"type:Standard\" " +
+            "x1000=\"spacing:4.6\" x1000=\"coverage:20.9\" x1000=\"deftoceiling:100\" x1000=\"IsUnderBeam:False\"\n";
+        var output = HostSession.Run(Form("NLD\nDIALOG rdnMetric 1\nDIALOG click btnWallsAndSoffit\nRectangle\n0,0\n10000,7000\nNext\n" +
+            "Show\nDIALOG click btnSelectObjects\n2000,2000\nDIALOG close\nDIALOG key Escape\nCheckNBC") + "30\n\nNo\nDUMP\n", drawing);
+
+        var hatches = Lines(output, "HATCH");
+        Assert.Equal(2, hatches.Count);
+        Assert.All(hatches, h => Assert.DoesNotContain("color=150", h));
+        Assert.All(hatches, h => Assert.Equal(5700, Loop(h).Average(p => p.Y), 0));
+    }
+
     private static Polyline Outline(bool closed, params double[] xy)
     {
         var pl = new Polyline();

@@ -491,7 +491,7 @@ public class Sprinkler : IObjectSprinkler
 
     /// <summary>
     /// Returns true only for a restricted zone; an intermediate hit swaps in the intermediate block
-    /// and stops the search, and an exception counts as no hit.
+    /// while the search goes on for a restricted zone, and an exception counts as no hit.
     /// </summary>
     protected bool CalculateObjectZones(Point3d position)
     {
@@ -525,12 +525,11 @@ public class Sprinkler : IObjectSprinkler
                         this.NSVObject = (NSVObject)obj;
 
                         blockRef = this.IntermidiateBlockRef;
-                        break;
                     }
-                    else
+                    else if (!IsInIntermediate)
                     {
-                        // A miss here sets the ordinary block again, but a later object can still
-                        // switch to the intermediate block.
+                        // A miss here sets the ordinary block again, unless an earlier object
+                        // already switched to the intermediate block.
                         blockRef = this.OrdinaryBlockRef;
                     }
                 }
