@@ -265,11 +265,12 @@ namespace GeneralEngineering
                                     result = Math.Round(reSize * 3.28084, 2).ToString();
                                     break;
                                 case "ft-in":
-                                    // Only whole feet come back on this path, and result1 stays
-                                    // empty.
-                                    int totalFt = (int)Math.Round(reSize * 39.37, 2) / 12;
+                                    // As on the i == 1 path, the feet and the inches left over.
+                                    double totalIn = Math.Round(reSize * 39.37, 2);
+                                    int totalFt = (int)totalIn / 12;
 
                                     result = totalFt.ToString();
+                                    result1 = Math.Round(totalIn - (totalFt * 12), MidpointRounding.AwayFromZero).ToString();
                                     break;
                                 case "in":
                                     result = Math.Round(reSize * 39.37, 2).ToString();
@@ -289,9 +290,11 @@ namespace GeneralEngineering
                                     result = Math.Round(reSize * 0.00328, 2).ToString();
                                     break;
                                 case "ft-in":
-                                    int totalFt = (int)Math.Round(reSize * 0.03937, 2) / 12;
+                                    double totalIn = Math.Round(reSize * 0.03937, 2);
+                                    int totalFt = (int)totalIn / 12;
 
                                     result = totalFt.ToString();
+                                    result1 = Math.Round(totalIn - (totalFt * 12), MidpointRounding.AwayFromZero).ToString();
                                     break;
                                 case "in":
                                     result = Math.Round(reSize * 0.03937, 2).ToString();
@@ -312,9 +315,11 @@ namespace GeneralEngineering
                                     result = reSize.ToString();
                                     break;
                                 case "ft-in":
-                                    int totalFt = (int)Math.Round(reSize * 12, 2) / 12;
+                                    double totalIn = Math.Round(reSize * 12, 2);
+                                    int totalFt = (int)totalIn / 12;
 
                                     result = totalFt.ToString();
+                                    result1 = Math.Round(totalIn - (totalFt * 12), MidpointRounding.AwayFromZero).ToString();
                                     break;
                                 case "in":
                                     result = Math.Round(reSize * 12, 2).ToString();
@@ -335,8 +340,11 @@ namespace GeneralEngineering
                                     break;
                                 case "ft-in":
                                     // The input is rounded to 2 decimals and cast to int, then
-                                    // divided by 12 with integer division, so 30 gives 2.
-                                    result = ((int)Math.Round(reSize, 2) / 12).ToString();
+                                    // divided by 12 with integer division, so 30 gives 2 ft and
+                                    // 6 in.
+                                    int totalFt = (int)Math.Round(reSize, 2) / 12;
+                                    result = totalFt.ToString();
+                                    result1 = Math.Round(reSize - (totalFt * 12), MidpointRounding.AwayFromZero).ToString();
                                     break;
                                 case "in":
                                     result = Math.Round(reSize, 2).ToString();

@@ -61,7 +61,7 @@ namespace SprinklerVELRIVIO
                 width = (float)mText.ActualWidth;
                 float Height = (float)mText.Height;
                 height = (float)mText.ActualHeight;
-                Extents3d ext = mText.Bounds.Value;
+                Extents3d ext = mText.Bounds.GetValueOrDefault();
                 float maxX = (float)ext.MaxPoint.X;
                 float minX = (float)ext.MinPoint.X;
                 tr.Commit();
@@ -188,7 +188,7 @@ namespace SprinklerVELRIVIO
             List<string> existingBlkName = new List<string>();
             foreach (ObjectId blkObjid in nsvBlkobjectIds)
             {
-                BlockReference blkRef = tr.GetObject(blkObjid, OpenMode.ForWrite) as BlockReference;
+                BlockReference blkRef = tr.GetObject(blkObjid, OpenMode.ForRead) as BlockReference;
 
                 if (!existingBlkName.Contains(blkRef.Name))
                 {
@@ -196,7 +196,7 @@ namespace SprinklerVELRIVIO
                     int col = 3;
                     foreach (ObjectId attRefId in blkRef.AttributeCollection)
                     {
-                        AttributeReference attRef = (tr.GetObject(attRefId, OpenMode.ForWrite) as AttributeReference);
+                        AttributeReference attRef = (tr.GetObject(attRefId, OpenMode.ForRead) as AttributeReference);
                         // attRef is used here before its null check below.
                         if (attRef.TextString == string.Empty)
                         {

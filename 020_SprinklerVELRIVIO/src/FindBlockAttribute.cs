@@ -23,7 +23,7 @@ namespace SprinklerVELRIVIO
             BlockAtts = new List<string>();
             using (Transaction tr = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction())
             {
-                BlockReference blockReference = tr.GetObject(blkId, OpenMode.ForWrite) as BlockReference;
+                BlockReference blockReference = tr.GetObject(blkId, OpenMode.ForRead) as BlockReference;
                 // A name seen before returns null, not an empty list, and the transaction ends
                 // without a commit. Callers must check for null.
                 if (_blkRefName.Contains(blockReference.Name))
@@ -34,7 +34,7 @@ namespace SprinklerVELRIVIO
                 _blkRefName.Add(blockReference.Name);
                 foreach (ObjectId attRefId in blockReference.AttributeCollection)
                 {
-                    AttributeReference attRef = (AttributeReference)tr.GetObject(attRefId, OpenMode.ForWrite);
+                    AttributeReference attRef = (AttributeReference)tr.GetObject(attRefId, OpenMode.ForRead);
                     BlockAtts.Add(attRef.TextString);
                 }
                 tr.Commit();

@@ -86,7 +86,9 @@ public class GeneralEngineeringTests
     [Fact]
     public void NslomListsTheSprinklersInATablePlacedAtTheDraggedPoint()
     {
-        var output = HostSession.Run(LicenceForms + "NSLOM\n-500,-500\n10000,7000\nTable\n100\n2000,-1000\nDUMP\n", WithSpecification(Drawing).Replace("\r", ""));
+        // The first sprinkler lies on a locked layer: the list only reads it.
+        var drawing = "LAYER \"Heads\" locked\n" + WithSpecification(Drawing).Replace("INSERT #A1 layer=\"0\"", "INSERT #A1 layer=\"Heads\"");
+        var output = HostSession.Run(LicenceForms + "NSLOM\n-500,-500\n10000,7000\nTable\n100\n2000,-1000\nDUMP\n", drawing.Replace("\r", ""));
 
         var table = Assert.Single(Tables(output));
         Assert.Contains("at=2000,-1000,0 heights=200,200,200 ", table);
@@ -132,6 +134,7 @@ public class GeneralEngineeringTests
     [InlineData("100", "mm", "in", 1, "3.94", "")]
     [InlineData("1", "m²", "ft²", 1, "10.76", "")]
     [InlineData("10", "m", "ft", 2, "3.05", "")]
+    [InlineData("2", "ft-in", "m", 2, "6", "7")]
     [InlineData("30", "mm", "ft-in", 2, "762", "")]
     [InlineData("144", "m²", "in²", 2, "0.09290304", "")]
     public void ConvertUnitConvertsBetweenMetricAndImperial(string input, string metric, string imperial, int direction, string value, string inches)
