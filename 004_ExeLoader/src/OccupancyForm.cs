@@ -450,6 +450,8 @@ namespace ExeLoader
                 // Removes every panel from every tab first, so the rebuild below does not stack a
                 // second set of panels.
                 DeletePreviousSubtitle();
+                // Each tab is rebuilt under its own standard and edition; the shown ones come back after.
+                var current = (FormResults.NFPACode, FormResults.Edition);
 
                 switch (currentButton.Text)
                 {
@@ -460,16 +462,20 @@ namespace ExeLoader
                         _currentTabPage = tabControl1.SelectedTab;
                         foreach (TabPage t in tabControl1.TabPages)
                         {
+                            (FormResults.NFPACode, FormResults.Edition) = ((NFPACode, Edition))t.Tag;
                             CreateTabpageComponent(t.Text);
                         }
+                        (FormResults.NFPACode, FormResults.Edition) = current;
                         break;
                     case "Sidewall":
                         FormResults.SprinklerOrientation = SprinklerOrientation.Sidewall;
                         _currentTabPage = tabControl1.SelectedTab;
                         foreach (TabPage t in tabControl1.TabPages)
                         {
+                            (FormResults.NFPACode, FormResults.Edition) = ((NFPACode, Edition))t.Tag;
                             CreateTabpageComponent(t.Text);
                         }
+                        (FormResults.NFPACode, FormResults.Edition) = current;
                         break;
                 }
             }
@@ -735,6 +741,7 @@ namespace ExeLoader
                 tabPage.ForeColor = Color.SteelBlue;
                 tabPage.Font = new Font("Arial", 10, FontStyle.Bold);
                 tabPage.Text = currentTabName;
+                tabPage.Tag = (FormResults.NFPACode, FormResults.Edition);
                 // New tabs go first and are selected.
                 tabControl1.TabPages.Insert(0, tabPage);
                 tabControl1.SelectedIndex = 0;
@@ -900,8 +907,8 @@ namespace ExeLoader
             }
         }
         /// <summary>
-        /// Leaves edit mode, removes the Save button, and stores the text under the tab's occupancy
-        /// and the standard, edition and orientation FormResults holds at click time.
+        /// Leaves edit mode, removes the Save button, and stores the text under the tab's occupancy,
+        /// standard and edition and the orientation FormResults holds at click time.
         /// </summary>
         private void SaveButt_Click(object sender, EventArgs e, RichTextBox richTextBox, Button butt, TabPage tabPage)
         {
@@ -923,7 +930,10 @@ namespace ExeLoader
             string noteText = richTextBox.Text;
 
             FormResults.Occupancy = tabPage.Text.Substring(0, tabPage.Text.LastIndexOf('-'));
+            var current = (FormResults.NFPACode, FormResults.Edition);
+            (FormResults.NFPACode, FormResults.Edition) = ((NFPACode, Edition))tabPage.Tag;
             OccupancyNoteDictionary.InputInfo(FormResults, noteText);
+            (FormResults.NFPACode, FormResults.Edition) = current;
         }
         /// <summary>
         /// The requirements box width is (W − 0.075W) / 2. For W = 1050 that is (1050 − 79) / 2 =

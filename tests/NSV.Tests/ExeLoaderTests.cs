@@ -101,15 +101,23 @@ public class ExeLoaderTests
     });
 
     [Fact]
-    public void ANoteIsKeptUnderItsTabsOccupancyAcrossAnOrientationSwitch() => UiThread.Run(() =>
+    public void ANoteIsKeptUnderItsTabsOccupancyAndStandardAcrossAnOrientationSwitch() => UiThread.Run(() =>
     {
         string note = "Keep clear " + Guid.NewGuid();
         using (var form = Tick("W/D (Washer & Dryer)", "Office"))
         {
             var tab = Tab(form, "W/D (Washer & Dryer)- NFPA 13 (2013)");
+            string requirements = tab.Controls.OfType<RichTextBox>().First().Text;
+            // An NFPA 13R tab is opened beside it before the note is saved and the tabs are rebuilt.
+            Find<RadioButton>(form, "rdButtNFPA13R").Checked = true;
+            var list = Find<CheckedListBox>(form, "occupancyCheckedLBox");
+            list.SetItemChecked(list.Items.IndexOf("Bedroom"), true);
             tab.Controls.OfType<Button>().Single().PerformClick();
             tab.Controls.OfType<RichTextBox>().Last().Text = note;
             tab.Controls.OfType<Button>().Single(b => b.Text == "Save").PerformClick();
+            Find<RadioButton>(form, "rdButtSidewall").Checked = true;
+            Find<RadioButton>(form, "rdButtUpright").Checked = true;
+            Assert.Equal(requirements, tab.Controls.OfType<RichTextBox>().First().Text);
         }
         using (var form = Tick("Office", "W/D (Washer & Dryer)"))
         {
