@@ -74,6 +74,17 @@ public class DefineLayoutTests
         else Assert.EndsWith(kept, Entity(output, "BRAVOTRASoffit"));
     }
 
+    // The room is drawn from a point of its bottom wall, and the soffit ends at that first vertex.
+    [Fact]
+    public void ASoffitEndingAtTheWallsFirstVertexIsKept()
+    {
+        var output = HostSession.Run(Room.Replace("0,0\n10000,0\n10000,7000\n0,7000\n", "3000,0\n10000,0\n10000,7000\n0,7000\n0,0\n") +
+            "Add\n0,2000\n3000,2000\n3000,0\nYes\n\n*Cancel*\nDUMP\n").Replace("\r", "");
+
+        Assert.DoesNotContain("Define Layout Error", output);
+        Assert.EndsWith("v=0,2000 v=3000,2000 v=3000,0 xapp=\"Layout App\" x1000=\"smaller area\"", Entity(output, "BRAVOTRASoffit"));
+    }
+
     // Esc at a rectangle's first corner ends with no wall: the point picked next is no second corner.
     [Fact]
     public void EscAtARectanglesFirstCornerDrawsNoWall()
@@ -129,13 +140,17 @@ public class DefineLayoutTests
         Assert.Contains("layer=\"Objects\" hidden lineweight=60 closed v=2999.9,2999.9 v=3600.1,2999.9 v=3600.1,3600.1 v=2999.9,3600.1", output);
     }
 
-    // Esc at the ceiling fan's centre brings the form back, and the next object is drawn from it.
-    [Fact]
-    public void TheObjectFormComesBackAfterACancelledCeilingFan()
+    // Esc at the ceiling fan's centre, or a thickness that is no number, brings the form back (or keeps it), and
+    // the next object is drawn from it.
+    [Theory]
+    [InlineData("DIALOG rdnCeilingFan 1\nDIALOG click btnDraw\n*Cancel*\n")]
+    [InlineData("DIALOG thickness_txtBox 2a\nDIALOG click btnDraw\nDIALOG thickness_txtBox 0\n")]
+    public void TheObjectFormComesBackAfterACancelledCeilingFanOrAThicknessThatIsNoNumber(string failedDraw)
     {
-        var output = HostSession.Run(Diffuser.Replace("DIALOG rdnDefuser", "DIALOG rdnCeilingFan 1\nDIALOG click btnDraw\n*Cancel*\nDIALOG rdnDefuser") +
+        var output = HostSession.Run(Diffuser.Replace("DIALOG rdnDefuser", failedDraw + "DIALOG rdnDefuser") +
             "3000,3000\n3600,3600\nDIALOG close\nDIALOG key Escape\nDUMP\n");
 
+        Assert.DoesNotContain("Unhandled exception", output);
         Assert.Contains("layer=\"Objects\" hidden lineweight=60 closed v=2999.9,2999.9 v=3600.1,2999.9 v=3600.1,3600.1 v=2999.9,3600.1", output);
     }
 
@@ -155,7 +170,7 @@ public class DefineLayoutTests
 
     // A wall-mounted diffuser 600 x 200 mm on the room's bottom wall. Its trapezoid runs a base beyond each end
     // along the wall and a height further into the room: (600 + 2 base) x 200 + (600 + base) x height.
-    // Restricted: base 300, height 450; intermediate: base 300, height 900; both within the room.
+    // Restricted: base 300, height 450; intermediate: base 600, height 900; both within the room.
     [Fact]
     public void AWallMountedObjectsZonesAreTrapezoidsAlongTheWall()
     {
@@ -166,7 +181,7 @@ public class DefineLayoutTests
         var zone = new Zone(Unit.Metric, ObjectType.DEFUSER_RECTANGULAR_WALL, diffuser, StandardEdition.Year2022, StandardName.NFPA13, wall, []);
 
         Assert.Equal(1200 * 200 + 900 * 450, zone.RestrictedRegion.Area, 1);
-        Assert.Equal(1200 * 200 + 900 * 900, zone.IntermediateRegion.Area, 1);
+        Assert.Equal(1800 * 200 + 1200 * 900, zone.IntermediateRegion.Area, 1);
         var extents = zone.RestrictedRegion.GeometricExtents;
         Assert.Equal(new Point3d(4700, 0, 0), extents.MinPoint);
         Assert.Equal(new Point3d(5900, 650, 0), extents.MaxPoint);

@@ -250,11 +250,14 @@ namespace GardaVik.Objects
             Document doc = Application.DocumentManager.MdiActiveDocument;
             Editor ed = doc.Editor;
             Database db = doc.Database;
+            // The boxes are read while the form is still shown, so text that is no number leaves
+            // it open with a message.
+            double elevation, thickness;
+            try { (elevation, thickness) = GetObjectInfo(); }
+            catch (FormatException) { MessageBox.Show("Elevation and thickness must be numbers!"); return; }
             this.Hide();
 
             var type = DetermineObjectType();
-
-            (double elevation, double thickness) = GetObjectInfo();
 
             switch (type)
             {
@@ -314,7 +317,7 @@ namespace GardaVik.Objects
 
         /// <summary>
         /// An empty box counts as 0. Any other text goes through double.Parse and throws on text
-        /// that is not a number, so the caller gets no tuple.
+        /// that is not a number, which the caller reports.
         /// </summary>
         private (double elevation, double thickness) GetObjectInfo()
         {

@@ -58,7 +58,8 @@ namespace GardaVik.WallSoffit
 			Point3d closestPointTo2 = _wallPl.GetClosestPointTo(_soffitFace.EndPoint, extend: false);
 			// The 0.01 step keeps the end parameter just below a vertex when the soffit end lands
 			// exactly on one, so Floor(num) does not pull that vertex into the first side.
-			// Example: end at parameter 3 gives 2.99, so the first loop stops at vertex 2.
+			// Example: end at parameter 3 gives 2.99, so the first loop stops at vertex 2. The cut
+			// point itself is the soffit's true end on the wall.
 			double num = _wallPl.GetParameterAtPoint(closestPointTo2) - 0.01;
 			Polyline wallSegment = new Polyline();
 			Polyline wallSegment2 = new Polyline();
@@ -312,7 +313,7 @@ namespace GardaVik.WallSoffit
 				wallSegment1.AddVertexAt(wallSegment1.NumberOfVertices, point2d, 0.0, 0.0, 0.0);
 				completePolyline1.AddVertexAt(completePolyline1.NumberOfVertices, point2d, 0.0, 0.0, 0.0);
 			}
-			point2d = _wallPl.GetPointAtParameter(endParam).Convert2d(plane);
+			point2d = _wallPl.GetClosestPointTo(_soffitFace.EndPoint, false).Convert2d(plane);
 			wallSegment1.AddVertexAt(wallSegment1.NumberOfVertices, point2d, 0.0, 0.0, 0.0);
 			wallSegment1 = wallSegment1.RemoveLoopsFromPolyline();
 			for (int num = _soffitFace.NumberOfVertices - 1; num >= 0; num--)
@@ -324,7 +325,7 @@ namespace GardaVik.WallSoffit
 			completePolyline1.Closed = true;
 			completePolyline2 = new Polyline();
 			wallSegment2 = new Polyline();
-			point2d = _wallPl.GetPointAtParameter(endParam).Convert2d(plane);
+			point2d = _wallPl.GetClosestPointTo(_soffitFace.EndPoint, false).Convert2d(plane);
 			wallSegment2.AddVertexAt(wallSegment2.NumberOfVertices, point2d, 0.0, 0.0, 0.0);
 			// These two loops wrap around the vertex list: from the vertex after the end cut to
 			// the last one, then from vertex 0 up to the vertex before the start cut.
@@ -374,7 +375,7 @@ namespace GardaVik.WallSoffit
 				completePolyline1.AddVertexAt(completePolyline1.NumberOfVertices, point2d, 0.0, 0.0, 0.0);
 			}
 			wallSegment1 = new Polyline();
-			point2d = _wallPl.GetPointAtParameter(endParam).Convert2d(plane);
+			point2d = _wallPl.GetClosestPointTo(_soffitFace.EndPoint, false).Convert2d(plane);
 			wallSegment1.AddVertexAt(wallSegment1.NumberOfVertices, point2d, 0.0, 0.0, 0.0);
 			for (int j = (int)Math.Ceiling(endParam); j <= Math.Floor(startParam); j++)
 			{
@@ -404,7 +405,7 @@ namespace GardaVik.WallSoffit
 				wallSegment2.AddVertexAt(wallSegment2.NumberOfVertices, point2d, 0.0, 0.0, 0.0);
 				completePolyline2.AddVertexAt(completePolyline2.NumberOfVertices, point2d, 0.0, 0.0, 0.0);
 			}
-			point2d = _wallPl.GetPointAtParameter(endParam).Convert2d(plane);
+			point2d = _wallPl.GetClosestPointTo(_soffitFace.EndPoint, false).Convert2d(plane);
 			wallSegment2.AddVertexAt(wallSegment2.NumberOfVertices, point2d, 0.0, 0.0, 0.0);
 			wallSegment2 = wallSegment2.RemoveLoopsFromPolyline();
 			for (int num = _soffitFace.NumberOfVertices - 1; num >= 0; num--)

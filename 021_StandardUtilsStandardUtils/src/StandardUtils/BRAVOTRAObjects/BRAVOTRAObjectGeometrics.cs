@@ -141,7 +141,7 @@ namespace StandardUtils.BRAVOTRAObjects
 
         /// <summary>
         /// Same unit and edition rules as the restricted trapezoid; US Obstruction gives (36, 24)
-        /// in.
+        /// in, and SI the same 914 (36 in) by 610 (24 in).
         /// </summary>
         private (int Length, int Width) GetTrapizoidIntermediateOffset(ObjectType type)
         {
@@ -151,11 +151,11 @@ namespace StandardUtils.BRAVOTRAObjects
                     if (_unit == Unit.Si)
                     {
                         if (_standardEdition == StandardEdition.International)
-                            return (914, 305);
+                            return (914, 610);
                         if (_standardEdition == StandardEdition.Domestic && _standardName == StandardName.NFPA13)
-                            return (915, 305);
+                            return (915, 610);
                         else
-                            return (900, 300);
+                            return (900, 600);
                     }
                     else
                     {
