@@ -39,6 +39,20 @@ public class StandardUtilsTests
         Assert.StartsWith(table + "\n", result.NFPA_Section);
     }
 
+    // The same soffit beside an NFPA 13R sidewall head whose deflector is level with its bottom: B = 0 takes
+    // the table's first row.
+    [Fact]
+    public void ASoffitLevelWithTheSidewallsDeflectorTakesTheFirstRow()
+    {
+        Standard.SetStandardData(300, SprinklerOrientation.Sidewall, Unit.Metric, StandardEdition._2019, StandardName.NFPA13R, SprinklerType.Residential);
+        var obstruction = new Obstruction { Width = 1000, Depth = 300, Type = ObstructionType.AdjacentSoffit };
+
+        var result = Standard.GetObstructionRule(obstruction, true);
+
+        Assert.Equal(RuleType.BeamRuleTable, result.RuleType);
+        Assert.Equal("Table 6.4.6.3.7.2(b)\nB = 0 mm\nA ≥ 450 mm", result.NFPA_Section);
+    }
+
     // 002's beams under a pendent head: the rule measures B from 25 mm below the ceiling, then
     // ignores a narrow beam, takes (D - 200) + B for a middling one and the table for a wide one.
     [Theory]

@@ -29,7 +29,7 @@ namespace StandardUtils.StandardUtils._2013.NFPA13
 
                     // Each SI entry equals the English entry in feet times 304.8. For example, 1.5
                     // ft becomes 457.2 mm.
-                    if (b > 0 && b <= 25.4)
+                    if (b >= 0 && b <= 25.4)
                     {
                         nfpaResult.A = 457.2;
                     }
@@ -67,7 +67,7 @@ namespace StandardUtils.StandardUtils._2013.NFPA13
                     break;
 
                 case Unit.English:
-                    if (b > 0 && b <= 1)
+                    if (b >= 0 && b <= 1)
                     {
                         nfpaResult.A = 1.5;
                     }

@@ -30,9 +30,9 @@ namespace StandardUtils.StandardUtils._2013.NFPA13D
             switch (StandardData.Unit)
             {
                 case Unit.Si:
-                    // Inch bands times 25.4 give A in mm; b ≤ 0 or b > 355.6 gives
+                    // Inch bands times 25.4 give A in mm; b < 0 or b > 355.6 gives
                     // pendent-required.
-                    if (b > 0 && b <= 25.4)
+                    if (b >= 0 && b <= 25.4)
                         result.A = 18 * 25.4;
                     else if (b > 25.4 && b <= 76.2)
                         result.A = 36 * 25.4;
@@ -55,7 +55,7 @@ namespace StandardUtils.StandardUtils._2013.NFPA13D
                 case Unit.Us:
                     // A is in feet until it is multiplied by 12 below; for example b = 10 gives
                     // 6.5 ft, then 78 in.
-                    if (b > 0 && b <= 1)
+                    if (b >= 0 && b <= 1)
                         result.A = 1.5;
                     else if (b > 1 && b <= 3)
                         result.A = 3.0;

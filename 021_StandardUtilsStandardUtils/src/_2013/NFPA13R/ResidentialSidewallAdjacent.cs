@@ -34,7 +34,7 @@ namespace StandardUtils.StandardUtils._2013.NFPA13R
                     // Bands of b in mm are inch bands times 25.4, so A comes out in mm; for
                     // example b = 50 mm falls in the 1 to 3 in band and gives A = 36 × 25.4 =
                     // 914.4 mm.
-                    if (b > 0 && b <= 25.4)
+                    if (b >= 0 && b <= 25.4)
                         result.A = 18 * 25.4;
                     else if (b > 25.4 && b <= 76.2)
                         result.A = 36 * 25.4;
@@ -50,7 +50,7 @@ namespace StandardUtils.StandardUtils._2013.NFPA13R
                         result.A = 84 * 25.4;
                     else
                     {
-                        // b of zero, negative or over 355.6 mm lands here, so callers must treat A
+                        // A negative b or one over 355.6 mm lands here, so callers must treat A
                         // = MaxValue as "no clearance works" and read RuleType.
                         result.A = double.MaxValue;
                         result.RuleType = RuleType.PendentRequired;
@@ -59,7 +59,7 @@ namespace StandardUtils.StandardUtils._2013.NFPA13R
                 case Unit.Us:
                     // Table values are in feet and are turned into inches after the chain; b = 4
                     // in gives 4.0 ft, then 48 in.
-                    if (b > 0 && b <= 1)
+                    if (b >= 0 && b <= 1)
                         result.A = 1.5;
                     else if (b > 1 && b <= 3)
                         result.A = 3.0;

@@ -78,9 +78,9 @@ namespace StandardUtils.StandardUtils._2016.NFPA13
             switch (StandardData.Unit)
             {
                 case Unit.Metric:
-                    // B = 0 or below falls to the pendent-required branch, because the first band
-                    // is open at 0.
-                    if (b > 0 && b <= 25)
+                    // B = 0, the deflector level with the bottom, takes the first band; a negative
+                    // B falls to the pendent-required branch.
+                    if (b >= 0 && b <= 25)
                         result.A = 450;
                     else if (b > 25 && b <= 75)
                         result.A = 900;
@@ -101,7 +101,7 @@ namespace StandardUtils.StandardUtils._2016.NFPA13
                     }
                     break;
                 case Unit.Imperial:
-                    if (b > 0 && b <= 1)
+                    if (b >= 0 && b <= 1)
                         result.A = 1.5;
                     else if (b > 1 && b <= 3)
                         result.A = 3;

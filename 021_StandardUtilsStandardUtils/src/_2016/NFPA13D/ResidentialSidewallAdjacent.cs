@@ -24,7 +24,7 @@ namespace StandardUtils.StandardUtils._2016.NFPA13D
             {
                 case Enums.Unit.Metric:
                 {
-                    if (b > 0 && b <= 25) result.A = 450;
+                    if (b >= 0 && b <= 25) result.A = 450;
                     else if (b > 25 && b <= 75) result.A = 900;
                     else if (b > 75 && b <= 125) result.A = 1200;
                     else if (b > 125 && b <= 175) result.A = 1350;
@@ -42,7 +42,7 @@ namespace StandardUtils.StandardUtils._2016.NFPA13D
                 }
                 case Enums.Unit.Imperial:
                 {
-                    if (b > 0 && b <= 1) result.A = 1.5;
+                    if (b >= 0 && b <= 1) result.A = 1.5;
                     else if (b > 1 && b <= 3) result.A = 3;
                     else if (b > 3 && b <= 5) result.A = 4;
                     else if (b > 5 && b <= 7) result.A = 4.5;

@@ -20,7 +20,7 @@ namespace StandardUtils.StandardUtils._2016.NFPA13R
             // inches, so callers get millimetres or inches depending on StandardData.Unit.
             if (StandardData.Unit == Enums.Unit.Metric)
             {
-                if (b > 0 && b <= 25) result.A = 450;
+                if (b >= 0 && b <= 25) result.A = 450;
                 else if (b > 25 && b <= 75) result.A = 900;
                 else if (b > 75 && b <= 125) result.A = 1200;
                 else if (b > 125 && b <= 175) result.A = 1350;
@@ -40,7 +40,7 @@ namespace StandardUtils.StandardUtils._2016.NFPA13R
             {
                 // Table values are in feet and are turned into inches below. For example, b = 4 in
                 // gives 4 ft, which becomes 48 in.
-                if (b > 0 && b <= 1) result.A = 1.5;
+                if (b >= 0 && b <= 1) result.A = 1.5;
                 else if (b > 1 && b <= 3) result.A = 3;
                 else if (b > 3 && b <= 5) result.A = 4;
                 else if (b > 5 && b <= 7) result.A = 4.5;

@@ -110,8 +110,8 @@ namespace StandardUtils.StandardUtils._2019.NFPA13
             switch (StandardData.Unit)
             {
                 case Unit.Metric:
-                    // B of zero or less is outside every band and yields PendentRequired.
-                    if (bValue > 0 && bValue <= (25))
+                    // A negative B is outside every band and yields PendentRequired.
+                    if (bValue >= 0 && bValue <= (25))
                     {
                         result.A = 450;
                     }
@@ -146,7 +146,7 @@ namespace StandardUtils.StandardUtils._2019.NFPA13
                     }
                     break;
                 case Unit.Imperial:
-                    if (bValue > 0 && bValue <= (1))
+                    if (bValue >= 0 && bValue <= (1))
                     {
                         result.A = 1.5;
                     }

@@ -27,9 +27,8 @@ namespace StandardUtils.StandardUtils._2019.NFPA13D
             {
                 case Unit.Millimeter:
                     {
-                        // B must be above zero; zero or negative B falls through to the
-                        // pendent-required result.
-                        if ((bValue > 0) && (bValue <= 25))
+                        // A negative B falls through to the pendent-required result.
+                        if ((bValue >= 0) && (bValue <= 25))
                         {
                             result.A = 450;
                         }
@@ -69,7 +68,7 @@ namespace StandardUtils.StandardUtils._2019.NFPA13D
                     }
                 case Unit.Inch:
                     {
-                        if ((bValue > 0) && (bValue <= 1))
+                        if ((bValue >= 0) && (bValue <= 1))
                         {
                             result.A = 1.5;
                         }

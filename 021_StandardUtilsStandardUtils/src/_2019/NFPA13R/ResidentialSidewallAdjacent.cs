@@ -26,8 +26,8 @@ namespace StandardUtils.StandardUtils._2019.NFPA13R
             switch (StandardData.Unit)
             {
                 case Unit.Metric:
-                    // B must be above zero; zero or a negative value gives PendentRequired.
-                    if (bValue > 0 && bValue <= (25))
+                    // A negative B gives PendentRequired.
+                    if (bValue >= 0 && bValue <= (25))
                     {
                         result.A = 450;
                     }
@@ -63,7 +63,7 @@ namespace StandardUtils.StandardUtils._2019.NFPA13R
                     }
                     break;
                 case Unit.Imperial:
-                    if (bValue > 0 && bValue <= (1))
+                    if (bValue >= 0 && bValue <= (1))
                     {
                         result.A = 1.5;
                     }

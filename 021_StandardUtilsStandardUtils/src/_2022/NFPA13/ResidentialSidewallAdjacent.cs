@@ -80,8 +80,8 @@ namespace StandardUtils.StandardUtils._2022.NFPA13
             // English table values are in feet and are multiplied by 12 to give inches.
             if (StandardData.Unit == Unit.English)
             {
-                // B of zero or less matches no band and falls to the pendent-required branch.
-                if (b > 0 && b <= 1) result.A = 1.5;
+                // A negative B matches no band and falls to the pendent-required branch.
+                if (b >= 0 && b <= 1) result.A = 1.5;
                 else if (b > 1 && b <= 3) result.A = 3;
                 else if (b > 3 && b <= 5) result.A = 4;
                 else if (b > 5 && b <= 7) result.A = 4.5;
@@ -101,7 +101,7 @@ namespace StandardUtils.StandardUtils._2022.NFPA13
             }
             else
             {
-                if (b > 0 && b <= 25) result.A = 450;
+                if (b >= 0 && b <= 25) result.A = 450;
                 else if (b > 25 && b <= 75) result.A = 900;
                 else if (b > 75 && b <= 125) result.A = 1200;
                 else if (b > 125 && b <= 175) result.A = 1400;

@@ -34,7 +34,7 @@ internal class ResidentialSidewallAdjacent
 
         if (StandardData.Unit == PelnoFen.Enums.Unit.Metric)
         {
-            if (b > 0 && b <= 25)
+            if (b >= 0 && b <= 25)
             {
                 result.A = 450;
             }else if (b > 25 && b <= 75) {
@@ -56,7 +56,7 @@ internal class ResidentialSidewallAdjacent
         }
         else
         {
-            if (b > 0 && b <= 1)
+            if (b >= 0 && b <= 1)
             {
                 result.A = 1.5;
             }else if (b > 1 && b <= 3) {

@@ -71,7 +71,7 @@ namespace StandardUtils.StandardUtils._2022.NFPA13R
             switch (StandardData.Unit)
             {
                 case Unit.Metric:
-                    if (bValue > 0 && bValue <= 25) result.A = 450;
+                    if (bValue >= 0 && bValue <= 25) result.A = 450;
                     else if (bValue > 25 && bValue <= 75) result.A = 900;
                     else if (bValue > 75 && bValue <= 125) result.A = 1200;
                     else if (bValue > 125 && bValue <= 175) result.A = 1400;
@@ -86,7 +86,7 @@ namespace StandardUtils.StandardUtils._2022.NFPA13R
                     }
                     break;
                 case Unit.English:
-                    if (bValue > 0 && bValue <= 1) result.A = 1.5;
+                    if (bValue >= 0 && bValue <= 1) result.A = 1.5;
                     else if (bValue > 1 && bValue <= 3) result.A = 3;
                     else if (bValue > 3 && bValue <= 5) result.A = 4;
                     else if (bValue > 5 && bValue <= 7) result.A = 4.5;

@@ -95,7 +95,7 @@ namespace StandardUtils.StandardUtils._2025.NFPA13
             };
             if (StandardData.Unit == Enums.Unit.Imperial)
             {
-                if (b > 0 && b <= 1)
+                if (b >= 0 && b <= 1)
                 {
                     output = 1.5;
                 }
@@ -134,7 +134,7 @@ namespace StandardUtils.StandardUtils._2025.NFPA13
             }
             else
             {
-                if (b > 0 && b <= 25)
+                if (b >= 0 && b <= 25)
                 {
                     output = 450;
                 }

@@ -35,7 +35,7 @@ namespace StandardUtils.StandardUtils._2025.NFPA13D
 
             if (StandardData.Unit == Unit.Metric)
             {
-                if (b > 0 && b <= 25)
+                if (b >= 0 && b <= 25)
                 {
                     result.A = 450;
                 }
@@ -65,7 +65,7 @@ namespace StandardUtils.StandardUtils._2025.NFPA13D
                 }
                 else
                 {
-                    // Above 350 mm, or when B ≤ 0, a pendent head is required. This table is
+                    // Above 350 mm, or when B < 0, a pendent head is required. This table is
                     // shorter than the pendent table.
                     result.A = 1.382840872971012e+307;
                     result.RuleType = RuleType.PendentRequired;
@@ -73,7 +73,7 @@ namespace StandardUtils.StandardUtils._2025.NFPA13D
             }
             else
             {
-                if (b > 0 && b <= 1)
+                if (b >= 0 && b <= 1)
                     result.A = 1.5;
                 else if (b > 1 && b <= 3)
                     result.A = 3;

@@ -79,7 +79,7 @@ namespace StandardUtils.StandardUtils._2025.NFPA13R
             switch (StandardData.Unit)
             {
                 case Unit.Metric:
-                    if (bValue > 0 && bValue <= 25)
+                    if (bValue >= 0 && bValue <= 25)
                     {
                         result.A = 450;
                     }
@@ -115,7 +115,7 @@ namespace StandardUtils.StandardUtils._2025.NFPA13R
                     }
                     break;
                 case Unit.English:
-                    if (bValue > 0 && bValue <= 1)
+                    if (bValue >= 0 && bValue <= 1)
                         result.A = 1.5;
                     else if (bValue > 1 && bValue <= 3)
                         result.A = 3;
