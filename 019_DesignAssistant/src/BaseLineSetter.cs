@@ -135,13 +135,16 @@ namespace Design_Assistant
                             {
                                 throw new System.Exception("Selected point is not on wall, but the room has not soffit!");
                             }
-                            // Every soffit is checked, so when several contain the midpoint, the
-                            // last one wins.
-                            foreach (var soffit in _soffitStructures)
+                            // As in FindBaseline, a wall match wins. Otherwise every soffit is
+                            // checked, so when several contain the midpoint, the last one wins.
+                            else
                             {
-                                if (Check.IsPointOnPolyline(soffit.SoffitPolyline, midPoint))
+                                foreach (var soffit in _soffitStructures)
                                 {
-                                    baseLine = (line, true, soffit.Region);
+                                    if (Check.IsPointOnPolyline(soffit.SoffitPolyline, midPoint))
+                                    {
+                                        baseLine = (line, true, soffit.Region);
+                                    }
                                 }
                             }
 

@@ -313,10 +313,9 @@ namespace Design_Assistant
             // Check if it's referenced to a block
             if (!string.IsNullOrEmpty(_pendentBlkName) && _pendentBlkName != "NONE")
             {
-                var blkRef = BlockDefs.GetNSVBlock(_pendentBlkName);
-                // This cast assumes GetNSVBlock found the block. A stored name with no block
-                // behind it fails here during Load.
-                _pendentBlkRef = (ObjectId)blkRef!; 
+                // A stored name with no block behind it is kept, with no block id.
+                if (BlockDefs.GetNSVBlock(_pendentBlkName) is ObjectId blkRef)
+                    _pendentBlkRef = blkRef; 
             }
             // If the project doesn't have any registered BlockRef
             else
@@ -328,8 +327,8 @@ namespace Design_Assistant
             // Check if it's referenced to a block
             if (!string.IsNullOrEmpty(_sidewallBlkName) && _sidewallBlkName != "NONE")
             {
-                var blkRef = BlockDefs.GetNSVBlock(_sidewallBlkName);
-                _sidewallBlkRef = (ObjectId)blkRef!; 
+                if (BlockDefs.GetNSVBlock(_sidewallBlkName) is ObjectId blkRef)
+                    _sidewallBlkRef = blkRef; 
             }
             // If the project doesn't have any registered BlockRef
             else

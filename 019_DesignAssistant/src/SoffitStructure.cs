@@ -79,9 +79,9 @@ namespace Design_Assistant
         public void SetMeshColors()
         {
             SetTrueMeshColor();
-            setDependentTrueColor();
             SetFalseMeshColor();
             SetIsolatedMeshColor();
+            setDependentTrueColor();
             SetOrthogonalNeighbourDependentColor();
             SetCSMeshColor();
             SetCWMeshColor();

@@ -215,6 +215,19 @@ public class DesignAssistantTests
         Assert.Contains("text=\"C.P.\" at=4000,4000,0 height=180", tag);
     }
 
+    // NSL keeps a pendent block of one drawing; in a drawing without it, NCP's form still opens and goes on.
+    [Fact]
+    public void NcpOpensItsFormWhereTheSavedPendentBlockIsMissing()
+    {
+        var folder = HostSession.NewFolder();
+        HostSession.Run("DIALOG click okButton\nDIALOG click closeButton\nNSL\n" + Form() + "DIALOG txtPendentBlock MyHead\nDIALOG rdnPendent true\nDIALOG click btnInsert\n*Cancel*\n",
+            Room + "BLOCK \"MyHead\" origin=0,0,0\n  CIRCLE layer=\"0\" center=0,0,0 radius=75\nENDBLOCK\n", folder);
+        var output = HostSession.Run("DIALOG click okButton\nDIALOG click closeButton\nNCP\nDIALOG click btnInsert\n*Cancel*\n", Room, folder);
+
+        Assert.DoesNotContain("Unhandled exception", output);
+        Assert.Contains("DIALOG click btnInsert\n\nPick a point inside a room", output.Replace("\r", ""));
+    }
+
     [Fact]
     public void DeleteNsvObjectsErasesThePickedObstacleAndHidesTheOthersAgain()
     {
