@@ -641,6 +641,8 @@ namespace Form1
             ComboBox combo = sender as ComboBox;
             int base_selected_row_index = Convert.ToInt32(new string((combo.Name).Where(c => char.IsDigit(c)).ToArray()));
             var controlsToRemove = systemFittingTable.Controls.Cast<Control>().Where(ctrl => systemFittingTable.GetCellPosition(ctrl).Row == base_selected_row_index).ToList();
+            // The row's type combo of the earlier choice gives way to the new one.
+            systemFittingTable.Controls.Remove(controlsToRemove.FirstOrDefault(ctrl => systemFittingTable.GetColumn(ctrl) == 3));
 
             if (combo.SelectedIndex == 0) // change in base_combo to option one
             {
@@ -719,6 +721,8 @@ namespace Form1
             ComboBox combo = sender as ComboBox;
             int base_selected_row_index = Convert.ToInt32(new string((combo.Name).Where(c => char.IsDigit(c)).ToArray()));
             var controlsToRemove = standpipeFittingTable.Controls.Cast<Control>().Where(ctrl => standpipeFittingTable.GetCellPosition(ctrl).Row == base_selected_row_index).ToList();
+            // The row's type combo of the earlier choice gives way to the new one.
+            standpipeFittingTable.Controls.Remove(controlsToRemove.FirstOrDefault(ctrl => standpipeFittingTable.GetColumn(ctrl) == 3));
 
             if (combo.SelectedIndex == 0) // change in base_combo to option one
             {

@@ -103,4 +103,17 @@ public class Form1Tests
 
         Assert.Contains("         , CAST IRON FITTING FOR WET PIPE SYSTEM", Assert.Single(Notes(output)));
     }
+
+    // A fitting row's material changed from steel to cast iron: the type then picked is the one in the notes.
+    [Theory]
+    [InlineData("systemFittingTableNumeric", "FLANGED, CAST IRON FITTING FOR WET PIPE SYSTEM")]
+    [InlineData("standpipeFittingTableNumeric", "FLANGED, CAST IRON FITTING FOR WET PIPE Standpipe")]
+    public void AFittingRowsTypeIsTheOneOfItsLastMaterial(string rows, string note)
+    {
+        var output = HostSession.Run(LicenceForms + $"NGN\nDIALOG click materialsButton\nDIALOG {rows} 1\n" +
+            "DIALOG materialComboSytemFitting1 Steel\nDIALOG materialComboSytemFitting1 Cast Iron\nDIALOG typeComboSytemFitting1 Flanged\n" +
+            Insert("notes.json", "0,0") + "DUMP\n", Drawing);
+
+        Assert.Contains(note, Assert.Single(Notes(output)));
+    }
 }
