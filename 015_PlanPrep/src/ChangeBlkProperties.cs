@@ -47,6 +47,8 @@ namespace PlanPrep
 									if (form.UseXdataLayer) layer = PrevLayer(transaction, blkReference);
 									blkReference.ColorIndex = colorIndex;
 									blkReference.Layer = layer;
+									// Its attributes follow, as a nested match's do.
+									ChangeSpecialEntity.Change(blkReference, colorIndex, transaction, layer);
 								}
 								// The definition's contents are recolored too, so every reference
 								// that shares this definition changes as well.

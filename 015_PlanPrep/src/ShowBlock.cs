@@ -26,7 +26,7 @@ namespace PlanPrep
                         BlockReference br = tr.GetObject(id, OpenMode.ForWrite) as Entity as BlockReference;
                         if (br != null)
                         {
-                            if (br.Name == blockName)
+                            if (br.TrueName() == blockName)
                             {
                                 var hidden = XDataUtil.ReadXData(tr, id, "NSVCleanBlocks", "isHidden");
                                 // A matching reference marked "true" is made visible and not
@@ -75,7 +75,7 @@ namespace PlanPrep
                         BlockReference br = tr.GetObject(id, OpenMode.ForWrite) as Entity as BlockReference;
                         if (br != null)
                         {
-                            if (br.Name == blockName)
+                            if (br.TrueName() == blockName)
                             {
                                 var hidden = XDataUtil.ReadXData(tr, id, "NSVCleanBlocks", "isHidden");
                                 switch (hidden)

@@ -120,14 +120,17 @@ public class PlanPrepTests
         Assert.Contains("layer=\"0\" block=\"Desk\"", dumps[2].Split('\n').Single(l => l.Contains("block=\"Desk\" at=3000,1000,0")));
     }
 
+    // The picked desk carries a tag, which follows it.
     [Fact]
     public void NrbGivesThePickedBlockTheColourFromTheColourDialogAndTheLayer()
     {
-        var output = Run("NRB\nDIALOG click buttSelect\n1800,4900\nDIALOG treeView1 Desk\nDIALOG click colorpickerButton\nDIALOG colorName 3\nDIALOG click OK\n" +
-            "DIALOG cBoxLayer Walls\nDIALOG click buttApply\nDIALOG close\nDUMP ALL\n");
+        var tagged = Plan.Replace("block=\"Desk\" at=1000,4000,100\n", "block=\"Desk\" at=1000,4000,100\n  ATTRIB #AB layer=\"Furniture\" text=\"D-1\" at=1000,4000,100 height=100 tag=\"TAG\"\n");
+        var output = HostSession.Run(LicenceForms + "NRB\nDIALOG click buttSelect\n1800,4900\nDIALOG treeView1 Desk\nDIALOG click colorpickerButton\nDIALOG colorName 3\nDIALOG click OK\n" +
+            "DIALOG cBoxLayer Walls\nDIALOG click buttApply\nDIALOG close\nDUMP ALL\n", tagged);
 
         Assert.Contains("layer=\"Walls\" color=3 block=\"Desk\"", Entity(output, "A4"));
         Assert.Contains("layer=\"Walls\" color=3 closed", Entity(output, "D1"));
+        Assert.Contains("layer=\"Walls\" color=3 ", Entity(output, "AB"));
     }
 
     [Fact]
