@@ -1,6 +1,9 @@
 using System.Collections.Concurrent;
 using System.Runtime.ExceptionServices;
 
+// The tests run one at a time: Mono's runtime has crashed while several test threads loaded the plug-in's classes at once.
+[assembly: Xunit.CollectionBehavior(DisableTestParallelization = true)]
+
 namespace NSV.Tests;
 
 /// <summary>Runs the tests' in-process WinForms work on one thread: Mono's WinForms talks to X from the thread
